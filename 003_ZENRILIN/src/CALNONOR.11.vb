@@ -1,0 +1,128 @@
+Namespace ZENRILIN
+Partial Friend Class CALNONOR
+    Inherits System.Windows.Forms.UserControl
+
+    ''' <summary>
+    ''' Renders only in design mode, with auto size on and an edit target set. Any exception is
+    ''' discarded, and because BackgroundImage is assigned last, a failed pass leaves the previous
+    ''' background in place.
+    ''' </summary>
+    Private Sub RenderLabel()
+
+        Try
+
+            If Me.我是设计模式 Then
+
+                If _isAutoSize Then
+
+                    If _editTarget IsNot Nothing Then
+
+                        _image = Nothing
+
+                        ' Cleared on every pass so that links from an earlier render do not carry
+                        ' over.
+                        _links.Clear()
+
+                        _image = New Bitmap(Me.原宽, Me.原高)
+
+                        Using canvas As Graphics = Graphics.FromImage(DirectCast(_image, Image))
+
+                            canvas.Clip = New Region(New Rectangle(0, 0, Me.原宽, Me.原高))
+
+                            canvas.TextRenderingHint = _textRenderingHint
+
+                            If Me.底图 IsNot Nothing Then
+
+                                Using baseImage As Bitmap = Me.获取底图()
+
+                                    ' Source and destination rectangles match, so the base image
+                                    ' is cropped to the top-left 原宽 × 原高 area, never scaled.
+                                    canvas.DrawImage(baseImage, New Rectangle(0, 0, Me.原宽, Me.原高), New Rectangle(0, 0, Me.原宽, Me.原高), GraphicsUnit.Pixel)
+
+                                End Using
+
+                            End If
+
+                            If _isActivated Then
+
+                                Dim ch As CT图形图像.彩色文字图像 = Me.彩色文字
+
+                                ch.基线偏移 = _baseOffset
+
+                                ch.悬停颜色 = _hoverColor
+
+                                ch.Font = Me.Font
+
+                                ch.对齐方式 = _alignment
+
+                                ch.下划线 = _underlineStyle
+
+                                ch.激活颜色 = _activeColor
+
+                                Dim cx As CT图形图像.彩色文字图像 = ch
+
+                                Dim CXY As Color
+
+                                ' An always-hidden underline gets Color.Empty instead of the
+                                ' configured underline colour.
+                                If _underlineStyle = CT图形图像.彩色文字图像._下划线.始终隐藏 Then
+
+                                    CXY = Color.Empty
+
+                                Else
+
+                                    CXY = _underlineColor
+
+                                End If
+
+                                cx.下划线颜色 = CXY
+
+                                ch.TextRenderingHint = _textRenderingHint
+
+                                If _hasCustomColor Then
+
+                                    ' The text area is moved by the offset and reduced by the
+                                    ' padding. For example, 原宽 200 with left and right padding of
+                                    ' 5 gives a width of 190.
+                                    Me.彩色文字.绘制(canvas, New Rectangle(_textOffset.X + Me.Padding.Left, _textOffset.Y + Me.Padding.Top, Me.原宽 - Me.Padding.Left - Me.Padding.Right, Me.原高 - Me.Padding.Top - Me.Padding.Bottom), DirectCast(_accessibleText, String), Me.文字颜色, _linkColor, True, Not Me.禁用选中文本)
+
+                                Else
+
+                                    Me.彩色文字.绘制(canvas, New Rectangle(_textOffset.X + Me.Padding.Left, _textOffset.Y + Me.Padding.Top, Me.原宽 - Me.Padding.Left - Me.Padding.Right, Me.原高 - Me.Padding.Top - Me.Padding.Bottom), DirectCast(_accessibleText, String), Me.文字颜色, True, Not Me.禁用选中文本)
+
+                                End If
+
+                            Else
+
+                                Using 格式 As New StringFormat
+
+                                    格式.LineAlignment = StringAlignment.Near
+
+                                    格式.Alignment = StringAlignment.Near
+
+                                    ' Plain text ignores the padding and the offset. The link
+                                    ' colour is used only when a custom colour is set.
+                                    canvas.DrawString(DirectCast(_accessibleText, String), Me.Font, New Rectangle(0, 0, Me.原宽, Me.原高), Me.文字颜色, If(_hasCustomColor, _linkColor, Color.Empty), 格式)
+
+                                End Using
+
+                            End If
+
+                        End Using
+
+                        Me.BackgroundImage = DirectCast(_image, Image)
+
+                    End If
+
+                End If
+
+            End If
+
+        Catch ex As Exception
+
+        End Try
+
+    End Sub
+
+End Class
+End Namespace

@@ -1,0 +1,14 @@
+Namespace ZENRILIN
+Partial Friend Class CALNONOR
+    Inherits System.Windows.Forms.UserControl
+
+
+#Region "透明"
+    Private Sub ApplyInput(ByVal input As DS数字输入框)
+        Filltransparent(Me, input, vbBlack)
+    End Sub
+
+#End Region
+
+End Class
+End Namespace

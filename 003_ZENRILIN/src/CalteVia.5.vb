@@ -1,0 +1,158 @@
+Imports System.Net
+Imports ZENRILIN.CalteVia
+Imports System.IO
+
+Namespace ZENRILIN
+Partial Public Class CalteVia
+#Region "事件处理"
+#End Region
+#Region "队列"
+#End Region
+#Region "开始监听"
+    Public Sub 启动服务()
+        _isListening = False
+        ' Clears requests left over from a previous run before listening again.
+        _maps.Clear()
+        Me.自动属性API列表.Clear()
+        GC.Collect()
+        Me.端口 = Me.配置.SerialPort
+        Try
+            If _httpListener Is Nothing Then
+                _httpListener = New System.Net.HttpListener()
+            End If
+            If _httpListener IsNot Nothing Then
+                Try
+                    If Not Me.配置.已初始化环境 Then
+                        Me.初始化环境()
+                        Me.初始化API()
+                    End If
+                    ' A fresh listener is built on every start, so prefixes from an earlier start
+                    ' are never carried over.
+                    _httpListener = Nothing
+                    _httpListener = New System.Net.HttpListener()
+                    _httpListener.Prefixes.Add(String.Format("http{0}://+:{1}/", If(Me.配置.使用HTTPS, "s", ""), Port))
+                    ' Writing to a client that has already disconnected does not throw.
+                    _httpListener.IgnoreWriteExceptions = True
+                    _httpListener.Start()
+                    ' Each call accepts one request; the listener itself is passed as the async
+                    ' state to MyResult.
+                    _httpListener.BeginGetContext(AddressOf MyResult, _httpListener)
+                    ' The flag is set before the event, so handlers see the server as listening.
+                    _isListening = True
+                    RaiseEvent 监听已启动()
+                    ' Queue processing runs on a pool task, after listening has started.
+                    Task.Factory.StartNew(New Action(AddressOf 处理队列))
+                Catch ex As Exception
+                    Throw ex
+                End Try
+            End If
+        Catch ex As Exception
+            Throw ex
+        End Try
+    End Sub
+    Public Sub 启动服务(指定网卡名称或IP地址 As String)
+        Dim hostIP As String
+        Try
+            _isListening = False
+            _maps.Clear()
+            GC.Collect()
+            hostIP = 指定网卡名称或IP地址
+            If Not String.IsNullOrEmpty(hostIP) Then
+                hostIP = Trim(hostIP)
+            End If
+            If hostIP Is Nothing Then
+                Throw New Exception("未找到指定的网卡")
+            End If
+            If _httpListener Is Nothing Then
+                _httpListener = New System.Net.HttpListener()
+            End If
+            If _httpListener IsNot Nothing Then
+                Try
+                    If Not Me.配置.已初始化环境 Then
+                        Me.初始化环境()
+                    End If
+                    _httpListener = Nothing
+                    _httpListener = New System.Net.HttpListener()
+                    _httpListener.Prefixes.Add(String.Format("http{0}://+:{1}/", If(Me.配置.使用HTTPS, "s", ""), Port))
+                    _httpListener.IgnoreWriteExceptions = True
+                    _httpListener.Start()
+                    _httpListener.BeginGetContext(AddressOf MyResult, _httpListener)
+                    _isListening = True
+                    RaiseEvent 监听已启动()
+                    Task.Factory.StartNew(New Action(AddressOf 处理队列))
+                Catch ex As Exception
+                    Throw ex
+                End Try
+            End If
+        Catch ex As Exception
+            Throw ex
+        End Try
+    End Sub
+    Public Sub 启动服务(指定网卡索引 As Integer)
+        Dim hostIP As String
+        Try
+            _maps.Clear()
+            GC.Collect()
+            hostIP = CStr(指定网卡索引)
+            If hostIP Is Nothing Then
+                Throw New Exception("未找到指定的网卡")
+            End If
+            hostIP = Trim(hostIP)
+            If _httpListener Is Nothing Then
+                _httpListener = New System.Net.HttpListener()
+            End If
+            If _httpListener IsNot Nothing Then
+                Try
+                    If Not Me.配置.已初始化环境 Then
+                        Me.初始化环境()
+                    End If
+                    _httpListener = Nothing
+                    _httpListener = New System.Net.HttpListener()
+                    _httpListener.Prefixes.Add(String.Format("http{0}://+:{1}/", If(Me.配置.使用HTTPS, "s", ""), Port))
+                    _httpListener.IgnoreWriteExceptions = True
+                    _httpListener.Start()
+                    _httpListener.BeginGetContext(AddressOf MyResult, _httpListener)
+                    RaiseEvent 监听已启动()
+                    Task.Factory.StartNew(New Action(AddressOf 处理队列))
+                Catch ex As Exception
+                    Throw ex
+                End Try
+            End If
+        Catch ex As Exception
+            Throw ex
+        End Try
+    End Sub
+    Public Sub 停止服务()
+        If _httpListener Is Nothing Then
+        Else
+            Try
+                ' A failure to stop is reported through 遇到错误 rather than thrown; with no listener
+                ' this does nothing.
+                _httpListener.Stop()
+            Catch ex As Exception
+                RaiseEvent 遇到错误(ex)
+            End Try
+        End If
+    End Sub
+#End Region
+#Region "解码和编码"
+    Private Function ReadRequestPath(ByVal context As HttpListenerContext) As String
+        Dim path As String
+        path = String.Format("{0}/", context.Request.Url.GetLeftPart(UriPartial.Authority))
+        path = context.Request.Url.ToString().Substring(path.Length)
+        If Me.配置.是否必须使用Token Then
+            If path.Contains("append_token=") Then
+                path = path.Substring(path.IndexOf("append_token=") + 1)
+            End If
+        Else
+            If path.Contains("append_token=") Then
+                ' When tokens are not required, any request that carries append_token= gets
+                ' Nothing instead of a path.
+                Return Nothing
+            End If
+        End If
+        Return path
+    End Function
+#End Region
+End Class
+End Namespace

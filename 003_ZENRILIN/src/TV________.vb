@@ -1,0 +1,62 @@
+Imports System.Windows.Forms
+Imports ZENRILIN.神扩展
+
+Namespace ZENRILIN
+Friend Class TV节点拖动线条窗体
+    Private _linebmp As Bitmap
+    Private _关闭中 As Boolean
+
+
+    Public Sub New()
+        _linebmp = 空值
+        _关闭中 = False
+        InitializeComponent()
+    End Sub
+
+    Public Sub DrawDropLine(node As TreeNode)
+        Dim p As New Point
+        Dim r As Rectangle = node.Bounds
+        ' A point in tree-view client coordinates, two pixels above the node's bottom; it is
+        ' converted to screen coordinates below.
+        p = New Point(0, r.Bottom - 2)
+
+        ' On the first call this is Nothing.
+        _linebmp?.Dispose()
+        _linebmp = New Bitmap(node.Bounds.Width, 6)
+        Using g As Graphics = Graphics.FromImage(_linebmp)
+            g.DrawLine(New Pen(Color.White, 2), New Point(1, 0), New Point(1, _linebmp.Height))
+            g.DrawLine(New Pen(Color.White, 2), New Point(_linebmp.Width - 1, 0), New Point(_linebmp.Width - 1, _linebmp.Height))
+            g.DrawLine(New Pen(Color.White, 2), New Point(0, 3), New Point(_linebmp.Width, 3))
+        End Using
+
+        ' Once FormClosing has set the flag, the form is not shown again.
+        If Not _关闭中 Then
+            Me.Show()
+            TopMost = True
+            Visible = True
+        End If
+
+        Me.Size = New Size(_linebmp.Width, _linebmp.Height)
+        Application.DoEvents()
+        Me.S(_linebmp)
+        Me.Location = node.TreeView.PointToScreen(p)
+    End Sub
+
+
+    Private Sub TV节点拖动线条窗体_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+        Me.S(_linebmp)
+        TopMost = True
+        _关闭中 = True
+    End Sub
+
+    ''' <summary>
+    ''' Returning True lets Show display the marker without taking focus from the tree being dragged
+    ''' over.
+    ''' </summary>
+    Protected Overrides ReadOnly Property ShowWithoutActivation As Boolean
+        Get
+            Return True
+        End Get
+    End Property
+End Class
+End Namespace

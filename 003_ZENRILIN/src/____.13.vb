@@ -1,0 +1,741 @@
+Imports System.Drawing
+Imports System.Drawing.Drawing2D
+Imports System.Text
+
+Namespace ZENRILIN
+    Partial Public Class 图形图像
+        Partial Public Class 彩色文字图像
+
+            ''' <summary>
+            ''' 内部方法，生成一个新的文图对象
+            ''' </summary>
+            ''' <param name="G">绘图目标</param>
+            Private Sub MakeOutBitmapToGraphic2(G As Graphics, Optional 禁止重设绘制区域 As Boolean = True)
+                ' Lays out and draws every item in _items onto G, filling the link, image and
+                ' line-position lists as it goes. When 禁止重设绘制区域 is False, each element narrows the
+                ' clip to itself. The state saved here is restored on both success and failure, so
+                ' clip, smoothing and text hints set during drawing never leak to the caller.
+                Dim mBackupState As GraphicsState = G.Save()
+                Dim state As RenderState = Nothing
+                Dim drawX, drawY, lineCount, rowHeight, tabX, gray, lineWidth As Integer
+                Dim textSize As Size
+                Dim tabValue As String
+                Dim lineColor As Color
+                Dim drawLine, valueEditorPending, blockVisible As Boolean
+                Dim currentBlock As 文本块
+                Dim charBounds As RectangleF
+                Dim charSizeF As SizeF
+                Dim charSize As Size
+                Dim img As Bitmap
+                Dim imgInfo As 图像信息
+                Dim imgTag, imgRest As String
+                Dim imgSize As Size
+                Dim imgY As Integer
+                Dim sizedImg As Bitmap
+                Dim imgRect As Rectangle
+                Dim fileImg As Bitmap
+                Dim fileImgInfo As 图像信息
+                Dim fileImgTag, fileImgRest As String
+                Dim fileImgSize As Size
+                Dim sizedFileImg As Bitmap
+                Dim fileImgY As Integer
+                Dim fileImgRect As Rectangle
+                Dim linkImg As 图像链接
+                Dim linkImgSize As Size
+                Dim sizedLinkImg As Bitmap
+                Dim linkImgY As Integer
+                Dim linkImgRect As Rectangle
+                Dim localLinkImg As 图像链接
+                Dim localLinkImgSize As Size
+                Dim sizedLocalLinkImg As Bitmap
+                Dim localLinkImgY As Integer
+                Dim localLinkImgRect As Rectangle
+                Dim link As 链接
+                Dim linkEditor As 链接编辑
+                Dim charIndex As Integer
+                Dim charText As String
+                Dim charRegions As Region()
+                Dim outlineTint As Color
+                Dim textColor As Color
+                Dim underlineMode, editorUnderlineMode As _下划线
+                Dim linkLineY, hoverLineY, editorLineY, editorHoverLineY As Integer
+                Dim linkLineStart, linkLineEnd, hoverLineStart, hoverLineEnd As Point
+                Dim editorLineStart, editorLineEnd, editorHoverLineStart, editorHoverLineEnd As Point
+
+                ' Any exception that escapes ends the whole render, and the Catch still restores
+                ' the state.
+                Try
+                    state = New RenderState(state)
+                    _ImgsRct.Clear()
+                    _Color = ForeColor
+                    If _绘制禁用颜色 Then
+                        _Color = _禁用文本颜色
+                    End If
+                    drawX = _OffSet.X
+                    drawY = _OffSet.Y
+                    If DS表格行居中对齐 Then
+                        rowHeight = MeasureText(IntConstOps.KMPqk3wUM(11386, IntConstOps.CIGTaprou), TextFont, Integer.MaxValue, 2).Height
+                        ' Rows are centred in _GRct by the height of one sample row. For example,
+                        ' a row of 20 in a height of 100 with top 10 gives drawY = 50.
+                        drawY = CInt((_GRct.Height - rowHeight) / 2 + _GRct.Top)
+                    End If
+                    ' The link and image lists are rebuilt on every pass, so they hold only what
+                    ' this pass drew.
+                    LinkList.Clear()
+                    LinkImgList.Clear()
+                    所有行Y坐标位置.Clear()
+                    所有行Y坐标位置.Add(0)
+                    ' Width is fixed to the control. Height is worked out as text is laid out.
+                    textSize = New Size(Me.Size.Width, 0)
+                    lineCount = 1
+                    G.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
+                    G.CompositingQuality = CompositingQuality.HighQuality
+                    _OutputText = ""
+                    ' The working font starts from TextFont on every pass, so style tags from an
+                    ' earlier pass do not carry over.
+                    TextFont2 = TextFont
+                    Using SF As New StringFormat
+                        SF.Alignment = StringAlignment.Near
+                        SF.LineAlignment = StringAlignment.Near
+                        ' Without MeasureTrailingSpaces, a space measured on its own would have
+                        ' zero width and the next character would overlap it.
+                        SF.FormatFlags = StringFormatFlags.MeasureTrailingSpaces
+                        ' Only the first character is a measurable range, so every
+                        ' MeasureCharacterRanges call returns one region, read as index 0.
+                        SF.SetMeasurableCharacterRanges(New CharacterRange() {New CharacterRange(0, 1)})
+                        currentBlock = Nothing
+                        blockVisible = True
+                        For index As Integer = 0 To _items.Count - 1
+                            ' Line and value-editor requests apply only to the item that carries
+                            ' the tag.
+                            drawLine = False
+                            valueEditorPending = False
+                            state.Block = _items(index)
+                            ' Items with both tag and text empty are skipped and change nothing.
+                            If state.Block.Tag.Length <> 0 OrElse state.Block.Text.Length <> 0 Then
+                                G.TextRenderingHint = TextRenderingHint
+                                '处理标识符
+                                If IsColorTag(state.Block.Tag) Then
+                                    _Color = GetTagColor(state.Block.Tag)
+                                    If _绘制禁用颜色 Then
+                                        _Color = _禁用文本颜色
+                                    End If
+                                    _ColorStart = True
+                                ElseIf IsBackColorTag(state.Block.Tag) Then
+                                    _BgColorStart = True
+                                    _BgColor = GetTagColor(state.Block.Tag)
+                                    If _绘制禁用颜色 Then
+                                        ' Disabled backgrounds become the mean of R, G and B, with
+                                        ' integer division and alpha kept. For example, 200, 100
+                                        ' and 30 give 330 \ 3 = 110, so the result is (A, 110,
+                                        ' 110, 110).
+                                        gray = _BgColor.R
+                                        gray += _BgColor.G
+                                        gray += _BgColor.B
+                                        _BgColor = Color.FromArgb(_BgColor.A, gray \ 3, gray \ 3, gray \ 3)
+                                    End If
+                                ElseIf IsColorEndTag(state.Block.Tag) Then
+                                    _Color = ForeColor
+                                    If _绘制禁用颜色 Then
+                                        _Color = _禁用文本颜色
+                                    End If
+                                    ' Transparency is applied only when a colour ends. _文字透明度 is
+                                    ' scaled from 0 to 1 into an alpha value; for example, 0.5
+                                    ' gives 128. A value outside that range makes FromArgb throw,
+                                    ' which ends the whole render through the outer Catch.
+                                    _Color = Color.FromArgb(CInt(_文字透明度 * 255.0F), _Color)
+                                    _ColorStart = False
+                                ElseIf IsBlockStartTag(state.Block.Tag) Then
+                                    ' The first block in 块列表 matching the current tag controls
+                                    ' visibility. If no block matches, the content is hidden.
+                                    currentBlock = 神扩展.神扩展.第一个(Of 文本块)(块列表, AddressOf state.MatchesBlock)
+                                    blockVisible = currentBlock IsNot Nothing AndAlso currentBlock.Visible
+                                ElseIf IsBlockEndTag(state.Block.Tag) Then
+                                    currentBlock = Nothing
+                                ElseIf IsColorEndTag(state.Block.Tag) Then
+                                    _Color = ForeColor
+                                    If _绘制禁用颜色 Then
+                                        _Color = _禁用文本颜色
+                                    End If
+                                    _ColorStart = False
+                                ElseIf IsBoldTag(state.Block.Tag) Then
+                                    _Bold = True
+                                    ' Start tags set the style bit with Or, and end tags flip it
+                                    ' with Xor, so an end tag clears the style only when the style
+                                    ' is currently set.
+                                    TextFont2 = New Font(TextFont2.FontFamily, TextFont2.Size, TextFont2.Style Or FontStyle.Bold)
+                                ElseIf IsBoldEndTag(state.Block.Tag) Then
+                                    _Bold = False
+                                    TextFont2 = New Font(TextFont2.FontFamily, TextFont2.Size, TextFont2.Style Xor FontStyle.Bold)
+                                ElseIf IsItalicTag(state.Block.Tag) Then
+                                    _Italic = True
+                                    TextFont2 = New Font(TextFont2.FontFamily, TextFont2.Size, TextFont2.Style Or FontStyle.Italic)
+                                ElseIf IsItalicEndTag(state.Block.Tag) Then
+                                    _Italic = False
+                                    TextFont2 = New Font(TextFont2.FontFamily, TextFont2.Size, TextFont2.Style Xor FontStyle.Italic)
+                                ElseIf IsUnderlineTag(state.Block.Tag) Then
+                                    _Underline = True
+                                    TextFont2 = New Font(TextFont2.FontFamily, TextFont2.Size, TextFont2.Style Or FontStyle.Underline)
+                                ElseIf IsUnderlineEndTag(state.Block.Tag) Then
+                                    _Underline = False
+                                    TextFont2 = New Font(TextFont2.FontFamily, TextFont2.Size, TextFont2.Style Xor FontStyle.Underline)
+                                ElseIf IsLinkTag(state.Block.Tag) Then
+                                    _Link = True
+                                ElseIf IsLinkEndTag(state.Block.Tag) Then
+                                    _Link = False
+                                ElseIf IsLinkEditorTag(state.Block.Tag) Then
+                                    _LinkEditor = True
+                                ElseIf IsLinkEditorEndTag(state.Block.Tag) Then
+                                    _LinkEditor = False
+                                ElseIf IsFontTag(state.Block.Tag) Then
+                                    TextFont2 = New Font(GetFontName(state.Block.Tag), TextFont2.Size, TextFont2.Style)
+                                    _FontStart = True
+                                ElseIf IsFontEndTag(state.Block.Tag) Then
+                                    _FontStart = False
+                                    ' Going back to TextFont also drops any bold, italic or
+                                    ' underline added since the font tag.
+                                    TextFont2 = TextFont
+                                ElseIf IsLineTag(state.Block.Tag) Then
+                                    drawLine = True
+                                ElseIf IsValueEditorTag(state.Block.Tag) Then
+                                    valueEditorPending = True
+                                ElseIf IsTabTag(state.Block.Tag) Then
+                                    ' The tab position is the text after the first separator in
+                                    ' the tag, taken relative to _OffSet.X. A non-numeric value
+                                    ' leaves drawX unchanged. For example, offset 5 and tab 100
+                                    ' give 105. If that is not left of width - 1, the tab starts a
+                                    ' new line instead, using the height of the last measured
+                                    ' character.
+                                    tabValue = state.Block.Tag.Substring(state.Block.Tag.IndexOf(IntConstOps.KMPqk3wUM(1034, IntConstOps.CIGTaprou)) + 1)
+                                    If IsNumeric(Trim(tabValue)) Then
+                                        tabX = CInt(Trim(tabValue))
+                                        tabX += _OffSet.X
+                                        If tabX < Me.Size.Width - 1 Then
+                                            drawX = tabX
+                                        Else
+                                            lineCount += 1
+                                            drawY += charSize.Height + RowSpace
+                                            drawX = _OffSet.X
+                                            ' Stop once the next line would start below the
+                                            ' visible area. This exits the whole item loop.
+                                            If drawY >= Me.Size.Height + _OffSet.Y Then
+                                                Exit For
+                                            End If
+                                        End If
+                                    End If
+                                End If
+
+                                ' Tags inside a hidden block have already been applied above, so
+                                ' colour, font and link state still change even though nothing in
+                                ' the block is drawn.
+                                If 神扩展.神扩展.存在(Of 文本块)(currentBlock) AndAlso Not currentBlock.Visible Then
+                                    Continue For
+                                End If
+
+                                If drawLine Then
+                                    ' The sample string is measured with the base font to get a
+                                    ' row height. The rule runs from after that width to the right
+                                    ' edge, at half height minus 1. The current text height is
+                                    ' recorded as the start of a new line.
+                                    charBounds = G.MeasureCharacterRanges(IntConstOps.KMPqk3wUM(30072, IntConstOps.CIGTaprou), TextFont, New RectangleF(0, 0, Integer.MaxValue, Integer.MaxValue), SF)(0).GetBounds(G)
+                                    charSizeF = charBounds.Size
+                                    charSize = charSizeF.ToSize()
+                                    lineColor = GetLineColor(state.Block.Tag)
+                                    lineWidth = GetLineWidth(state.Block.Tag)
+                                    G.DrawLine(New Pen(lineColor, lineWidth), New Point(drawX + charSize.Width + WordSpace, CInt(drawY + charSize.Height / 2 - 1)), New Point(Me.Size.Width - 1, CInt(drawY + charSize.Height / 2 - 1)))
+                                    drawX = _OffSet.X
+                                    所有行Y坐标位置.Add(textSize.Height)
+                                    drawLine = False
+                                End If
+
+                                ' A failure while drawing an item abandons the rest of that item,
+                                ' and the loop goes on with the next one.
+                                Try
+                                    '数值编辑器
+                                    If valueEditorPending Then
+                                        Try
+                                            ' An existing editor is reused when one matches the
+                                            ' tag. Otherwise one is created. Initialize runs only
+                                            ' while the editor has no Owner. The editor's value is
+                                            ' put before the block text with a prefix. Any failure
+                                            ' leaves the text unchanged, and drawing goes on.
+                                            Dim valueEditor As 数值调整 = FindValueEditor(state.Block.Tag)
+                                            If valueEditor Is Nothing Then
+                                                valueEditor = CreateValueEditor(state.Block.Tag)
+                                            End If
+                                            If valueEditor.Owner Is Nothing Then
+                                                valueEditor.Host = 宿主
+                                                valueEditor.Initialize()
+                                            End If
+                                            DrawValueEditor(G, valueEditor, drawX, drawY)
+                                            ChValueList.Add(valueEditor)
+                                            state.Block.Text = IntConstOps.KMPqk3wUM(2362, IntConstOps.CIGTaprou) & valueEditor.Value & state.Block.Text
+                                        Catch ex As Exception
+                                        End Try
+                                        valueEditorPending = False
+                                    End If
+
+                                    '请求的图像
+                                    If IsImageTag(state.Block.Tag) Then
+                                        img = Nothing
+                                        imgInfo = New 图像信息
+                                        With imgInfo
+                                            imgTag = state.Block.Tag
+                                            If LCase(imgTag).Contains(IntConstOps.KMPqk3wUM(30078, IntConstOps.CIGTaprou)) Then
+                                                imgRest = imgTag.Substring(imgTag.IndexOf(IntConstOps.KMPqk3wUM(1034, IntConstOps.CIGTaprou)) + 1)
+                                                .Name = Trim(imgRest.Substring(0, imgRest.IndexOf(IntConstOps.KMPqk3wUM(2764, IntConstOps.CIGTaprou))))
+                                                .Args = imgTag.Substring(imgTag.IndexOf(IntConstOps.KMPqk3wUM(30078, IntConstOps.CIGTaprou)) + 5)
+                                            ElseIf imgTag.Contains(IntConstOps.KMPqk3wUM(2764, IntConstOps.CIGTaprou)) Then
+                                                .Name = Trim(imgTag.Substring(0, imgTag.IndexOf(IntConstOps.KMPqk3wUM(2764, IntConstOps.CIGTaprou))))
+                                            Else
+                                                .Name = Trim(imgTag.Substring(imgTag.IndexOf(IntConstOps.KMPqk3wUM(1034, IntConstOps.CIGTaprou)) + 1))
+                                            End If
+                                        End With
+                                        drawX += WordSpace
+                                        RaiseEvent 请求Img元素(imgInfo.Key, img)
+                                        ' When img is still Nothing after the event, only the
+                                        ' WordSpace advance from above remains.
+                                        If img IsNot Nothing Then
+                                            imgSize = GetTagSize(state.Block.Tag)
+                                            ' A zero tag size keeps the bitmap's own size.
+                                            ' Otherwise the image is scaled into a new bitmap of
+                                            ' the tag size, and the scratch bitmap is disposed
+                                            ' after cloning.
+                                            If imgSize <> New Size(0, 0) Then
+                                                sizedImg = New Bitmap(imgSize.Width, imgSize.Height)
+                                                Using imgGraphics As Graphics = Graphics.FromImage(sizedImg)
+                                                    imgGraphics.Clip = New Region(New Rectangle(0, 0, imgSize.Width, imgSize.Height))
+                                                    imgGraphics.CompositingQuality = CompositingQuality.HighQuality
+                                                    imgGraphics.DrawImage(img, New Rectangle(0, 0, imgSize.Width, imgSize.Height), New Rectangle(0, 0, img.Width, img.Height), GraphicsUnit.Pixel)
+                                                End Using
+                                                img = CType(sizedImg.Clone(), Bitmap)
+                                                sizedImg.Dispose()
+                                            End If
+                                            charBounds = G.MeasureCharacterRanges(IntConstOps.KMPqk3wUM(30072, IntConstOps.CIGTaprou), TextFont, New RectangleF(0, 0, Integer.MaxValue, Integer.MaxValue), SF)(0).GetBounds(G)
+                                            charSizeF = charBounds.Size
+                                            charSize = charSizeF.ToSize()
+                                            drawX += img.Width + WordSpace + 2
+                                            If drawX >= Me.Size.Width - 1 Then
+                                                drawX = _OffSet.X
+                                                drawY += charSize.Height + RowSpace
+                                            End If
+                                            ' Images are centred vertically on the text row, so an
+                                            ' image taller than the row extends above drawY.
+                                            imgY = CInt(drawY + (charSize.Height - img.Height) / 2)
+                                            drawX += WordSpace - img.Width - 2
+                                            ' After a wrap, drawX is _OffSet.X, and the step back
+                                            ' on the line above would put it left of the margin,
+                                            ' so it is clamped back to the left edge.
+                                            If drawX < _OffSet.X Then
+                                                drawX = _OffSet.X
+                                            End If
+                                            imgRect = New Rectangle(drawX, imgY, img.Width, img.Height)
+                                            ' Bounds are stored and the image is added to _ImgsRct
+                                            ' before 创建图像 is raised, so handlers and hit testing
+                                            ' see the final position.
+                                            imgInfo.Bounds = imgRect
+                                            _ImgsRct.Add(imgInfo)
+                                            RaiseEvent 创建图像(imgInfo)
+                                            ' When redraw areas may be reset, the clip is narrowed
+                                            ' to the image plus a 2 px margin. It stays in force
+                                            ' for later drawing until it is set again or the state
+                                            ' is restored.
+                                            If Not 禁止重设绘制区域 Then
+                                                G.Clip = New Region(New Rectangle(imgRect.X - 2, imgRect.Y - 2, imgRect.Width + 4, imgRect.Height + 4))
+                                            End If
+                                            G.SmoothingMode = SmoothingMode
+                                            G.DrawImage(img, imgRect, New Rectangle(0, 0, img.Width, img.Height), GraphicsUnit.Pixel)
+                                            drawX += WordSpace + img.Width + 2
+                                            ' The bitmap is disposed after drawing. When no resize
+                                            ' happened, this is the bitmap the event handler
+                                            ' supplied, so a handler must not keep using it.
+                                            img.Dispose()
+                                        End If
+                                    End If
+
+                                    '直接读取的图像
+                                    If IsImageFileTag(state.Block.Tag) Then
+                                        fileImg = Nothing
+                                        fileImgInfo = New 图像信息
+                                        With fileImgInfo
+                                            fileImgTag = state.Block.Tag
+                                            If LCase(fileImgTag).Contains(IntConstOps.KMPqk3wUM(30078, IntConstOps.CIGTaprou)) Then
+                                                fileImgRest = fileImgTag.Substring(fileImgTag.IndexOf(IntConstOps.KMPqk3wUM(1034, IntConstOps.CIGTaprou)) + 1)
+                                                .Name = Trim(fileImgRest.Substring(0, fileImgRest.IndexOf(IntConstOps.KMPqk3wUM(2764, IntConstOps.CIGTaprou))))
+                                                .Args = fileImgTag.Substring(fileImgTag.IndexOf(IntConstOps.KMPqk3wUM(30078, IntConstOps.CIGTaprou)) + 5)
+                                            ElseIf fileImgTag.Contains(IntConstOps.KMPqk3wUM(2764, IntConstOps.CIGTaprou)) Then
+                                                .Name = Trim(fileImgTag.Substring(0, fileImgTag.IndexOf(IntConstOps.KMPqk3wUM(2764, IntConstOps.CIGTaprou))))
+                                            Else
+                                                .Name = Trim(fileImgTag.Substring(fileImgTag.IndexOf(IntConstOps.KMPqk3wUM(1034, IntConstOps.CIGTaprou)) + 1))
+                                            End If
+                                        End With
+                                        drawX += WordSpace
+                                        fileImg = GetTagImage(state.Block.Tag)
+                                        If fileImg IsNot Nothing Then
+                                            fileImgSize = GetTagSize(state.Block.Tag)
+                                            If fileImgSize <> New Size(0, 0) Then
+                                                sizedFileImg = New Bitmap(fileImgSize.Width, fileImgSize.Height)
+                                                Using fileImgGraphics As Graphics = Graphics.FromImage(sizedFileImg)
+                                                    fileImgGraphics.Clip = New Region(New Rectangle(0, 0, fileImgSize.Width, fileImgSize.Height))
+                                                    fileImgGraphics.CompositingQuality = CompositingQuality.HighQuality
+                                                    fileImgGraphics.DrawImage(fileImg, New Rectangle(0, 0, fileImgSize.Width, fileImgSize.Height), New Rectangle(0, 0, fileImg.Width, fileImg.Height), GraphicsUnit.Pixel)
+                                                End Using
+                                                fileImg = CType(sizedFileImg.Clone(), Bitmap)
+                                                sizedFileImg.Dispose()
+                                            End If
+                                            charBounds = G.MeasureCharacterRanges(IntConstOps.KMPqk3wUM(30072, IntConstOps.CIGTaprou), TextFont, New RectangleF(0, 0, Integer.MaxValue, Integer.MaxValue), SF)(0).GetBounds(G)
+                                            charSizeF = charBounds.Size
+                                            charSize = charSizeF.ToSize()
+                                            drawX += fileImg.Width + WordSpace + 2
+                                            If drawX >= Me.Size.Width - 1 Then
+                                                drawX = _OffSet.X
+                                                drawY += charSize.Height + RowSpace
+                                            End If
+                                            fileImgY = CInt(drawY + (charSize.Height - fileImg.Height) / 2)
+                                            drawX += WordSpace - fileImg.Width - 2
+                                            If drawX < _OffSet.X Then
+                                                drawX = _OffSet.X
+                                            End If
+                                            fileImgRect = New Rectangle(drawX, fileImgY, fileImg.Width, fileImg.Height)
+                                            fileImgInfo.Bounds = fileImgRect
+                                            _ImgsRct.Add(fileImgInfo)
+                                            RaiseEvent 创建图像(fileImgInfo)
+                                            If Not 禁止重设绘制区域 Then
+                                                G.Clip = New Region(New Rectangle(fileImgRect.X - 2, fileImgRect.Y - 2, fileImgRect.Width + 4, fileImgRect.Height + 4))
+                                            End If
+                                            G.SmoothingMode = SmoothingMode
+                                            G.DrawImage(fileImg, fileImgRect, New Rectangle(0, 0, fileImg.Width, fileImg.Height), GraphicsUnit.Pixel)
+                                            drawX += WordSpace + fileImg.Width + 2
+                                            fileImg.Dispose()
+                                        End If
+                                    End If
+
+                                    '请求的链接图像
+                                    If IsLinkImageTag(state.Block.Tag) Then
+                                        Try
+                                            linkImg = GetLinkImage(state.Block.Tag)
+                                            ' Continue For skips everything else for this item,
+                                            ' including its text and its contribution to
+                                            ' _OutputText.
+                                            If linkImg Is Nothing Then
+                                                Continue For
+                                            End If
+                                            drawX += WordSpace
+                                            RaiseEvent 请求Img元素(linkImg.Key, linkImg.ImageValue)
+                                            If linkImg.Image IsNot Nothing Then
+                                                linkImgSize = GetTagSize(state.Block.Tag)
+                                                If linkImgSize <> New Size(0, 0) Then
+                                                    sizedLinkImg = New Bitmap(linkImgSize.Width, linkImgSize.Height)
+                                                    Using linkImgGraphics As Graphics = Graphics.FromImage(sizedLinkImg)
+                                                        linkImgGraphics.Clip = New Region(New Rectangle(0, 0, linkImgSize.Width, linkImgSize.Height))
+                                                        linkImgGraphics.CompositingQuality = CompositingQuality.HighQuality
+                                                        linkImgGraphics.DrawImage(linkImg.ImageValue, New Rectangle(0, 0, linkImgSize.Width, linkImgSize.Height), New Rectangle(0, 0, linkImg.ImageValue.Width, linkImg.ImageValue.Height), GraphicsUnit.Pixel)
+                                                    End Using
+                                                    linkImg.ImageValue = CType(sizedLinkImg.Clone(), Bitmap)
+                                                    sizedLinkImg.Dispose()
+                                                End If
+                                                charBounds = G.MeasureCharacterRanges(IntConstOps.KMPqk3wUM(30072, IntConstOps.CIGTaprou), TextFont, New RectangleF(0, 0, Integer.MaxValue, Integer.MaxValue), SF)(0).GetBounds(G)
+                                                charSizeF = charBounds.Size
+                                                charSize = charSizeF.ToSize()
+                                                drawX += linkImg.Image.Width + WordSpace + 2
+                                                If drawX >= Me.Size.Width - 1 Then
+                                                    drawX = _OffSet.X
+                                                    drawY += charSize.Height + RowSpace + 2
+                                                End If
+                                                linkImgY = CInt(drawY + (charSize.Height - linkImg.Image.Height) / 2)
+                                                drawX += WordSpace - linkImg.Image.Width - 2
+                                                If drawX < _OffSet.X Then
+                                                    drawX = _OffSet.X
+                                                End If
+                                                linkImgRect = New Rectangle(drawX, linkImgY, linkImg.Image.Width, linkImg.Image.Height)
+                                                linkImg.Bounds = linkImgRect
+                                                If Not 禁止重设绘制区域 Then
+                                                    G.Clip = New Region(New Rectangle(linkImgRect.X - 2, linkImgRect.Y - 2, linkImgRect.Width + 4, linkImgRect.Height + 4))
+                                                End If
+                                                G.SmoothingMode = SmoothingMode
+                                                G.DrawImage(linkImg.Image, linkImgRect, New Rectangle(0, 0, linkImg.Image.Width, linkImg.Image.Height), GraphicsUnit.Pixel)
+                                                ' Link images go into LinkImgList with their Bounds
+                                                ' for hit testing.
+                                                LinkImgList.Add(linkImg)
+                                                drawX += WordSpace + linkImg.Image.Width + 2
+                                                linkImg.Image.Dispose()
+                                            End If
+                                        Catch ex As Exception
+                                        End Try
+                                    End If
+
+                                    '直接读取的链接图像
+                                    If IsLocalLinkImageTag(state.Block.Tag) Then
+                                        Try
+                                            localLinkImg = GetLocalLinkImage(state.Block.Tag)
+                                            If localLinkImg Is Nothing Then
+                                                Continue For
+                                            End If
+                                            drawX += WordSpace
+                                            If localLinkImg.Image IsNot Nothing Then
+                                                localLinkImgSize = GetTagSize(state.Block.Tag)
+                                                If localLinkImgSize <> New Size(0, 0) Then
+                                                    sizedLocalLinkImg = New Bitmap(localLinkImgSize.Width, localLinkImgSize.Height)
+                                                    Using localLinkImgGraphics As Graphics = Graphics.FromImage(sizedLocalLinkImg)
+                                                        localLinkImgGraphics.Clip = New Region(New Rectangle(0, 0, localLinkImgSize.Width, localLinkImgSize.Height))
+                                                        localLinkImgGraphics.CompositingQuality = CompositingQuality.HighQuality
+                                                        localLinkImgGraphics.DrawImage(localLinkImg.ImageValue, New Rectangle(0, 0, localLinkImgSize.Width, localLinkImgSize.Height), New Rectangle(0, 0, localLinkImg.ImageValue.Width, localLinkImg.ImageValue.Height), GraphicsUnit.Pixel)
+                                                    End Using
+                                                    localLinkImg.ImageValue = CType(sizedLocalLinkImg.Clone(), Bitmap)
+                                                    sizedLocalLinkImg.Dispose()
+                                                End If
+                                                charBounds = G.MeasureCharacterRanges(IntConstOps.KMPqk3wUM(30072, IntConstOps.CIGTaprou), TextFont, New RectangleF(0, 0, Integer.MaxValue, Integer.MaxValue), SF)(0).GetBounds(G)
+                                                charSizeF = charBounds.Size
+                                                charSize = charSizeF.ToSize()
+                                                drawX += localLinkImg.Image.Width + WordSpace
+                                                If drawX >= Me.Size.Width - 1 Then
+                                                    drawX = _OffSet.X
+                                                    drawY += charSize.Height + RowSpace + 2
+                                                End If
+                                                localLinkImgY = CInt(drawY + (charSize.Height - localLinkImg.Image.Height) / 2)
+                                                drawX += WordSpace - localLinkImg.Image.Width - 2
+                                                If drawX < _OffSet.X Then
+                                                    drawX = _OffSet.X
+                                                End If
+                                                localLinkImgRect = New Rectangle(drawX, localLinkImgY, localLinkImg.Image.Width, localLinkImg.Image.Height)
+                                                localLinkImg.Bounds = localLinkImgRect
+                                                If Not 禁止重设绘制区域 Then
+                                                    G.Clip = New Region(New Rectangle(localLinkImgRect.X - 2, localLinkImgRect.Y - 2, localLinkImgRect.Width + 4, localLinkImgRect.Height + 4))
+                                                End If
+                                                G.SmoothingMode = SmoothingMode
+                                                G.DrawImage(localLinkImg.Image, localLinkImgRect, New Rectangle(0, 0, localLinkImg.Image.Width, localLinkImg.Image.Height), GraphicsUnit.Pixel)
+                                                LinkImgList.Add(localLinkImg)
+                                                drawX += WordSpace + localLinkImg.Image.Width + 2
+                                                localLinkImg.Image.Dispose()
+                                            End If
+                                        Catch ex As Exception
+                                        End Try
+                                    End If
+
+                                    ' Block text is decoded from Base64 as UTF-8 before drawing.
+                                    ' Text that is not valid Base64 is drawn as it stands.
+                                    If _Bs64 Then
+                                        Try
+                                            state.Block.Text = Encoding.UTF8.GetString(Convert.FromBase64String(state.Block.Text))
+                                        Catch ex As Exception
+                                        End Try
+                                    End If
+
+                                    '链接
+                                    If _Link Then
+                                        link = New 链接
+                                        ' The link comes from the tag, carries this block's text
+                                        ' and is kept in LinkList for hit testing. _LastLink
+                                        ' drives the per-character underline and colour below.
+                                        link = GetLink(state.Block.Tag)
+                                        link.Text = state.Block.Text
+                                        DrawLink(G, link, state.Block.Text, drawX, drawY)
+                                        LinkList.Add(link)
+                                        _LastLink = link
+                                        RaiseEvent 创建链接(link)
+                                    Else
+                                        _LastLink = Nothing
+                                    End If
+
+                                    '链接编辑
+                                    If _LinkEditor Then
+                                        linkEditor = New 链接编辑
+                                        linkEditor = GetLinkEditor(state.Block.Tag)
+                                        DrawLinkEditor(G, linkEditor, state.Block.Text, drawX, drawY)
+                                        LinkEditorList.Add(linkEditor)
+                                        _LastLinkEditor = linkEditor
+                                    Else
+                                        _LastLinkEditor = Nothing
+                                    End If
+
+                                    ' _OutputText collects the plain text as drawn, including
+                                    ' editor values and decoded Base64, but not items skipped by
+                                    ' Continue For.
+                                    _OutputText &= state.Block.Text
+
+                                    '逐字渲染
+                                    For charIndex = 0 To state.Block.Text.Length - 1
+                                        If state.Block.Text IsNot Nothing Then
+                                            If state.Block.Text.Length <> 0 Then
+                                                charText = state.Block.Text.Chars(charIndex).ToString()
+                                                ' Two specific characters are replaced by
+                                                ' substitutes before they are measured and drawn.
+                                                If charText = IntConstOps.KMPqk3wUM(5498, IntConstOps.CIGTaprou) Then
+                                                    charText = IntConstOps.KMPqk3wUM(12374, IntConstOps.CIGTaprou)
+                                                End If
+                                                If charText = IntConstOps.KMPqk3wUM(30092, IntConstOps.CIGTaprou) Then
+                                                    charText = IntConstOps.KMPqk3wUM(12190, IntConstOps.CIGTaprou)
+                                                End If
+                                                ' Widths come from TextFont while drawing uses
+                                                ' TextFont2, so bold, italic and font tags change
+                                                ' how glyphs look but not the advance between
+                                                ' characters.
+                                                charRegions = G.MeasureCharacterRanges(charText, TextFont, New Rectangle(0, 0, Integer.MaxValue, Integer.MaxValue), SF)
+                                                ' The test reads the original character, not the
+                                                ' substituted charText. A break starts a new line
+                                                ' only while blockVisible. The row height comes from
+                                                ' the last measured charSize, because this branch
+                                                ' does not measure.
+                                                If state.Block.Text.Chars(charIndex).ToString() = IntConstOps.KMPqk3wUM(2534, IntConstOps.CIGTaprou) AndAlso blockVisible Then
+                                                    '换行
+                                                    lineCount += 1
+                                                    drawY += charSize.Height + RowSpace + 2
+                                                    drawX = _OffSet.X
+                                                Else
+                                                    charBounds = charRegions(0).GetBounds(G)
+                                                    charSizeF = charBounds.Size
+                                                    charSize = charSizeF.ToSize()
+                                                    If Not 禁止重设绘制区域 Then
+                                                        ' The clip is the character cell widened by
+                                                        ' WordSpace + 8 and heightened by RowSpace + 4, so
+                                                        ' the outline and underline fit.
+                                                        G.Clip = New Region(New Rectangle(drawX - 2, drawY - 2, charSize.Width + WordSpace + 8, charSize.Height + RowSpace + 4))
+                                                    End If
+                                                    '描边
+                                                    If EnableOutline Then
+                                                        outlineTint = OutlineColor
+                                                        If outlineTint.A <> 0 Then
+                                                            Using outlineBrush As New SolidBrush(OutlineColor)
+                                                                G.DrawString(charText, TextFont2, outlineBrush, New Point(drawX - 1, drawY - 1))
+                                                                G.DrawString(charText, TextFont2, outlineBrush, New Point(drawX - 1, drawY + 1))
+                                                                G.DrawString(charText, TextFont2, outlineBrush, New Point(drawX - 1, drawY))
+                                                                G.DrawString(charText, TextFont2, outlineBrush, New Point(drawX + 1, drawY - 1))
+                                                                G.DrawString(charText, TextFont2, outlineBrush, New Point(drawX, drawY - 1))
+                                                                G.DrawString(charText, TextFont2, outlineBrush, New Point(drawX + 1, drawY + 1))
+                                                                G.DrawString(charText, TextFont2, outlineBrush, New Point(drawX, drawY + 1))
+                                                                G.DrawString(charText, TextFont2, outlineBrush, New Point(drawX + 1, drawY))
+                                                            End Using
+                                                        End If
+                                                    End If
+                                                    ' Link and editor text starts from LinkColor, or
+                                                    ' from the disabled colour when drawing disabled.
+                                                    textColor = LinkColor
+                                                    If _绘制禁用颜色 Then
+                                                        textColor = 禁用文本颜色
+                                                    End If
+                                                    '链接下划线
+                                                    If _LastLink IsNot Nothing Then
+                                                        ' Each underline segment runs from WordSpace before
+                                                        ' the character to 2 px past it, so segments of
+                                                        ' neighbouring characters join into one line. The
+                                                        ' link's own colour wins over LinkLineColor, and the
+                                                        ' disabled colour wins over both.
+                                                        underlineMode = _链接下划线
+                                                        If underlineMode = _下划线.总是显示 Then
+                                                            linkLineY = drawY + charSize.Height + _LinkLineOffSet
+                                                            linkLineStart = New Point(drawX - WordSpace, linkLineY)
+                                                            linkLineEnd = New Point(drawX + charSize.Width + 2, linkLineY)
+                                                            G.DrawLine(New Pen(If(Not _绘制禁用颜色 AndAlso _LastLink.Enabled, If(_LastLink.Color <> Color.Empty, _LastLink.Color, LinkLineColor), 禁用文本颜色)), linkLineStart, linkLineEnd)
+                                                        ElseIf underlineMode = _下划线.鼠标悬浮时显示 Then
+                                                            If _LastLink.IsMouseOver AndAlso _LastLink.Enabled Then
+                                                                textColor = LinkHoverColor
+                                                                If _LastLink.Color <> Color.Empty Then
+                                                                    textColor = _LastLink.Color
+                                                                End If
+                                                                If _绘制禁用颜色 OrElse Not _LastLink.Enabled Then
+                                                                    textColor = 禁用文本颜色
+                                                                End If
+                                                                hoverLineY = drawY + charSize.Height + _LinkLineOffSet
+                                                                hoverLineStart = New Point(drawX - WordSpace, hoverLineY)
+                                                                hoverLineEnd = New Point(drawX + charSize.Width + 2, hoverLineY)
+                                                                G.DrawLine(New Pen(If(Not _绘制禁用颜色 AndAlso _LastLink.Enabled, If(_LastLink.Color <> Color.Empty, _LastLink.Color, LinkLineColor), 禁用文本颜色)), hoverLineStart, hoverLineEnd)
+                                                            End If
+                                                        End If
+                                                    End If
+                                                    ' For link text, the link's own colour overrides the
+                                                    ' default and hover colours, and the disabled state
+                                                    ' overrides everything.
+                                                    If _Link Then
+                                                        If _LastLink.Color <> Color.Empty Then
+                                                            textColor = _LastLink.Color
+                                                        End If
+                                                        If _绘制禁用颜色 OrElse Not _LastLink.Enabled Then
+                                                            textColor = 禁用文本颜色
+                                                        End If
+                                                        G.DrawString(charText, TextFont2, New SolidBrush(textColor), New Point(drawX, drawY))
+                                                    End If
+                                                    '链接编辑下划线
+                                                    If _LastLinkEditor IsNot Nothing Then
+                                                        ' Link editors follow the same underline setting as
+                                                        ' links, but always use LinkLineColor.
+                                                        editorUnderlineMode = _链接下划线
+                                                        If editorUnderlineMode = _下划线.总是显示 Then
+                                                            editorLineY = drawY + charSize.Height + _LinkLineOffSet
+                                                            editorLineStart = New Point(drawX - WordSpace, editorLineY)
+                                                            editorLineEnd = New Point(drawX + charSize.Width + 2, editorLineY)
+                                                            G.DrawLine(New Pen(If(_绘制禁用颜色, 禁用文本颜色, LinkLineColor)), editorLineStart, editorLineEnd)
+                                                        ElseIf editorUnderlineMode = _下划线.鼠标悬浮时显示 Then
+                                                            If _LastLinkEditor.IsMouseOver Then
+                                                                textColor = LinkHoverColor
+                                                                If _绘制禁用颜色 Then
+                                                                    textColor = 禁用文本颜色
+                                                                End If
+                                                                editorHoverLineY = drawY + charSize.Height + _LinkLineOffSet
+                                                                editorHoverLineStart = New Point(drawX - WordSpace, editorHoverLineY)
+                                                                editorHoverLineEnd = New Point(drawX + charSize.Width + 2, editorHoverLineY)
+                                                                G.DrawLine(New Pen(If(_绘制禁用颜色, 禁用文本颜色, LinkLineColor)), editorHoverLineStart, editorHoverLineEnd)
+                                                            End If
+                                                        End If
+                                                    End If
+                                                    If _LinkEditor Then
+                                                        If _绘制禁用颜色 Then
+                                                            textColor = 禁用文本颜色
+                                                        End If
+                                                        G.DrawString(charText, TextFont2, New SolidBrush(textColor), New Point(drawX, drawY))
+                                                    End If
+                                                    ' Plain colour is used only outside links and link
+                                                    ' editors. Inside both at once, the character is
+                                                    ' drawn twice.
+                                                    If Not _Link Then
+                                                        If Not _LinkEditor Then
+                                                            G.DrawString(charText, TextFont2, New SolidBrush(_Color), New Point(drawX, drawY))
+                                                        End If
+                                                    End If
+                                                    '下一字符位置
+                                                    If index < _items.Count - 1 OrElse charIndex < state.Block.Text.Length - 1 Then
+                                                        ' The wrap check looks one character ahead and needs
+                                                        ' room for two characters plus WordSpace. For
+                                                        ' example, with width 200, offset 0, WordSpace 2,
+                                                        ' drawX 170 and a 14 px character: 170 + 28 + 2 =
+                                                        ' 200 ≥ 197, so the line wraps. Without _NextLine,
+                                                        ' drawX keeps growing past the right edge. Exit For
+                                                        ' here leaves only the character loop, and later
+                                                        ' items are still processed.
+                                                        If drawX + charSize.Width * 2 + WordSpace >= Me.Size.Width - 1 - WordSpace + _OffSet.X AndAlso _NextLine Then
+                                                            lineCount += 1
+                                                            drawY += charSize.Height + RowSpace + 2
+                                                            drawX = _OffSet.X
+                                                            If drawY >= Me.Size.Height + _OffSet.Y Then
+                                                                Exit For
+                                                            End If
+                                                        Else
+                                                            drawX += charSize.Width + WordSpace
+                                                        End If
+                                                    End If
+                                                    ' The terms simplify to drawY + RowSpace +
+                                                    ' charSize.Height. For example, drawY 40, RowSpace 4
+                                                    ' and a 16 px character give 60. One entry is added
+                                                    ' per drawn character, not per line.
+                                                    textSize.Height = drawY + RowSpace * (lineCount + 1) - (RowSpace * lineCount - charSize.Height)
+                                                    所有行Y坐标位置.Add(textSize.Height)
+                                                End If
+                                            End If
+                                        End If
+                                    Next
+                                Catch ex As Exception
+                                End Try
+                            End If
+                        Next
+                    End Using
+                    ' The final height uses the same formula as each character, taken at the last
+                    ' position reached.
+                    textSize.Height = drawY + RowSpace * (lineCount + 1) - (RowSpace * lineCount - charSize.Height)
+                    G.Restore(mBackupState)
+                Catch ex As Exception
+                    G.Restore(mBackupState)
+                End Try
+            End Sub
+
+        End Class
+    End Class
+End Namespace

@@ -1,0 +1,223 @@
+using FreeSql;
+using FreeSql.DataAnnotations;
+using Newtonsoft.Json.Linq;
+using System;
+using System.Collections.Generic;
+using System.Linq;
+
+namespace DORVOLIO.Restaurant
+{
+    public partial class Rservice
+    {
+        public DeskRes DeskInit(MesasOptions _reportOptions)
+        {
+            var dy = Startup.fsql.Select<DORVOLIO.Models.Restaurant.ResOrders>()
+                            .WhereIf(!_reportOptions.IsSelectCusGroup2, a => a.Status != "注销" && a.Status != "已结账")
+                            .WhereIf(_reportOptions.IsSelectCusGroup2, a => a.Status != "注销" && a.Status != "已结账")
+                            .Select(a => new { a.CustomerID, a.Status, a.OrderID, a.RequiredDate, a.ShipType, a.SubTotal, a.ShipCustomerID }).ToList();
+            var dz = Startup.fsql.Select<DORVOLIO.Models.Restaurant.ResCustomersDto>()
+                .Include(a => a.groupName)
+                .WhereIf(!string.IsNullOrWhiteSpace(_reportOptions.WhereSQL), _reportOptions.WhereSQL)
+                .WhereIf(!string.IsNullOrWhiteSpace(_reportOptions.Search), a => a.CompanyName.Contains(_reportOptions.Search) || a.Phone.Contains(_reportOptions.Search))
+                .WhereIf(_reportOptions.CusGroupID != null, a => a.CusGroup == _reportOptions.CusGroupID)
+                .OrderBy(a => a.CusGroup).OrderBy(a => (a.CustomerID.Length)).OrderBy(a => (a.CustomerID));
+
+            List<DORVOLIO.Models.Restaurant.ResCustomersDto> dy1 = dz.ToList();
+            foreach (var x1 in dy.Where(a => a.CustomerID != null))
+            {
+
+                var x = dy1.FirstOrDefault(a => a.CustomerID == x1.CustomerID);
+                if (x != null)
+                {
+                    x.Status = x1.Status;
+                    x.OrderID = x1.OrderID;
+                    x.RequiredDate = x1.RequiredDate;
+                    x.ShipType = x1.ShipType;
+                    x.SubTotal = x1.SubTotal ?? 0;
+                    x.ShipCustomerID = x1.ShipCustomerID;
+                    x.ShipCustomerInfo = x.CompanyName + Environment.NewLine + x.Phone + Environment.NewLine + x.Address + ", " + x.City;
+                    if (!string.IsNullOrWhiteSpace(x1.ShipCustomerID))
+                        x.ShipCustomerStr = x1.ShipCustomerID + " (" + x.CompanyName + ")";
+                }
+            }
+            dy1.ForEach(a => a.ShipCustomerID = string.IsNullOrWhiteSpace(a.ShipCustomerID) ? "" : "* " + a.CompanyName);
+            if (_reportOptions.IsSelectCusGroup2)
+                dy1 = dy1.Where(a => a.ShipCustomerID != null).ToList();
+            if (_reportOptions.OrderbyBusyDesk || (_reportOptions.PageLimit != null && dy1.Count > _reportOptions.PageLimit))
+                dy1 = dy1.OrderByDescending(a => a.Status).ToList();
+            int dy1count = dy1.Count();
+            if (_reportOptions.PageLimit != null)
+                dy1 = dy1.Take((int)_reportOptions.PageLimit).ToList();
+
+            DeskRes r = new DeskRes
+            {
+                DeskList = dy1,
+                DeskConut = dy1count,
+            };
+            return r;
+        }
+        public int TestAddCustomers()
+        {
+            long y = Startup.fsql.Select<DORVOLIO.Models.Restaurant.ResCustomersLite>().Count() + 1;
+            List<DORVOLIO.Models.Restaurant.ResCustomersLite> s = new List<DORVOLIO.Models.Restaurant.ResCustomersLite>();
+            for (var y1 = 0; y1 < 1000; y1++)
+            {
+                string y2 = (Convert.ToInt32(y) + y1).ToString();
+                string y3 = (888800000 + Convert.ToInt32(y) + y1).ToString();
+                DORVOLIO.Models.Restaurant.ResCustomersLite y4 = new DORVOLIO.Models.Restaurant.ResCustomersLite
+                {
+                    username = y2,
+                    password = y2,
+                    CustomerID = y2,
+                    CompanyName = y3,
+                    Address = "",
+                    City = "",
+                    PostalCode = "",
+                    Phone = y3,
+                    CusGroup = 2,
+                    TaxNumber = "",
+                    Color = "White"
+                };
+                s.Add(y4);
+            }
+            return Startup.fsql.Insert(s).ExecuteAffrows();
+        }
+        public long DeleteCustomer(string CustomerID) => Startup.fsql.Delete<DORVOLIO.Models.Restaurant.ResCustomersLite>().Where(a => a.CustomerID == CustomerID).ExecuteAffrows();
+        public long AddCustomer(DORVOLIO.Models.Restaurant.ResCustomersLite item) => Startup.fsql.Insert(item).ExecuteAffrows();
+        public long EditCustomer(DORVOLIO.Models.Restaurant.ResCustomersLite item) => Startup.fsql.Update<DORVOLIO.Models.Restaurant.ResCustomersLite>()
+            .SetSource(item).IgnoreColumns(a => new { a.username, a.password }).ExecuteAffrows();
+
+        public DORVOLIO.Models.Dto.ResReportFull LoadOrder(OrdersOptions _reportOptions = null)
+        {
+            return null;
+        }
+        public DORVOLIO.Models.Restaurant.ResOrders GetTicket(int prnOrderID)
+        {
+            DORVOLIO.Models.Restaurant.ResOrders hdr = Startup.fsql.Select<DORVOLIO.Models.Restaurant.ResOrders>().Where(a => a.OrderID == prnOrderID).First();
+            return hdr;
+        }
+        public List<DORVOLIO.Models.Restaurant.ResOrderDetails> GetTicketDetails(int prnOrderID)
+        {
+            var dt = Startup.fsql.Select<DORVOLIO.Models.Restaurant.ResOrderDetails>().Where(a => a.OrderID == prnOrderID).OrderBy(a => (a.UserCode.Length)).OrderBy(a => (a.UserCode)).ToList();
+            dt.ForEach(a =>
+            {
+                if (!string.IsNullOrWhiteSpace(a.Remark))
+                {
+                    a.ProductName += "#" + a.Remark;
+                }
+                a.Quantity = (a.Quantity ?? 0);
+
+                a.Tax = a.Tax ?? 0.10F;
+            });
+            return dt;
+        }
+
+        public List<string> GetTicketActions(int prnOrderID)
+        {
+            var dt = Startup.fsql.Select<DORVOLIO.Models.Restaurant.ResOrderDetails>().Where(a => a.OrderID == prnOrderID && a.Action != "").GroupBy(a => a.Action).Having(a => a.Count() > 0).ToList(a => a.Key);
+
+            return dt;
+        }
+
+        public List<DORVOLIO.Models.Dto.TicketCookDetails> GetTicketCookDetails(int prnOrderID, DORVOLIO.Restaurant.EnumsRes.PrintType prntype, bool userPrintGroup)
+        {
+            string prntypestr = prntype.ToString();
+            var dt = Startup.fsql.Select<DORVOLIO.Models.Restaurant.ResOrderDetails>().RightJoin(a => a.ProductsLite.ProductID == a.ProductID).RightJoin(a => a.Category.CategoryID == a.ProductsLite.CategoryID)
+                         .Include(a => a.ProductsLite)
+                         .Where(a => a.OrderID == prnOrderID)
+                         .WhereIf(prntype != EnumsRes.PrintType.不限, a => a.Action == prntypestr)
+                        .OrderByIf(userPrintGroup, a => (a.ProductsLite.Option2), false)
+                         .OrderBy(a => (a.Category.PrintGroup))
+                         .OrderBy(a => (a.UserCode.Length))
+                         .OrderBy(a => (a.UserCode))
+                        .ToList<DORVOLIO.Models.Dto.TicketCookDetails>();
+            dt.ForEach(a =>
+            {
+                if (!string.IsNullOrWhiteSpace(a.Remark))
+                {
+                    a.ProductName += "#" + a.Remark;
+                }
+                if (!string.IsNullOrWhiteSpace(a.Action))
+                {
+                    if (a.Action == "cook" && a.Action == "bar")
+                    {
+                        a.ProductName += a.Action;
+                    }
+                }
+                a.Quantity = (a.Quantity ?? 0);
+                a.Option2 = (a.Option2 ?? 0);
+                if (prntype != EnumsRes.PrintType.不限)
+                {
+                    a.Quantity = a.PrnQty ?? 0;
+                }
+            });
+
+            return dt;
+        }
+        public DORVOLIO.Models.Restaurant.Orders_hitory GetTicketHitory(int prnOrderID)
+        {
+            DORVOLIO.Models.Restaurant.Orders_hitory hdr = Startup.fsql.Select<DORVOLIO.Models.Restaurant.Orders_hitory>().Where(a => a.FacturaID == prnOrderID).First();
+            return hdr;
+        }
+        public List<DORVOLIO.Models.Restaurant.Orders_hitory_Details> GetTicketDetailsHitory(int prnOrderID)
+        {
+            var dt = Startup.fsql.Select<DORVOLIO.Models.Restaurant.Orders_hitory_Details>().Where(a => a.OrderID == prnOrderID).OrderBy(a => (a.UserCode.Length)).OrderBy(a => (a.UserCode)).ToList();
+            return dt;
+        }
+
+        public async void 结账操作菜品数量(int productID, int quantity)
+        {
+            await Startup.fsql.Update<DORVOLIO.Models.Entity.Products>()
+                                .Set<bool>(a => a.UnitsOnOrder == (a.UnitsOnOrder ?? 0) + quantity).Where(a => a.ProductID == productID).ExecuteAffrowsAsync();
+        }
+
+        public string 单据税率(List<DORVOLIO.Models.Restaurant.ResOrderDetails> items)
+        {
+            var isGroupTax = items.GroupBy(a => a.Tax)
+                         .Select(g =>
+                         {
+                             //Type
+                             string Line2 = string.Format("{0:N0}%    ", (g.Key ?? 0.1) * 100);
+                             //Base
+                             Line2 += string.Format("{0:N2}    ", g.Sum(a => a.BaseTotal));
+                             //IVA
+                             Line2 += string.Format("{0:N2}    ", g.Sum(a => a.TaxTotal));
+                             //Total
+                             Line2 += string.Format("{0:N2}", g.Sum(a => a.Total));
+                             return Line2;
+                         })
+                         .ToList();
+            string Line1 = "Tipo    Base    IVA    Total" + Environment.NewLine;
+            isGroupTax.ForEach(a =>
+            {
+                Line1 += a + Environment.NewLine;
+            });
+            return Line1;
+        }
+        public string 单据税率(List<DORVOLIO.Models.Restaurant.Orders_hitory_Details> items)
+        {
+            var isGroupTax = items.GroupBy(a => a.Tax)
+                         .Select(g =>
+                         {
+                             //Type
+                             string Line2 = string.Format("{0:N0}%    ", (g.Key ?? 0.1) * 100);
+                             //Base
+                             Line2 += string.Format("{0:N2}    ", g.Sum(a => a.BaseTotal));
+                             //IVA
+                             Line2 += string.Format("{0:N2}    ", g.Sum(a => a.TaxTotal));
+                             //Total
+                             Line2 += string.Format("{0:N2}", g.Sum(a => a.Total));
+                             return Line2;
+                         })
+                         .ToList();
+            string Line1 = "Tipo    Base    IVA    Total" + Environment.NewLine;
+            isGroupTax.ForEach(a =>
+            {
+                Line1 += a + Environment.NewLine;
+            });
+            return Line1;
+        }
+
+        public long OrderUnFinishCount() => Startup.fsql.Select<DORVOLIO.Models.Restaurant.ResOrders>().Where(a => a.Status == "服务中" || a.Status == "结账中").Count();
+    }
+}
