@@ -18,6 +18,11 @@ Public Class Form1
         Dim Bitmap = GenerateQRCode(qrtext)
         PictureBox1.Image = Bitmap
     End Sub
+    Private Function GenerateQRCode(qrtext As String) As Bitmap
+        Using generator As New QRCodeGenerator(), data = generator.CreateQrCode(qrtext, QRCodeGenerator.ECCLevel.Q)
+            Return New QRCode(data).GetGraphic(10)
+        End Using
+    End Function
     Private Async Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         Try
             '这里声明一个局部变量保存查询返回结果否则可能出现线程异步多线程取值不对
