@@ -18,6 +18,7 @@ Public Class WmiServices
         Select Case m.Groups(1).Value.ToLowerInvariant()
             Case "win32_processor" : Return Processors()
             Case "win32_networkadapterconfiguration" : Return Adapters()
+            Case "cim_datafile" : Return DataFiles(query)
         End Select
         Throw New NotSupportedException("WMI query not served: " & query)
     End Function
@@ -61,6 +62,37 @@ Public Class WmiServices
         Return If(v.StartsWith("0x"), Convert.ToInt64(v.Substring(2), 16), CLng(Val(v)))
     End Function
 
+    ''' <summary>The files of this machine's fixed disks whose FileName and Extension fit the WHERE clause (a = 'v' and ...,
+    ''' no case); other file systems mounted inside a disk are not entered. The disks are those of DriveInfo.GetDrives,
+    ''' or the folders the setting WMI_DATAFILE_ROOTS lists (separated by the path separator).</summary>
+    Private Shared Function DataFiles(query As String) As List(Of Object)
+        Dim where As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
+        For Each c As Match In Regex.Matches(query, "(\w+)\s*=\s*'((?:\\.|[^'\\])*)'")
+            where(c.Groups(1).Value) = Regex.Replace(c.Groups(2).Value, "\\(.)", "$1")
+        Next
+        Dim setting = Environment.GetEnvironmentVariable("WMI_DATAFILE_ROOTS")
+        Dim roots = If(String.IsNullOrEmpty(setting), IO.DriveInfo.GetDrives().Where(Function(d) d.DriveType = IO.DriveType.Fixed).Select(Function(d) d.RootDirectory.FullName).ToArray(), setting.Split(IO.Path.PathSeparator))
+        Dim mounts As New HashSet(Of String)
+        If IO.File.Exists("/proc/mounts") Then mounts.UnionWith(IO.File.ReadAllLines("/proc/mounts").Select(Function(l) l.Split(" "c)(1).Replace("\040", " ")))
+        mounts.ExceptWith(roots)
+        Dim list As New List(Of Object)
+        Dim pending As New Stack(Of String)(roots)
+        While pending.Count > 0
+            Dim dir = pending.Pop()
+            Try
+                For Each f In IO.Directory.EnumerateFiles(dir)
+                    Dim file As New CIM_DataFile With {.Name = f, .FileName = IO.Path.GetFileNameWithoutExtension(f), .Extension = IO.Path.GetExtension(f).TrimStart("."c)}
+                    If where.All(Function(w) String.Equals(CStr(CallByName(file, w.Key, CallType.Get)), w.Value, StringComparison.OrdinalIgnoreCase)) Then list.Add(file)
+                Next
+                For Each d In IO.Directory.EnumerateDirectories(dir)
+                    If Not mounts.Contains(d) AndAlso (IO.File.GetAttributes(d) And IO.FileAttributes.ReparsePoint) = 0 Then pending.Push(d)
+                Next
+            Catch ex As Exception When TypeOf ex Is UnauthorizedAccessException OrElse TypeOf ex Is IO.IOException
+            End Try
+        End While
+        Return list
+    End Function
+
     Private Shared Function Adapters() As List(Of Object)
         Dim list As New List(Of Object)
         For Each nic In NetworkInterface.GetAllNetworkInterfaces()
@@ -81,4 +113,10 @@ Public Class Win32_NetworkAdapterConfiguration
     Public Property Description As String
     Public Property IPEnabled As Boolean
     Public Property IPAddress As String()
+End Class
+
+Public Class CIM_DataFile
+    Public Property Name As String
+    Public Property FileName As String
+    Public Property Extension As String
 End Class

@@ -62,7 +62,7 @@ Public Module TYUDP
         Public Function 断开UDP连接() As Boolean
             Try
                 publisher.Close()
-                TT.Resume()
+                TT.Abort()
                 Return True
             Catch ex As Exception
                 Return False

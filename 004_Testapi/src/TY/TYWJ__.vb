@@ -238,7 +238,7 @@ Public Module TYWJ文件
             Return False
         End Try
     End Function
-    Public Function 读二进制文件(ByVal 路径 As String, ByVal 返回Byte As Byte()) As Boolean
+    Public Function 读二进制文件(ByVal 路径 As String, ByRef 返回Byte As Byte()) As Boolean
         Try
             返回Byte = My.Computer.FileSystem.ReadAllBytes(路径)
             Return True
