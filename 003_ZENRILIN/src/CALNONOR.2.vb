@@ -16,7 +16,7 @@ Namespace ZENRILIN
         '绘图单元
         Private WithEvents _colorTextImage As CT图形图像.彩色文字图像
         '边距子类字段
-        Private WithEvents _cropMargin As CT图形图像.切割边距
+        Private WithEvents _cropMargin As 图形图像.切割边距
         '内部边距子类字段
         Private WithEvents _innerMargin As 内部边距
 

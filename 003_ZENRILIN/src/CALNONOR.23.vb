@@ -71,7 +71,7 @@ Partial Friend Class CALNONOR
         Public Event ValueChanged As ValueChangedEventHandler
 
         <Browsable(False)>
-        Default Public Property Item(ByVal 名称 As String) As 变量
+        Default Public Shadows Property Item(ByVal 名称 As String) As 变量
             Get
                 For Each variable As 变量 In Me.InnerList
                     ' Names match without regard to case, since both sides are lowered; the first

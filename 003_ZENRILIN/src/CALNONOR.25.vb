@@ -72,9 +72,9 @@ Namespace ZENRILIN
             End Sub
 
             ''' <summary>
-            ''' The source must be a String or Nothing, since DirectCast throws for any other type.
+            ''' Makes a 变量 from a name, so a String can stand where a 变量 is expected.
             ''' </summary>
-            Public Shared Widening Operator CType(source As Object) As 变量
+            Public Shared Widening Operator CType(source As String) As 变量
                 Return New 变量(DirectCast(source, String))
             End Operator
         End Class

@@ -10,11 +10,11 @@ Partial Friend Class CALNONOR
     <MergableProperty(True)> _
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Content)> _
     <TypeConverter(GetType(DirectDesigner))> _
-    Public Property CropMargin As CT图形图像.切割边距
+    Public Property CropMargin As 图形图像.切割边距
         Get
             Return Me.图片放大设置
         End Get
-        Set(value As CT图形图像.切割边距)
+        Set(value As 图形图像.切割边距)
             Me.图片放大设置 = value
             刷新(New Point(-1, -1))
         End Set

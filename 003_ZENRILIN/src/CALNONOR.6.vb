@@ -57,7 +57,7 @@ Partial Friend Class CALNONOR
         _baseOffset2 = 0
         _autoWrap = False
         _isBorderVisible = False
-        InstanceHolder463.KMPqk3wUM(Me, New CT图形图像.切割边距(), InstanceHolder463.Instance03)
+        InstanceHolder463.KMPqk3wUM(Me, New 图形图像.切割边距(), InstanceHolder463.Instance03)
         SpindleHolder.KMPqk3wUM(Me, New 内部边距(), SpindleHolder.Default)
         _lineHeightScale = 1.0F
         BreadcrumbTrail.KMPqk3wUM(Me, New 变量集合(), BreadcrumbTrail.Primary)

@@ -5,7 +5,7 @@ Partial Friend Class CALNONOR
     Inherits UserControl
 #Region "  属性  "
     <DefaultValue(True)>
-    Public Property AutoWrap As Boolean
+    Public Property AllowLinks As Boolean
         Get
             Return _allowLinks
         End Get
@@ -68,7 +68,7 @@ Partial Friend Class CALNONOR
             Invalidate()
         End Set
     End Property
-    <DefaultValue(CT图形图像.彩色文字图像._下划线.无)>
+    <DefaultValue(CT图形图像.彩色文字图像._下划线.始终隐藏)>
     Public Property UnderlineStyle As CT图形图像.彩色文字图像._下划线
         Get
             Return _underlineStyle

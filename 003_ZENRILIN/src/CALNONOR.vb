@@ -55,7 +55,7 @@ Namespace ZENRILIN
         Private _baseOffset2 As Integer
         Private _autoWrap As Boolean
         Private _isBorderVisible As Boolean
-        Friend WithEvents _边距 As CT图形图像.切割边距
+        Friend WithEvents _边距 As 图形图像.切割边距
         Friend WithEvents _内部边距 As 内部边距
         Private _lineHeightScale As Single
         Private _linkEdits As List(Of CT图形图像.彩色文字图像.链接编辑)

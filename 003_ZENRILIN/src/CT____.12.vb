@@ -54,6 +54,8 @@ Partial Class CT图形图像
         Return GrPath
     End Function
 #Region "字体图像"
+End Class
+Partial Public Class 图形图像
     Public Class 切割边距
 
         Friend Event Update()
@@ -120,7 +122,7 @@ Partial Class CT图形图像
 
     End Class
 
-    Friend NotInheritable Class 形状和路径
+    Public NotInheritable Class 形状和路径
         Implements System.IDisposable
 
         Friend _primaryResource As Object
@@ -154,6 +156,8 @@ Partial Class CT图形图像
 #End Region
 
     End Class
+End Class
+Partial Class CT图形图像
 
 #Region "彩色文本和图像"
     <Serializable()>

@@ -23,7 +23,7 @@ Partial Friend Class CT图形图像
             End Function
         End Class
 
-        Private Structure StringItem
+        Friend Structure StringItem
             Friend Key As String
             Friend Value As String
             ''' <summary>

@@ -5,9 +5,6 @@ Namespace ZENRILIN
             ''' 自定义语法，当鼠标离开控件时的颜色
             ''' </summary>
             Friend Event MouseOutChValue As MouseOutChValueEventHandler
-            Private _Color As Color
-            Private _ColorStart As Boolean
-            Private _Underline As Boolean
             Public Property 链接下划线偏移 As Integer
                 Get
                     Return _LinkLineOffSet

@@ -8,9 +8,9 @@ Friend Class DS容器
 	Private _fitImage As Boolean = True
 	Private _textColor As Color = Color.Black
 	Private _image As Bitmap = Nothing
-	Private WithEvents _边距 As New CT图形图像.切割边距
+	Private WithEvents _边距 As New 图形图像.切割边距
 	Private _zoomFactor As Single = 1
-	Private WithEvents _PanelBounds As New CT图形图像.切割边距
+	Private WithEvents _PanelBounds As New 图形图像.切割边距
 	Private _textImage As New 图形图像.彩色文字图像
 	Private _useTextImage As Boolean = False
 	Private _offset As New Point(0, 0)
@@ -99,11 +99,11 @@ Friend Class DS容器
 	<ComponentModel.TypeConverterAttribute(GetType(DirectDesigner)),
 		 ComponentModel.DesignerSerializationVisibility(ComponentModel.DesignerSerializationVisibility.Content),
 		 ComponentModel.MergableProperty(True)>
-	Public Property ContentMargins As CT图形图像.切割边距
+	Public Property ContentMargins As 图形图像.切割边距
 		Get
 			Return _边距
 		End Get
-		Set(ByVal value As CT图形图像.切割边距)
+		Set(ByVal value As 图形图像.切割边距)
 			_边距 = value
 			Invalidate()
 		End Set
@@ -236,7 +236,7 @@ Friend Class DS容器
 						textX = Width - 0 - textWidth
 				End Select
 				_textImage.Font = Font
-				Dim bounds As CT图形图像.切割边距 = _PanelBounds
+				Dim bounds As 图形图像.切割边距 = _PanelBounds
 				If _fitImage Then
 					' The caption box is as high as _PanelBounds.Top and as wide as the control
 					' minus that object's left and right values. The offset moves only its start

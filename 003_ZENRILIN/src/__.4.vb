@@ -16,6 +16,9 @@ Namespace ZENRILIN
                 完整路径 = 1
             End Enum
 #End Region
+            ''' <summary>Holds only flags, so there is nothing to release.</summary>
+            Public Sub Dispose() Implements IDisposable.Dispose
+            End Sub
 
         End Class
 

@@ -4,10 +4,6 @@ Imports ZENRILIN.字串提取
 Namespace ZENRILIN.神扩展
 Partial Public Module 神扩展
 
-    ''' <summary>
-    ''' Milliseconds, used as the read timeout for downloads.
-    ''' </summary>
-    Public Const 十秒 As Integer = 10000
 
 
 #Region "文本_神扩展"

@@ -11,7 +11,6 @@ Partial Public Module 神扩展
 
 
 #Region "网络"
-    Public Const 十秒 As Integer = 10000
 
     <MethodImpl(Global.System.Runtime.CompilerServices.MethodImplOptions.AggressiveInlining)>
     <Extension()>

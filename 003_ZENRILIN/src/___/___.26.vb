@@ -1,9 +1,5 @@
 Namespace ZENRILIN.神扩展
 Partial Public Module 神扩展
-    ''' <summary>
-    ''' 10秒
-    ''' </summary>
-    Public Const 十秒 As Integer = 10000
 
 
     ''' <summary>

@@ -30,7 +30,7 @@ Namespace ZENRILIN.神扩展
             Return Obj.FieldType.可在程序集外访问
         End Function
         <Extension>
-        Public Function 取值(Obj As PropertyInfo, 要从中取值的实例) As Object
+        Public Function 取值(Obj As PropertyInfo, 要从中取值的实例 As Object) As Object
             ' A Nothing index list only suits non-indexed properties. An indexed property throws
             ' here.
             Return Obj.GetValue(要从中取值的实例, Nothing)

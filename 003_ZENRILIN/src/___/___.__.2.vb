@@ -3,11 +3,6 @@ Imports System.Runtime.CompilerServices
 
 Namespace ZENRILIN.神扩展
     Partial Module 神扩展
-        Public Enum 成员类型
-            所有
-            字段
-            属性
-        End Enum
         ''' <summary>
         ''' Looks for a field first, then a property, so a field wins when both names match. Names
         ''' are compared after culture-sensitive ToLower. Any failure returns Nothing, so Nothing

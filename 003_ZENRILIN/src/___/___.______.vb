@@ -6,7 +6,6 @@ Imports ZENRILIN.时间
 
 Namespace ZENRILIN.神扩展
 Partial Module 神扩展
-    Public Const 否 As Boolean = False
 
 #Region "收录至整理 2023.5.17"
 
