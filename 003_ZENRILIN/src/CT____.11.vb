@@ -151,7 +151,7 @@ Partial Friend Class CT图形图像
         Dim iregion As Region
         Try
             iregion = Nothing
-            ipath = Background图片_获取形状(CType(source, Bitmap), tolerance)
+            ipath = CreateOutlinePath(CType(source, Bitmap), tolerance)
             iregion = New Region(ipath)
             h = New 形状和路径(iregion, ipath, mode)
         Catch ex As Exception

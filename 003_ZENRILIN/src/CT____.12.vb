@@ -131,6 +131,13 @@ Partial Public Class 图形图像
 
         Private _disposed As Boolean
 
+        ''' <summary>Holds the opaque region of a bitmap, its outline and the edge mode they were made with.</summary>
+        Friend Sub New(ByVal region As Region, ByVal path As GraphicsPath, ByVal mode As Integer)
+            _primaryResource = region
+            _secondaryResource = path
+            _lifetimeCount = mode
+        End Sub
+
         Protected Sub ReleaseResources(ByVal disposing As Boolean)
             ' Check to see if Dispose has already been called.
 
