@@ -60,7 +60,7 @@ Friend Partial Class CALNONOR
 #Region "可用状态改变"
     Protected Overrides Sub OnEnabledChanged(e As EventArgs)
         ControlLocationSetter.KMPqk3wUM(Me, New Point(-1, -1), ControlLocationSetter.Instance06)
-        ControlEventRaiser.KMPqk3wUM(Me, e, ControlEventRaiser.Instance3)
+        MyBase.OnEnabledChanged(e)
     End Sub
 #End Region
 
