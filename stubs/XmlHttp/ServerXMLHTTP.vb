@@ -9,10 +9,9 @@ Public Class ServerXMLHTTP
     Private request As HttpWebRequest
     Private headers As WebHeaderCollection
 
-    Public Sub Open(bstrMethod As String, bstrUrl As String, Optional varAsync As Boolean = False, Optional bstrUser As String = Nothing, Optional bstrPassword As String = Nothing)
+    Public Sub Open(bstrMethod As String, bstrUrl As String, Optional varAsync As Boolean = False)
         request = CType(WebRequest.Create(bstrUrl), HttpWebRequest)
         request.Method = bstrMethod.ToUpperInvariant()
-        If bstrUser IsNot Nothing Then request.Credentials = New NetworkCredential(bstrUser, bstrPassword)
         headers = Nothing
     End Sub
 
