@@ -51,6 +51,7 @@ Public Class TYDrawTests
                      {"half", "big", "ex"}.Select(Function(n) 读取图片(Path.Combine(dir, n & ".png")).Size))
         Assert.Equal(New Byte() {255, 128, 0}, 十六进制转RGB("0080FF"))
         Assert.Equal(CByte(44), 整数转字节(300))
+        Directory.Delete(dir, True)
     End Sub
 
     <Fact>
@@ -84,5 +85,6 @@ Public Class TYDrawTests
             Assert.Equal({1150, 810}, {x, y})
             Assert.Equal(12, 统计区域颜色数量(1000, 800, 1200, 920, "00FF00"))
         End Using
+        Directory.Delete(dir, True)
     End Sub
 End Class
