@@ -60,7 +60,7 @@ Partial Friend Class CALNONOR
                             Dim s As 日期格式() = CType(CallByName(绑定值.Member, IntConstOps.KMPqk3wUM(12284, IntConstOps.CIGTaprou), CallType.Get, GetType(日期格式), False), 日期格式())
                             If s IsNot Nothing AndAlso s.Length <> 0 Then
                                 Dim t As Date = CDate(绑定值._currentValue)
-                                r = t.ToString(DirectCast(s(0).LdnNLLERkk, String))
+                                r = t.ToString(DirectCast(s(0).FormatText, String))
                             End If
                         Catch ex As Exception
                         End Try

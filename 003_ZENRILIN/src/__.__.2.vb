@@ -22,7 +22,7 @@ Partial Public Class 图形图像
 
         Private Sub GetChValueRects(G As Graphics, Lk As 数值调整, X As Integer, Y As Integer)
             Try
-                Lk.qunigZYC9K.Clear()
+                Lk.Bounds.Clear()
                 Dim Tp As Integer = X
                 Dim Hy As Integer = Y
                 Using St As New StringFormat
@@ -49,7 +49,7 @@ Partial Public Class 图形图像
                         Dim Rt As New Rectangle(Tp - 2, Hy - 2, Os.Width + 4 + If(Index < Lk.EcdHJAW0J5.Count - 1, Me.间距宽, 0), Os.Height + 4)
                         ' Each box is padded by 2 on every side. The last character carries no
                         ' trailing spacing.
-                        Lk.qunigZYC9K.Add(Rt)
+                        Lk.Bounds.Add(Rt)
                         '宽度超过画布宽度时要手动换行
                         If Tp + Os.Width * 2 + Me.间距宽 >= Me.文本区域.Width - 1 - Me.间距宽 + _OffSet.X AndAlso Me._NextLine Then
                             Hy += Os.Height + Me.间距行 + 2

@@ -73,7 +73,7 @@ Partial Public Module 神扩展
         TB.Columns.ForEach(Sub(c) 新表.Columns.Add(c.ColumnName, c.DataType))
         ' ImportRow keeps each source row's RowState and original values, unlike Rows.Add. An
         ' index outside TB.Rows throws from TB.Rows(i).
-        FadeRunner(起始行号, 结束行号, Sub(i) 新表.ImportRow(TB.Rows(i)))
+        循环(起始行号, 结束行号, Sub(i) 新表.ImportRow(TB.Rows(i)))
         Return 新表
     End Function
 
