@@ -3,10 +3,10 @@ Imports System.Reflection
 
 Public Class PayHelper
 
-    Private Const PayUrl As String = "https://pay.paygateway.example/mapi.php"
-    Private Const QueryUrl As String = "https://pay.paygateway.example/api.php?act=order&"
-    Private Const QuerysUrl As String = "https://pay.paygateway.example/api.php?act=orders&"
-    Private Const QuerySettle As String = "https://pay.paygateway.example/api.php?act=settle&"
+    Private Const PayUrl As String = "mapi.php"
+    Private Const QueryUrl As String = "api.php?act=order&"
+    Private Const QuerysUrl As String = "api.php?act=orders&"
+    Private Const QuerySettle As String = "api.php?act=settle&"
 
     ''' <summary>
     ''' One client is kept per instance and reused by every call.
@@ -17,10 +17,10 @@ Public Class PayHelper
 
     Public ReadOnly Property MerchantKey As String
 
-    Public Sub New(id As Integer, key As String)
+    Public Sub New(id As Integer, key As String, Optional gatewayUrl As String = "https://pay.paygateway.example/")
         MerchantId = id
         MerchantKey = key
-        HC = New HttpClient()
+        HC = New HttpClient() With {.BaseAddress = New Uri(gatewayUrl)}
     End Sub
 
     ''' <summary>
@@ -53,10 +53,10 @@ Public Class PayHelper
             If key = "sign" Or key = "sign_type" Then
                 Continue For
             End If
-            bodyBuilder.Append(key + "=" + param(key))
-            If i < sortedkeys.Length - 1 Then
+            If bodyBuilder.Length > 0 Then
                 bodyBuilder.Append("&")
             End If
+            bodyBuilder.Append(key + "=" + param(key))
         Next
         bodyBuilder.Append(MerchantKey)
         Dim sign As String = GetMd5Hash(bodyBuilder.ToString())
