@@ -7,8 +7,8 @@ Imports ePayNET
 Imports System.Net.Http
 Public Class Form1
     Dim pay As New PayHelper(1004, "YOUR_MERCHANT_KEY")
-    Dim Payurl As String = "http://203.0.113.10:80/zhifu"
-    Dim ResultUrl As String = "http://203.0.113.10/PayResult"
+    Dim Payurl As String = If(System.Configuration.ConfigurationManager.AppSettings("Payurl"), "http://203.0.113.10:80/zhifu")
+    Dim ResultUrl As String = If(System.Configuration.ConfigurationManager.AppSettings("ResultUrl"), "http://203.0.113.10/PayResult")
     Dim CPUid As String
     Dim 订单号 As String
     Dim IP As String
