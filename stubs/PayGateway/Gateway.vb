@@ -71,7 +71,6 @@ Public Class Gateway
 
     Private Function Handle(path As String, fields As Specialized.NameValueCollection) As Object
         If fields("pid") <> merchantId.ToString() Then Return Refusal("商户不存在")
-        Dim mine = orders.Where(Function(o) o.pid = merchantId)
         If path = "/mapi.php" Then
             Dim signed = String.Join("&", fields.AllKeys.Where(Function(k) k <> "sign" AndAlso k <> "sign_type" AndAlso fields(k) <> "").
                                      OrderBy(Function(k) k, StringComparer.Ordinal).Select(Function(k) k & "=" & fields(k)))
@@ -87,7 +86,7 @@ Public Class Gateway
         If fields("key") <> merchantKey Then Return Refusal("KEY校验失败")
         Select Case fields("act")
             Case "order"
-                Dim order = mine.FirstOrDefault(Function(o) o.trade_no = fields("trade_no"))
+                Dim order = orders.FirstOrDefault(Function(o) o.trade_no = fields("trade_no"))
                 If order Is Nothing Then Return Refusal("订单号不存在")
                 Dim reply = Linq.JObject.FromObject(order)
                 reply.AddFirst(New Linq.JProperty("msg", "查询订单号成功"))
@@ -95,10 +94,10 @@ Public Class Gateway
                 Return reply
             Case "orders"
                 Dim limit = CInt(If(fields("limit"), "20")), page = CInt(If(fields("page"), "1"))
-                Return New With {.code = 1, .msg = "查询结果记录成功", .data = mine.Skip((page - 1) * limit).Take(limit).ToList()}
+                Return New With {.code = 1, .msg = "查询结果记录成功", .data = orders.Skip((page - 1) * limit).Take(limit).ToList()}
             Case "settle"
-                Dim paid = mine.Where(Function(o) o.status = 1).ToList()
-                Dim data = If(paid.Any(), {New With {.money = paid.Sum(Function(o) CDec(o.money)).ToString("0.00"), .orders = paid.Count}}, {})
+                Dim paid = orders.Where(Function(o) o.status = 1).ToList()
+                Dim data = If(paid.Any(), {New With {.money = paid.Sum(Function(o) Decimal.Parse(o.money, Globalization.CultureInfo.InvariantCulture)).ToString("0.00", Globalization.CultureInfo.InvariantCulture), .orders = paid.Count}}, {})
                 Return New With {.code = 1, .msg = "查询结算记录成功", .data = data}
         End Select
         Return Refusal("接口不存在")

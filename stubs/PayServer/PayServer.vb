@@ -43,7 +43,8 @@ Public Class PayServer
             listener.BeginGetContext(AddressOf Accept, Nothing)
             Dim payinfo As JObject
             Using reader As New IO.StreamReader(context.Request.InputStream)
-                payinfo = JObject.Parse(reader.ReadToEnd())
+                Dim body = reader.ReadToEnd()
+                payinfo = JObject.Parse(If(body = "", "{}", body))
             End Using
             Dim bytes = Text.Encoding.UTF8.GetBytes(JsonConvert.SerializeObject(Answer(context.Request.Url.AbsolutePath, payinfo)))
             context.Response.ContentType = "application/json; charset=utf-8"
