@@ -1,7 +1,6 @@
 Imports Testapi
 
 ' Mono's WinForms (X11) cannot start or run forms on two test threads at once: the test classes run one after another.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 Public Class TestapiPayTests
     Private Const Address As String = "127.0.0.1:18932"
