@@ -18,6 +18,9 @@ namespace FreeSql.DataAnnotations
         public bool IsIdentity { get; set; }
         public bool IsPrimary { get; set; }
         public bool IsIgnore { get; set; }
+        /// <summary>false for a column the table works out itself (computed): never written.</summary>
+        public bool CanInsert { get; set; } = true;
+        public bool CanUpdate { get; set; } = true;
         /// <summary>Text length; -1 is unlimited.</summary>
         public int StringLength { get; set; }
         public Type MapType { get; set; }

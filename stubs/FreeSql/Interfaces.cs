@@ -39,7 +39,7 @@ namespace FreeSql
         ISelect<T1> WithSql(string sql, object parms = null);
         ISelect<T1> Take(int limit);
         ISelect<T1> Limit(int limit);
-        ISelect<TReturn> Select<TReturn>(Expression<Func<T1, TReturn>> select);
+        ISelect<TReturn> Select<TReturn>(Expression<Func<T1, TReturn>> select) where TReturn : class;
         ISelectGrouping<TKey, T1> GroupBy<TKey>(Expression<Func<T1, TKey>> exp);
         long Count();
         TMember Max<TMember>(Expression<Func<T1, TMember>> column);
