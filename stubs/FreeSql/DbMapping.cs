@@ -118,25 +118,32 @@ namespace FreeSql
         {
             if (!IsNavigationType(p.PropertyType) || p.GetCustomAttribute<FsColumn>(true)?.IsIgnore == true)
                 return new MappingAttribute[] { new NotColumnAttribute() };
-            var other = Get(p.PropertyType);
-            var otherKey = other.Columns.FirstOrDefault(c => c.IsPrimary);
+            var otherKey = KeyOf(p.PropertyType);
             if (otherKey == null) return new MappingAttribute[] { new NotColumnAttribute() };
             var bind = p.GetCustomAttribute<DataAnnotations.NavigateAttribute>(true)?.Bind
-                ?? props.FirstOrDefault(x => x.Name == otherKey.Property.Name && !IsNavigationType(x.PropertyType))?.Name;
+                ?? props.FirstOrDefault(x => x.Name == otherKey.Name && !IsNavigationType(x.PropertyType))?.Name;
             if (bind != null)
-                return new MappingAttribute[] { new AssociationAttribute { ThisKey = bind, OtherKey = otherKey.Property.Name, CanBeNull = true } };
+                return new MappingAttribute[] { new AssociationAttribute { ThisKey = bind, OtherKey = otherKey.Name, CanBeNull = true } };
             foreach (var via in props.Where(x => x != p && x.GetCustomAttribute<DataAnnotations.NavigateAttribute>(true) != null))
             {
-                var viaKey = via.PropertyType.GetProperty(otherKey.Property.Name);
+                var viaKey = via.PropertyType.GetProperty(otherKey.Name);
                 if (viaKey == null) continue;
                 var a = Expression.Parameter(e.Type, "a");
                 var o = Expression.Parameter(p.PropertyType, "o");
-                Expression left = Expression.Property(o, otherKey.Property), right = Expression.Property(Expression.Property(a, via), viaKey);
+                Expression left = Expression.Property(o, otherKey), right = Expression.Property(Expression.Property(a, via), viaKey);
                 var common = typeof(Nullable<>).MakeGenericType(Nullable.GetUnderlyingType(left.Type) ?? left.Type);
                 var pred = Expression.Lambda(Expression.Equal(Expression.Convert(left, common), Expression.Convert(right, common)), a, o);
                 return new MappingAttribute[] { new AssociationAttribute { Predicate = pred, CanBeNull = true } };
             }
             return new MappingAttribute[] { new NotColumnAttribute() };
+        }
+
+        /// <summary>The key of a class: its IsPrimary or IsIdentity column, else a property named Id.</summary>
+        static PropertyInfo KeyOf(Type t)
+        {
+            var props = t.GetProperties(BindingFlags.Public | BindingFlags.Instance);
+            return props.FirstOrDefault(p => p.GetCustomAttribute<FsColumn>(true) is FsColumn c && (c.IsPrimary || c.IsIdentity))
+                ?? props.FirstOrDefault(p => string.Equals(p.Name, "Id", StringComparison.OrdinalIgnoreCase));
         }
 
         public MappingAttribute[] GetAttributes(Type type)
