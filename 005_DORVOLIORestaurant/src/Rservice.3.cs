@@ -1,9 +1,6 @@
 using DORVOLIO.Models.Dto;
 using DORVOLIO.Models.Restaurant;
-using DORVOLIO.Models.TicketBAI.Invoices;
 using DORVOLIO.Services;
-using DORVOLIO.Services.TicketBAI;
-using DORVOLIO.Services.TicketBAI.Controllers;
 using Newtonsoft.Json;
 using FreeSql;
 using System;

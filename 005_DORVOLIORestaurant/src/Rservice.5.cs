@@ -1,7 +1,6 @@
 using DORVOLIO.Models.Dto;
 using DORVOLIO.Models.Restaurant;
 using FreeSql;
-using Log;
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -12,35 +11,22 @@ using System.Linq.Expressions;
 using System.Data.SqlClient;
 using Newtonsoft.Json.Linq;
 using System.Net.Http;
-using DORVOLIO.Plat;
 using Newtonsoft.Json;
-using DORVOLIO.Foundation;
 using DORVOLIO.Services;
-using EnumsRennonix;
 using System.Collections.Concurrent;
 using System.Windows;
-using Models;
-using static EnumsRennonix.EnumsRes;
-using DORVOLIO.Models.Restaurant.Dto;
+using static DORVOLIO.Restaurant.EnumsRes;
 using System.Configuration.Provider;
 using System.Runtime.ConstrainedExecution;
 using System.Net.Http.Headers;
 using System.Data;
-using static DORVOLIO.Models.DorvolioConstRestaurant;
 using ESC_POS_USB_NET.Printer;
-using static Models.DorvolioConstTickets;
 
-using DBRes = Startup;
-using FreeSql.Internal.ObjectPool;
+using DBRes = DORVOLIO.Restaurant.Startup;
 using DORVOLIO.TicketBAI;
 using System.Drawing.Imaging;
-using DORVOLIO.Models.Restaurant.DtoMobilePrint;
-using DORVOLIO.Utils;
-using FreeSql.Extensions.JsonMap;
-using DORVOLIO.Models.DtoApi;
 using Microsoft.Extensions.Configuration;
 using System.Threading.Tasks;
-using FreeSql.Extensions.JsonMap;
 using System;
 #pragma warning disable CS1587 // XML comment is not placed on a valid language element
 /// <summary>
@@ -386,6 +372,7 @@ namespace DORVOLIO.Restaurant
                     }
                     else
                     {
+                        newAlbaranID = DBRes.fsql.Select<ResOrders>().Max(a => a.AlbaranID ?? 0) + 1;
                         SQL_quiry1($"Update Orders set AlbaranID=({newAlbaranID}) where OrderID={OrderID}");
                     }
                 }

@@ -1,12 +1,7 @@
-using DORVOLIO.Models.Args;
 using DORVOLIO.Models.Dto;
 using DORVOLIO.Models.Entity;
 using DORVOLIO.Models.Restaurant;
-using DORVOLIO.Models.Tables;
-using DORVOLIO.Models.Xml;
 using DORVOLIO.TicketBAI;
-using DORVOLIO.TicketBAI.Exceptions;
-using DORVOLIO.TicketBAI.Factories;
 using Newtonsoft.Json;
 using System;
 using System.Collections.Generic;

@@ -12,17 +12,12 @@ using DORVOLIO.Models.Dto;
 using DORVOLIO.Models;
 using System.Linq.Expressions;
 using DORVOLIO.Models.Entity;
-using DORVOLIO.Tool.Http;
-using DORVOLIO.Tool;
-using DORVOLIO.TicketBAI.FacturasAlta;
-using DORVOLIO.Models.Enums;
+using static DORVOLIO.TicketBAI.FacturasAlta;
 using DORVOLIO.Services;
 using FreeSql;
 using System.Net.Http;
 using ESC_POS_USB_NET.Printer;
-using DORVOLIO.ConsoleUI;
 using DORVOLIO.TicketBAI;
-using DORVOLIO.Tool.Extension;
 
 namespace DORVOLIO.Restaurant
 {

@@ -1,9 +1,6 @@
 using DORVOLIO.Models;
 using DORVOLIO.Models.Entity;
 using DORVOLIO.TicketBAI;
-using DORVOLIO.TicketBAI.Packer;
-using DORVOLIO.TicketBAI.Packer.General;
-using DORVOLIO.TicketBAI.Packer.General.Header;
 using FreeSql;
 using Newtonsoft.Json;
 using System;

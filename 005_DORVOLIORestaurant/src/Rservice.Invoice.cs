@@ -1,11 +1,9 @@
-using DORVOLIO.Models.Base;
 using DORVOLIO.Models.Entity;
 using DORVOLIO.Models.Restaurant;
-using DORVOLIO.PrintService;
 using DORVOLIO.TicketBAI;
 using DORVOLIO.TicketBAI.FacturaAnula;
 using DORVOLIO.TicketBAI.FacturaExist;
-using DORVOLIO.TicketBAI.FacturasAlta;
+using static DORVOLIO.TicketBAI.FacturasAlta;
 using Newtonsoft.Json;
 using System;
 using System.Collections.Generic;

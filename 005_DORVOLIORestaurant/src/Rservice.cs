@@ -1,5 +1,3 @@
-using DORVOLIO.Common;
-using DORVOLIO.CompCore;
 using DORVOLIO.Models;
 using DORVOLIO.Models.Entity;
 using DORVOLIO.Models.Restaurant;

@@ -16,7 +16,7 @@ using System.IO.Ports;
 
 namespace DORVOLIO.Services
 {
-    public  class Printer_ESC_POS
+    public partial class Printer_ESC_POS
     {
         #region 物理端口API227
         public const int GENERIC_WRITE = 0x40000000;

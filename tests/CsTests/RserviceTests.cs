@@ -1,0 +1,36 @@
+using DORVOLIO.Restaurant;
+using Xunit;
+
+namespace CsTests
+{
+    public class RserviceTests
+    {
+        [Theory]
+        [InlineData("12", true)]
+        [InlineData("3.5", true)]
+        [InlineData("", false)]
+        [InlineData(null, false)]
+        [InlineData("abc", false)]
+        public void IsNumeric_takes_numbers_in_invariant_form(object value, bool expected)
+        {
+            Assert.Equal(expected, Rservice.IsNumeric(value));
+        }
+
+        [Theory]
+        [InlineData("Pagado", "已结账")]
+        [InlineData("Pagando", "结账中")]
+        [InlineData("En servicio", "服务中")]
+        [InlineData("Borrado", "注销")]
+        [InlineData("anything else", "已结账")]
+        public void TransStatus_maps_screen_names_to_stored_status(string screen, string stored)
+        {
+            Assert.Equal(stored, Rservice.TransStatus(screen));
+        }
+
+        [Fact]
+        public void DecryptByAES_returns_an_empty_input_as_it_is()
+        {
+            Assert.Equal("", Rservice.DecryptByAES(""));
+        }
+    }
+}
