@@ -15,26 +15,45 @@ namespace DORVOLIO.Restaurant
     {
         public static IFreeSql _fsql;
 
+        static readonly object _lock = new object();
+
         public static IFreeSql fsql
         {
             get
             {
-                if (connstr == null)
+                lock (_lock)
                 {
-                    GlobalValues gv = GlobalValues.Create("fsql");
-                    var gsettings = GlobalSettings.Create(null, "fsql");
-                    gv.ConnectionString = $"Data Source=db.example\\sqlexpress,1200;Initial Catalog=res_data;Persist Security Info=True;MultipleActiveResultSets=true;User ID=sa;Password={Rservice.PP2011};Connect Timeout=30";
-                    connstr = gv.ConnectionString;
-                    
-                    new Rservice().UpdateDB();
+                    if (connstr == null)
+                    {
+                        GlobalValues gv = GlobalValues.Create("fsql");
+                        var gsettings = GlobalSettings.Create(null, "fsql");
+                        gv.ConnectionString = $"Data Source=db.example\\sqlexpress,1200;Initial Catalog=res_data;Persist Security Info=True;MultipleActiveResultSets=true;User ID=sa;Password={Rservice.PP2011};Connect Timeout=30";
+                        connstr = gv.ConnectionString;
+                    }
+                    // The first access after connstr is set builds one shared instance and runs the
+                    // database upgrade on it; later calls reuse _fsql.
+                    if (_fsql == null)
+                    {
+                        _fsql = getfsql(connstr);
+                        new Rservice().UpdateDB();
+                    }
+                    return _fsql;
                 }
-                // The first access builds the connection string, runs the database upgrade and
-                // then caches one shared instance; later calls reuse _fsql.
-                return _fsql = _fsql ?? getfsql(connstr);
             }
         }
 
-        public static string connstr { get; set; }
+        static string _connstr;
+
+        /// <summary>The database the library works on; setting another one drops the shared instance.</summary>
+        public static string connstr
+        {
+            get => _connstr;
+            set
+            {
+                if (value != _connstr) _fsql = null;
+                _connstr = value;
+            }
+        }
 
         public static IFreeSql getfsql(string connstr)
         {
