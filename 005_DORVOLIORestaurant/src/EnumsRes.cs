@@ -12,10 +12,14 @@ namespace DORVOLIO.Restaurant
         public enum PrintType
         {
             不限,
+            [Description("Cuenta")]
             结账单,
             Invoice,
+            [Description("Cocina")]
             Cook,
+            [Description("Cocina II")]
             Cook2,
+            [Description("Barra")]
             Bar,
             [Description("Cuenta")]
             打印账单211ESC_POS文本生成,
