@@ -67,6 +67,7 @@ namespace FreeSql
         {
             get
             {
+                lock (this)
                 if (_mappingSchema == null)
                 {
                     Mapping = new DbMapping(this);

@@ -71,6 +71,9 @@ namespace CsTests
             Assert.Equal("2:Terraza", S.CustomerGroupRefresh().Single().CusGroupname);
             Assert.Equal(2, S.GetCusGroup().Count);
             Assert.Equal(1, S.DeleteCustomer("12"));
+            Assert.Equal(1, S.EditCusGroupName(new CusGroupName { CusGroupID = 2, CusGroupname = "Barra" }));
+            Assert.Equal(1, S.DeleteCusGroupName(1));
+            Assert.Equal("Barra", S.GetCusGroup().Single().CusGroupname);
         }
 
         [Fact]
@@ -143,8 +146,11 @@ namespace CsTests
             copies.Descr = "copias";
             Assert.Equal(1, S.EditConfig(copies));
             Assert.Equal("copias", S.LoadConfigs("4").Single().Descr);
+            S.AddConfig(new configWeb { keyname = "kPrintCopies", kevalue = "1", Descr = "kPrintCopies" });
             S.UpdateConfigInt(EnumsRes.ConfigKey.kPrintCopies);
+            Assert.Equal(1, S.LoadConfigs("kPrintCopies").Single().KeyType);
             S.DelSetting("Print");
+            S.DelSetting("kPrintCopies");
             Assert.Equal(1, S.DeleteConfig(copies.ID));
             Assert.Empty(S.LoadConfigsLite());
         }
