@@ -1,4 +1,6 @@
+using System.Text;
 using DORVOLIO.Restaurant;
+using DORVOLIO.Restaurant.Service;
 using Xunit;
 
 namespace CsTests
@@ -31,6 +33,14 @@ namespace CsTests
         public void DecryptByAES_returns_an_empty_input_as_it_is()
         {
             Assert.Equal("", Rservice.DecryptByAES(""));
+        }
+
+        [Fact]
+        public void Chinese_names_read_as_Latin1_from_the_other_POS_come_back()
+        {
+            var stored = Encoding.GetEncoding("iso-8859-1").GetString(Encoding.GetEncoding("gb2312").GetBytes("米饭"));
+            Assert.Equal("米饭", stored.Latin1ToGB2312());
+            Assert.Equal("", ((string)null).Latin1ToGB2312());
         }
     }
 }
