@@ -56,9 +56,7 @@ namespace FreeSql
     public interface ISelectGrouping<TKey, TValue>
     {
         ISelectGrouping<TKey, TValue> Having(Expression<Func<ISelectGroupingAggregate<TKey, TValue>, bool>> exp);
-        ISelectGrouping<TKey, TValue> OrderBy<TMember>(Expression<Func<ISelectGroupingAggregate<TKey, TValue>, TMember>> column);
         ISelectGrouping<TKey, TValue> OrderByIf<TMember>(bool condition, Expression<Func<ISelectGroupingAggregate<TKey, TValue>, TMember>> column, bool descending = false);
-        ISelectGrouping<TKey, TValue> Limit(int limit);
         ISelectGrouping<TKey, TValue> LimitIf(bool condition, Func<int> limit);
         List<TReturn> ToList<TReturn>(Expression<Func<ISelectGroupingAggregate<TKey, TValue>, TReturn>> select);
     }
@@ -67,18 +65,15 @@ namespace FreeSql
     public interface ISelectGroupingAggregate<TKey, TValue>
     {
         TKey Key { get; }
-        TValue Value { get; }
         long Count();
     }
 
     public interface IInsert<T1>
     {
         IInsert<T1> AppendData(T1 source);
-        IInsert<T1> AppendData(IEnumerable<T1> source);
         IInsert<T1> NoneParameter(bool isNotCommandParameter = true);
         int ExecuteAffrows();
         long ExecuteIdentity();
-        Task<int> ExecuteAffrowsAsync();
         Task<long> ExecuteIdentityAsync();
     }
 

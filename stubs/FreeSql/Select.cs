@@ -146,14 +146,16 @@ namespace FreeSql
         public GroupingImpl(DbContext ctx, Func<DataConnection, IQueryable<TValue>> source, Expression<Func<TValue, TKey>> key) { _ctx = ctx; _source = source; _key = key; }
 
         public ISelectGrouping<TKey, TValue> Having(Expression<Func<ISelectGroupingAggregate<TKey, TValue>, bool>> exp) { _having.Add(ToGrouping(exp)); return this; }
-        public ISelectGrouping<TKey, TValue> OrderBy<TMember>(Expression<Func<ISelectGroupingAggregate<TKey, TValue>, TMember>> column) { _order.Add((ToGrouping(column), false)); return this; }
         public ISelectGrouping<TKey, TValue> OrderByIf<TMember>(bool condition, Expression<Func<ISelectGroupingAggregate<TKey, TValue>, TMember>> column, bool descending = false)
         {
             if (condition) _order.Add((ToGrouping(column), descending));
             return this;
         }
-        public ISelectGrouping<TKey, TValue> Limit(int limit) { _take = limit; return this; }
-        public ISelectGrouping<TKey, TValue> LimitIf(bool condition, Func<int> limit) => condition ? Limit(limit()) : this;
+        public ISelectGrouping<TKey, TValue> LimitIf(bool condition, Func<int> limit)
+        {
+            if (condition) _take = limit();
+            return this;
+        }
 
         public List<TReturn> ToList<TReturn>(Expression<Func<ISelectGroupingAggregate<TKey, TValue>, TReturn>> select)
         {

@@ -60,7 +60,6 @@ namespace FreeSql
             return id;
         }
 
-        public Task<int> ExecuteAffrowsAsync() => Task.Run(() => ExecuteAffrows());
         public Task<long> ExecuteIdentityAsync() => Task.Run(() => ExecuteIdentity());
     }
 
