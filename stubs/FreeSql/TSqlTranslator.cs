@@ -1,5 +1,5 @@
 // Part of the FreeSql stand-in's SqlServer provider: carries T-SQL text (as the back end writes it for SQL Server)
-// over to SQLite: N'' literals, TOP(100) PERCENT, varchar(MAX), CONVERT(type, x, style), GETDATE(), DATALENGTH,
+// over to SQLite: N'' literals, TOP(100) PERCENT, BACKUP DATABASE, varchar(MAX), CONVERT(type, x, style), GETDATE(), DATALENGTH,
 // + between strings (||), dates written in the current culture, and sysobjects/syscolumns as views.
 using System;
 using System.Collections.Generic;
@@ -43,6 +43,13 @@ namespace FreeSql
                 {
                     for (int j = 0; j < 6; j++) t[i + j].Text = "";
                     if (i > 0 && t[i - 1].Is("int")) t[i - 1].Text = "INTEGER";
+                }
+                // BACKUP DATABASE [db] TO DISK = file: SQLite writes a copy of the database with VACUUM INTO.
+                if (t[i].Is("backup") && i + 5 < t.Count && t[i + 1].Is("database") && t[i + 3].Is("to") && t[i + 4].Is("disk") && t[i + 5].Is("="))
+                {
+                    t[i].Text = "VACUUM";
+                    t[i + 1].Text = "INTO";
+                    for (int j = 2; j < 6; j++) t[i + j].Text = "";
                 }
                 // CONVERT(type, value[, style]) calls the registered TSQL_CONVERT('type', value, style).
                 if (t[i].Is("convert") && i + 1 < t.Count && t[i + 1].Is("("))
