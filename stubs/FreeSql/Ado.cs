@@ -1,4 +1,4 @@
-// Stand-in for FreeSql's IAdo (IFreeSql.Ado): runs SQL written for SQL Server on the SQLite database, carried over
+// Stand-in for FreeSql's IAdo (IFreeSql.Ado): runs SQL written for SQL Server (or MySQL) on the SQLite database, carried over
 // by TSqlTranslator; IF [NOT] EXISTS (...) and ALTER TABLE ... ADD DEFAULT ... FOR [c] are worked out here.
 using System;
 using System.Collections.Generic;
@@ -27,6 +27,7 @@ namespace FreeSql
         }
 
         static readonly Regex IfExists = new Regex(@"^\s*IF\s+(NOT\s+)?EXISTS\s*\(", RegexOptions.IgnoreCase);
+        static readonly Regex SetNames = new Regex(@"^\s*SET\s+NAMES\s+\w+\s*;?\s*$", RegexOptions.IgnoreCase);
         static readonly Regex AddDefault = new Regex(@"^\s*ALTER\s+TABLE\s+(\[[^\]]+\]|\S+)\s+ADD\s+DEFAULT\s*(\(.*\))\s*FOR\s*\[?([^\]\s;]+)\]?\s*;?\s*$", RegexOptions.IgnoreCase | RegexOptions.Singleline);
 
         object Run(SqliteConnection c, string sql, object parms, bool scalar)
@@ -39,6 +40,8 @@ namespace FreeSql
                 bool exists = Convert.ToInt64(Command(c, "SELECT EXISTS" + test, parms, true)) != 0;
                 return exists == (m.Groups[1].Length == 0) ? Run(c, sql.Substring(close + 1), parms, scalar) : (scalar ? null : (object)0);
             }
+            // MySQL's SET NAMES picks the connection's character set; SQLite text is always UTF-8.
+            if (SetNames.IsMatch(sql)) return 0;
             var d = AddDefault.Match(sql);
             if (d.Success) return SetColumnDefault(c, d.Groups[1].Value.Trim('[', ']'), d.Groups[3].Value, TSqlTranslator.Translate(d.Groups[2].Value));
             return Command(c, sql, parms, scalar);

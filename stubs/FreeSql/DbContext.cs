@@ -41,12 +41,12 @@ namespace FreeSql
         }
 
         /// <summary>
-        /// The connection string written for SQL Server is read for the SQLite file it names (Data Source); the
-        /// SQL Server-only settings (catalog, login, pool sizes, MARS) have no meaning for it and are dropped.
+        /// The connection string written for SQL Server (or MySQL) is read for the SQLite file it names (Data Source);
+        /// the server-only settings (catalog, login, pool sizes, MARS) have no meaning for it and are dropped.
         /// </summary>
         static string ToSqlite(DataType dataType, string connectionString)
         {
-            if (dataType != DataType.SqlServer && dataType != DataType.Sqlite)
+            if (dataType != DataType.SqlServer && dataType != DataType.MySql && dataType != DataType.Sqlite)
                 throw new NotSupportedException($"FreeSql stand-in: {dataType} has no database on this machine; the back end's database is SQLite.");
             var b = new DbConnectionStringBuilder { ConnectionString = connectionString ?? "" };
             var s = new SqliteConnectionStringBuilder();
@@ -55,7 +55,7 @@ namespace FreeSql
             if (string.IsNullOrEmpty(s.DataSource))
                 throw new ArgumentException("FreeSql stand-in: the connection string names no Data Source (a SQLite file).");
             if (b.ContainsKey("Initial Catalog") || s.DataSource.Contains(","))
-                throw new NotSupportedException($"FreeSql stand-in: '{s.DataSource}' is a SQL Server; point Startup.connstr at a SQLite file (Data Source=path).");
+                throw new NotSupportedException($"FreeSql stand-in: '{s.DataSource}' is a SQL Server; point the connection string at a SQLite file (Data Source=path).");
             foreach (var key in new[] { "Mode", "Cache", "Foreign Keys" })
                 if (b.TryGetValue(key, out var v)) s[key] = v;
             if (b.TryGetValue("Connect Timeout", out var t)) s.DefaultTimeout = Convert.ToInt32(t);

@@ -202,6 +202,27 @@ namespace CsTests
             Assert.Equal(new[] { "a", "b" }, back.Select(t => t.Code));
         }
 
+        [Fact]
+        public void Products_of_the_other_pos_are_imported_with_their_chinese_names()
+        {
+            string file = Startup.connstr.Substring(12) + ".bohao";
+            string latin1(string s) => System.Text.Encoding.GetEncoding("iso-8859-1").GetString(System.Text.Encoding.GetEncoding("gb2312").GetBytes(s));
+            using (var c = new Microsoft.Data.Sqlite.SqliteConnection("Data Source=" + file))
+            using (var cmd = c.CreateCommand())
+            {
+                c.Open();
+                cmd.CommandText = "CREATE TABLE categories (ID int PRIMARY KEY, NombreES text); CREATE TABLE products (ID int PRIMARY KEY, CategoryID int, ProductName2 text);"
+                    + "INSERT INTO categories VALUES (1, @c); INSERT INTO products VALUES (1, 1, @p), (2, 1, NULL)";
+                cmd.Parameters.AddWithValue("@c", latin1("主食"));
+                cmd.Parameters.AddWithValue("@p", latin1("米饭"));
+                cmd.ExecuteNonQuery();
+            }
+            var rows = new DORVOLIO.Restaurant.Service.ExternalDatasService().BohaoProdtctRes("Data Source=" + file, "Categories").ToList();
+            Microsoft.Data.Sqlite.SqliteConnection.ClearAllPools();
+            System.IO.File.Delete(file);
+            Assert.Equal(new[] { ("主食", "米饭", 0.10f), ("主食", "", 0.10f) }, rows.Select(r => (r.CategoryName, r.ProductName2, r.Tax)));
+        }
+
         static T WaitFor<T>(Func<T> read) where T : class
         {
             for (int i = 0; i < 100; i++)

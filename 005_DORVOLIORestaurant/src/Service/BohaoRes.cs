@@ -9,6 +9,7 @@ namespace BohaoRes
         [Column(IsPrimary = true)]
         public int ID { get; set; }
         public int? CategoryID { get; set; }
+        public string ProductName2 { get; set; }
 
         [Navigate(nameof(CategoryID))]
         public CategoriesBohaoRes Categories { get; set; }
