@@ -27,7 +27,7 @@ Partial Public Class 控件
 
         Private Shared Sub RemoveFollowInfo(inst As Object, e As Object)
             Try
-                Dim a = KeepForm((inst))
+                Dim a = FindFollowInfo((inst))
                 If a IsNot Nothing Then
                     ' Walks backwards so the remaining indices stay valid if closing a mask takes
                     ' it out of the list.
@@ -42,7 +42,7 @@ Partial Public Class 控件
         End Sub
 
         Private Shared Sub RepositionFollowers(ByVal inst As Object, ByVal e As Object)
-            Dim a = KeepForm((inst))
+            Dim a = FindFollowInfo((inst))
             If a Is Nothing Then Exit Sub
             Dim pframe As WF.Form = Nothing
             Dim host As WF.Form = a.宿主窗体
@@ -88,7 +88,7 @@ Partial Public Class 控件
         End Function
 
         Private Shared Sub DetachFollowers(ByVal inst As Object, ByVal e As Object)
-            Dim a = KeepForm((inst))
+            Dim a = FindFollowInfo((inst))
             If a Is Nothing Then Exit Sub
             For Index As Integer = a.遮罩层集合.Count - 1 To 0 Step -1
                 a.遮罩层集合(Index).Visible = a.宿主窗体.Visible

@@ -321,7 +321,7 @@ Namespace ZENRILIN.神扩展
         ''' </summary>
         ''' <returns></returns>
         Public Function 捕捉Win32错误信息() As 系统信息.系统错误信息
-            Return GetLastError()
+            Return 系统信息.捕捉Win32错误信息()
         End Function
     End Module
 End Namespace
