@@ -57,7 +57,7 @@ Partial Friend Class CT图形图像
         Friend Function 提取显示文本(ByVal 代码文本A As String) As String
             Try
                 Me.代码文本 = 代码文本A
-                提取显示文本 = Me.取显示文本()
+                提取显示文本 = Me.显示文本
             Catch ex As Exception
                 提取显示文本 = ""
                 Exit Try
@@ -108,7 +108,7 @@ Partial Friend Class CT图形图像
                 ' called.
                 Me.LinkEditorList.Clear()
                 Me.LinkList.Clear()
-                Me.解析代码文本()
+                Me.LoadStrings()
                 Me.去除标签()
             End Set
         End Property
@@ -120,7 +120,7 @@ Partial Friend Class CT图形图像
             Try
                 For Each item As 数值调整 In ChValueList
                     For Each Rct As Rectangle In item.Bounds
-                        If Rct.矩形内是否包含目标点(Pt) Then
+                        If Rct.Contains(Pt) Then
                             Return item
                         End If
                     Next
@@ -146,8 +146,8 @@ Partial Friend Class CT图形图像
             Me._OffSet = 绘制区域.Location
             Me._绘制禁用颜色 = 绘制禁用灰色文本
             Me.代码文本 = _代码文本
-            Me.分析代码文本(_代码文本)
-            Me.绘制到Graphic(G, 禁止重设绘制区域)
+            Me.提取所有块样式(_代码文本)
+            Me.MakeOutBitmapToGraphic2(G, 禁止重设绘制区域)
         End Sub
         <System.ComponentModel.Description("在指定的Graphic上绘制指定文字,此方法不支持投影效果")> _
         Friend Sub 绘制到Graphic(ByVal G As Graphics, ByVal 绘制区域 As Rectangle, ByVal _代码文本 As String, ByVal _文字颜色 As Color, Optional ByVal 禁止重设绘制区域 As Boolean = True, Optional ByVal 绘制禁用灰色文本 As Boolean = False)
@@ -158,8 +158,8 @@ Partial Friend Class CT图形图像
             Me._OffSet = 绘制区域.Location
             Me.文字颜色 = _文字颜色
             Me.代码文本 = _代码文本
-            Me.分析代码文本(_代码文本)
-            Me.绘制到Graphic(G, 禁止重设绘制区域)
+            Me.提取所有块样式(_代码文本)
+            Me.MakeOutBitmapToGraphic2(G, 禁止重设绘制区域)
         End Sub
         Friend Sub 清理CHValue缓存()
             ChValueList.Clear()
@@ -177,8 +177,8 @@ Partial Friend Class CT图形图像
             Me.绘制描边 = True
             Me.描边颜色 = _描边颜色
             Me.代码文本 = _代码文本
-            Me.分析代码文本(_代码文本)
-            Me.绘制到Graphic(G, 禁止重设绘制区域)
+            Me.提取所有块样式(_代码文本)
+            Me.MakeOutBitmapToGraphic2(G, 禁止重设绘制区域)
         End Sub
         ''' <summary>
         ''' The canvas is reset to 1x1, not 0x0. Assigning an empty 代码文本 re-parses empty text and

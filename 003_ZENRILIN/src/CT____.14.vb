@@ -7,8 +7,8 @@ Partial Class CT图形图像
                     ' Links are tested in list order, so where rectangles overlap the earlier link
                     ' wins.
                     For Each M As 链接 In LinkList
-                        If M Is Nothing = False AndAlso M.坐标集 Is Nothing = False Then
-                            For Each ss As Rectangle In M.坐标集
+                        If M Is Nothing = False AndAlso M.Regions Is Nothing = False Then
+                            For Each ss As Rectangle In M.Regions
                                 ' Rectangle.Contains includes the left and top edges but not the
                                 ' right and bottom ones.
                                 If ss.Contains(P) Then
@@ -29,7 +29,7 @@ Partial Class CT图形图像
                 ' If the list or any region set is Nothing, the loop throws, and that is reported
                 ' as no hit.
                 For Each M As 链接编辑 In LinkEditorList
-                    For Each ss As Rectangle In M.编辑区域
+                    For Each ss As Rectangle In M.位置
                         If ss.Contains(P) Then Return M
                     Next
                 Next
@@ -42,7 +42,7 @@ Partial Class CT图形图像
             Try
                 If LinkImgList Is Nothing = False Then
                     For Each M As 图像链接 In LinkImgList
-                        Dim SSF As Rectangle = M.坐标区域
+                        Dim SSF As Rectangle = M.Area
                         If SSF.Contains(P) Then Return M
                     Next
                     Return Nothing

@@ -23,7 +23,7 @@ Partial Friend Class CT图形图像
                                 If UCase(.Description).StartsWith("<IMG />") Then
                                     .Description = Mid(.Description, 7)
                                 End If
-                                .Title = _GetLinesImg(wINI)
+                                .Title = GetLinktip(wINI)
                             Else
                                 .Source = Trim(Mid(aStr, 8))
                             End If
@@ -82,17 +82,17 @@ Partial Friend Class CT图形图像
                                 ' Mid is 1-based, and "<IMG SRC" is 8 characters long, so the
                                 ' source starts right after it.
                                 .Source = Mid(wINI(0), 9)
-                                .Picture = itv(.Source)
+                                .Picture = 找到当前项目中的资源(.Source)
                                 .Description = Trim(wINI(1))
                                 If UCase(.Description).StartsWith("<IMG />") Then
                                     .Description = Mid(.Description, 7)
                                 End If
                                 ' _GetLinesImg receives every comma field, including the source
                                 ' and description fields.
-                                .Title = _GetLinesImg(wINI)
+                                .Title = GetLinktip(wINI)
                             Else
                                 .Source = Trim(Mid(Str, 9))
-                                .Picture = itv(.Source)
+                                .Picture = 找到当前项目中的资源(.Source)
                             End If
                         End With
                     End If

@@ -20,7 +20,7 @@ Partial Friend Class CT图形图像
                         Case 3
                             For i = 0 To 2
                                 If Not IsNumeric(列表(i)) Then
-                                    Return Me.默认颜色
+                                    Return Me.文字颜色
                                 End If
                             Next
                             ' Three parts give a fully opaque colour. FromArgb throws for any part
@@ -30,16 +30,16 @@ Partial Friend Class CT图形图像
                         Case 4
                             For i = 0 To 3
                                 If Not IsNumeric(列表(i)) Then
-                                    Return Me.默认颜色
+                                    Return Me.文字颜色
                                 End If
                             Next
                             Return System.Drawing.Color.FromArgb(CInt(列表(0)), CInt(列表(1)), CInt(列表(2)), CInt(列表(3)))
                     End Select
                 Else
-                    Return Me.默认颜色
+                    Return Me.文字颜色
                 End If
             Catch ex As Exception
-                Return Me.默认颜色
+                Return Me.文字颜色
             End Try
         End Function
 

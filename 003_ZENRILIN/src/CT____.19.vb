@@ -47,7 +47,7 @@ Namespace ZENRILIN
                             .Minimum = CDbl(ss数组(3).Trim)
                             .Maximum = CDbl(ss数组(4).Trim)
                             .Value = CDbl(ss数组(5).Trim)
-                            .Label = _Get调整标签(ss数组)
+                            .Label = GetLinktip(ss数组)
                         End With
                     Catch
                     End Try

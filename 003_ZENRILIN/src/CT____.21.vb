@@ -26,9 +26,9 @@ Partial Friend Class CT图形图像
                     For m As Integer = 0 To Lk.Prefix.Count - 1 Step 1
                         ' The near-unbounded layout rectangle keeps GDI+ from wrapping or clipping
                         ' the measured text.
-                        Dim Rcs() As Region = G.MeasureCharacterRanges(CStr(Lk.Prefix(m)), Me.原图字体, New RectangleF(0, 0, Integer.MaxValue, Integer.MaxValue), sf)
+                        Dim Rcs() As Region = G.MeasureCharacterRanges(CStr(Lk.Prefix(m)), Me.字体, New RectangleF(0, 0, Integer.MaxValue, Integer.MaxValue), sf)
                         If CStr(Lk.Prefix(m)) = "" AndAlso i <> Me._OffSet.X Then
-                            j = j + SS.Height + Me.行高 + 2
+                            j = j + SS.Height + Me.字符行距 + 2
                             i = Me._OffSet.X + 2
                             Continue For
                         End If
@@ -40,18 +40,18 @@ Partial Friend Class CT图形图像
                         Dim y_ = j - 2
                         Dim w_ = SS.Width + 4
                         ' The last entry gets no trailing spacing.
-                        If m >= Lk.Prefix.Count - 1 Then w_ = w_ + 0 Else w_ = w_ + Me.横间距
+                        If m >= Lk.Prefix.Count - 1 Then w_ = w_ + 0 Else w_ = w_ + Me.字符间距
                         Dim h_ = SS.Height + 4
                         Lk.Bounds.Add(New Rectangle(x_, y_, w_, h_))
                         ' Wraps only when _NextLine is set and about two glyph widths plus spacing
                         ' no longer fit.
-                        If i + SS.Width * 2 + Me.横间距 < Me.图片大小.Width - 1 - Me.横间距 + Me._OffSet.X OrElse Not Me._NextLine Then
-                            i = i + SS.Width + Me.横间距
+                        If i + SS.Width * 2 + Me.字符间距 < Me.画布尺寸.Width - 1 - Me.字符间距 + Me._OffSet.X OrElse Not Me._NextLine Then
+                            i = i + SS.Width + Me.字符间距
                         Else
-                            j = j + SS.Height + Me.行高 + 2
+                            j = j + SS.Height + Me.字符行距 + 2
                             i = Me._OffSet.X
                             ' Entries after the image bottom get no rectangle.
-                            If j >= Me.图片大小.Height + Me._OffSet.Y Then Exit For
+                            If j >= Me.画布尺寸.Height + Me._OffSet.Y Then Exit For
                         End If
                     Next
                 End Using
@@ -109,12 +109,12 @@ Partial Friend Class CT图形图像
                 Dim b As String = "" & x
                 Dim e As New 文本块
                 With e
-                    Dim i As String = CommandLine(b, "")
+                    Dim i As String = 提取值(b, "")
                     .可见 = String.IsNullOrEmpty(i) OrElse i.ToLower = ""
-                    i = CommandLine(b, "")
+                    i = 提取值(b, "")
                     ._name = i
-                    If .Name.为空(True) Then Exit Sub
-                    Dim k As 文本块 = 块列表.第一个(Function(z) z.Name = .Name)
+                    If String.IsNullOrWhiteSpace(.名称) Then Exit Sub
+                    Dim k As 文本块 = 块列表.第一个(Function(z) z.名称 = .名称)
                     If k.不存在 Then
                         块列表.添加(e, False)
                         ' Only newly added blocks are subscribed, so a duplicate name never adds a

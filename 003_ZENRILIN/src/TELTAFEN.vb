@@ -40,23 +40,23 @@ Namespace ZENRILIN
                         ' "simsun", lowercased and without spaces.
                         Return da.Substring(5)
                     Else
-                        ' A token without the code, or a null one, falls back to the stored Tag.
-                        Return Me.Tag
+                        ' A token without the code, or a null one, falls back to the current font's name.
+                        Return Me.字体.Name
                     End If
                 Catch ex As Exception
-                    Return Me.Tag
+                    Return Me.字体.Name
                 End Try
             End Function
             Private Function IsCode(ByVal S As String) As Boolean
                 Try
-                    If _IsCode01(S) OrElse _IsCode02(S) OrElse _IsCode03(S) OrElse _IsCode04(S) OrElse
-                        _IsCode05(S) OrElse _IsCode06(S) OrElse _IsCode07(S) OrElse _IsCode08(S) OrElse
-                        _IsCode07(S) OrElse _IsCode09(S) OrElse _IsCode10(S) OrElse _IsCode11(S) OrElse
-                        _IsCode12(S) OrElse _IsCode13(S) OrElse _IsCode14(S) OrElse _IsCode15(S) OrElse
-                        _IsCode16(S) OrElse _IsCode17(S) OrElse _IsCode18(S) OrElse _IsCode19(S) OrElse
-                        _IsCode20(S) OrElse _IsCode21(S) OrElse _IsCode22(S) OrElse _IsCode23(S) OrElse
-                        _IsCode24(S) OrElse _IsCode25(S) OrElse _IsCode26(S) OrElse _IsCode27(S) OrElse
-                        _IsCode28(S) OrElse _IsCode29(S) Then
+                    If _IsFont(S) OrElse _IsFontEnd(S) OrElse _IsColor(S) OrElse _IsColorEnd(S) OrElse
+                        _IsBold(S) OrElse _IsBoldEnd(S) OrElse _IsItalic(S) OrElse _IsItalicEnd(S) OrElse
+                        _IsUnderline(S) OrElse _IsUnderlineEnd(S) OrElse _IsLink(S) OrElse _IsLinkEnd(S) OrElse
+                        _IsLinkEditor(S) OrElse _IsLinkEditorEnd(S) OrElse _Is调整控件(S) OrElse _IsLinkImg(S) OrElse
+                        _IsLinksImg(S) OrElse _IsSImage(S) OrElse _IsImage(S) OrElse _IsOffsetX(S) OrElse
+                        _IsOffsetY(S) OrElse _IsLineA(S) OrElse _IsLineB(S) OrElse _IsLineC(S) OrElse
+                        _IsLineD(S) OrElse _IsCenterStart(S) OrElse _IsCenterEnd(S) OrElse _Is块(S) OrElse
+                        _Is块End(S) Then
                         Return True
                     End If
                     Return False

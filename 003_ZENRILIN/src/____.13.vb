@@ -3,7 +3,7 @@ Imports System.Drawing.Drawing2D
 Imports System.Text
 
 Namespace ZENRILIN
-    Partial Public Class 图形图像
+    Partial Friend Class CT图形图像
         Partial Public Class 彩色文字图像
 
             ''' <summary>
@@ -67,17 +67,17 @@ Namespace ZENRILIN
                 Try
                     state = New RenderState(state)
                     _ImgsRct.Clear()
-                    _Color = ForeColor
+                    _Color = 文字颜色
                     If _绘制禁用颜色 Then
                         _Color = _禁用文本颜色
                     End If
                     drawX = _OffSet.X
                     drawY = _OffSet.Y
                     If DS表格行居中对齐 Then
-                        rowHeight = MeasureText(IntConstOps.KMPqk3wUM(11386, IntConstOps.CIGTaprou), TextFont, Integer.MaxValue, 2).Height
-                        ' Rows are centred in _GRct by the height of one sample row. For example,
+                        rowHeight = MeasureColoredText(IntConstOps.KMPqk3wUM(11386, IntConstOps.CIGTaprou), 字体, Integer.MaxValue, 2).Height
+                        ' Rows are centred in _drawRegion by the height of one sample row. For example,
                         ' a row of 20 in a height of 100 with top 10 gives drawY = 50.
-                        drawY = CInt((_GRct.Height - rowHeight) / 2 + _GRct.Top)
+                        drawY = CInt((_drawRegion.Height - rowHeight) / 2 + _drawRegion.Top)
                     End If
                     ' The link and image lists are rebuilt on every pass, so they hold only what
                     ' this pass drew.
@@ -86,14 +86,14 @@ Namespace ZENRILIN
                     所有行Y坐标位置.Clear()
                     所有行Y坐标位置.Add(0)
                     ' Width is fixed to the control. Height is worked out as text is laid out.
-                    textSize = New Size(Me.Size.Width, 0)
+                    textSize = New Size(Me.画布尺寸.Width, 0)
                     lineCount = 1
                     G.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
                     G.CompositingQuality = CompositingQuality.HighQuality
                     _OutputText = ""
-                    ' The working font starts from TextFont on every pass, so style tags from an
+                    ' The working font starts from 字体 on every pass, so style tags from an
                     ' earlier pass do not carry over.
-                    TextFont2 = TextFont
+                    TextFont2 = 字体
                     Using SF As New StringFormat
                         SF.Alignment = StringAlignment.Near
                         SF.LineAlignment = StringAlignment.Near
@@ -112,18 +112,18 @@ Namespace ZENRILIN
                             valueEditorPending = False
                             state.Block = _items(index)
                             ' Items with both tag and text empty are skipped and change nothing.
-                            If state.Block.Tag.Length <> 0 OrElse state.Block.Text.Length <> 0 Then
-                                G.TextRenderingHint = TextRenderingHint
+                            If state.Block.Key.Length <> 0 OrElse state.Block.Value.Length <> 0 Then
+                                G.TextRenderingHint = 文字清晰度
                                 '处理标识符
-                                If IsColorTag(state.Block.Tag) Then
-                                    _Color = GetTagColor(state.Block.Tag)
+                                If _IsColor(state.Block.Key) Then
+                                    _Color = _GetColor(state.Block.Key)
                                     If _绘制禁用颜色 Then
                                         _Color = _禁用文本颜色
                                     End If
                                     _ColorStart = True
-                                ElseIf IsBackColorTag(state.Block.Tag) Then
+                                ElseIf IsBackColorTag(state.Block.Key) Then
                                     _BgColorStart = True
-                                    _BgColor = GetTagColor(state.Block.Tag)
+                                    _BgColor = _GetColor(state.Block.Key)
                                     If _绘制禁用颜色 Then
                                         ' Disabled backgrounds become the mean of R, G and B, with
                                         ' integer division and alpha kept. For example, 200, 100
@@ -134,8 +134,8 @@ Namespace ZENRILIN
                                         gray += _BgColor.B
                                         _BgColor = Color.FromArgb(_BgColor.A, gray \ 3, gray \ 3, gray \ 3)
                                     End If
-                                ElseIf IsColorEndTag(state.Block.Tag) Then
-                                    _Color = ForeColor
+                                ElseIf _IsColorEnd(state.Block.Key) Then
+                                    _Color = 文字颜色
                                     If _绘制禁用颜色 Then
                                         _Color = _禁用文本颜色
                                     End If
@@ -145,80 +145,80 @@ Namespace ZENRILIN
                                     ' which ends the whole render through the outer Catch.
                                     _Color = Color.FromArgb(CInt(_文字透明度 * 255.0F), _Color)
                                     _ColorStart = False
-                                ElseIf IsBlockStartTag(state.Block.Tag) Then
+                                ElseIf _Is块(state.Block.Key) Then
                                     ' The first block in 块列表 matching the current tag controls
                                     ' visibility. If no block matches, the content is hidden.
-                                    currentBlock = 神扩展.神扩展.第一个(Of 文本块)(块列表, AddressOf state.MatchesBlock)
-                                    blockVisible = currentBlock IsNot Nothing AndAlso currentBlock.Visible
-                                ElseIf IsBlockEndTag(state.Block.Tag) Then
+                                    currentBlock = 神扩展.神扩展.第一个(Of 文本块)(DirectCast(块列表, ICollection(Of 文本块)), AddressOf state.MatchesBlock)
+                                    blockVisible = currentBlock IsNot Nothing AndAlso currentBlock.可见
+                                ElseIf _Is块End(state.Block.Key) Then
                                     currentBlock = Nothing
-                                ElseIf IsColorEndTag(state.Block.Tag) Then
-                                    _Color = ForeColor
+                                ElseIf _IsColorEnd(state.Block.Key) Then
+                                    _Color = 文字颜色
                                     If _绘制禁用颜色 Then
                                         _Color = _禁用文本颜色
                                     End If
                                     _ColorStart = False
-                                ElseIf IsBoldTag(state.Block.Tag) Then
+                                ElseIf _IsBold(state.Block.Key) Then
                                     _Bold = True
                                     ' Start tags set the style bit with Or, and end tags flip it
                                     ' with Xor, so an end tag clears the style only when the style
                                     ' is currently set.
                                     TextFont2 = New Font(TextFont2.FontFamily, TextFont2.Size, TextFont2.Style Or FontStyle.Bold)
-                                ElseIf IsBoldEndTag(state.Block.Tag) Then
+                                ElseIf _IsBoldEnd(state.Block.Key) Then
                                     _Bold = False
                                     TextFont2 = New Font(TextFont2.FontFamily, TextFont2.Size, TextFont2.Style Xor FontStyle.Bold)
-                                ElseIf IsItalicTag(state.Block.Tag) Then
+                                ElseIf _IsItalic(state.Block.Key) Then
                                     _Italic = True
                                     TextFont2 = New Font(TextFont2.FontFamily, TextFont2.Size, TextFont2.Style Or FontStyle.Italic)
-                                ElseIf IsItalicEndTag(state.Block.Tag) Then
+                                ElseIf _IsItalicEnd(state.Block.Key) Then
                                     _Italic = False
                                     TextFont2 = New Font(TextFont2.FontFamily, TextFont2.Size, TextFont2.Style Xor FontStyle.Italic)
-                                ElseIf IsUnderlineTag(state.Block.Tag) Then
+                                ElseIf _IsUnderline(state.Block.Key) Then
                                     _Underline = True
                                     TextFont2 = New Font(TextFont2.FontFamily, TextFont2.Size, TextFont2.Style Or FontStyle.Underline)
-                                ElseIf IsUnderlineEndTag(state.Block.Tag) Then
+                                ElseIf _IsUnderlineEnd(state.Block.Key) Then
                                     _Underline = False
                                     TextFont2 = New Font(TextFont2.FontFamily, TextFont2.Size, TextFont2.Style Xor FontStyle.Underline)
-                                ElseIf IsLinkTag(state.Block.Tag) Then
+                                ElseIf _IsLink(state.Block.Key) Then
                                     _Link = True
-                                ElseIf IsLinkEndTag(state.Block.Tag) Then
+                                ElseIf _IsLinkEnd(state.Block.Key) Then
                                     _Link = False
-                                ElseIf IsLinkEditorTag(state.Block.Tag) Then
+                                ElseIf _IsLinkEditor(state.Block.Key) Then
                                     _LinkEditor = True
-                                ElseIf IsLinkEditorEndTag(state.Block.Tag) Then
+                                ElseIf _IsLinkEditorEnd(state.Block.Key) Then
                                     _LinkEditor = False
-                                ElseIf IsFontTag(state.Block.Tag) Then
-                                    TextFont2 = New Font(GetFontName(state.Block.Tag), TextFont2.Size, TextFont2.Style)
+                                ElseIf _IsFont(state.Block.Key) Then
+                                    TextFont2 = New Font(_GetFont(state.Block.Key), TextFont2.Size, TextFont2.Style)
                                     _FontStart = True
-                                ElseIf IsFontEndTag(state.Block.Tag) Then
+                                ElseIf _IsFontEnd(state.Block.Key) Then
                                     _FontStart = False
-                                    ' Going back to TextFont also drops any bold, italic or
+                                    ' Going back to 字体 also drops any bold, italic or
                                     ' underline added since the font tag.
-                                    TextFont2 = TextFont
-                                ElseIf IsLineTag(state.Block.Tag) Then
+                                    TextFont2 = 字体
+                                ElseIf _IsLineA(state.Block.Key) Then
                                     drawLine = True
-                                ElseIf IsValueEditorTag(state.Block.Tag) Then
+                                ElseIf _Is调整控件(state.Block.Key) Then
                                     valueEditorPending = True
-                                ElseIf IsTabTag(state.Block.Tag) Then
+                                ElseIf _IsOffsetX(state.Block.Key) Then
                                     ' The tab position is the text after the first separator in
                                     ' the tag, taken relative to _OffSet.X. A non-numeric value
                                     ' leaves drawX unchanged. For example, offset 5 and tab 100
                                     ' give 105. If that is not left of width - 1, the tab starts a
                                     ' new line instead, using the height of the last measured
                                     ' character.
-                                    tabValue = state.Block.Tag.Substring(state.Block.Tag.IndexOf(IntConstOps.KMPqk3wUM(1034, IntConstOps.CIGTaprou)) + 1)
+                                    tabValue = state.Block.Key.Substring(state.Block.Key.IndexOf(IntConstOps.KMPqk3wUM(1034, IntConstOps.CIGTaprou)) + 1)
                                     If IsNumeric(Trim(tabValue)) Then
                                         tabX = CInt(Trim(tabValue))
                                         tabX += _OffSet.X
-                                        If tabX < Me.Size.Width - 1 Then
+                                        If tabX < Me.画布尺寸.Width - 1 Then
                                             drawX = tabX
                                         Else
                                             lineCount += 1
-                                            drawY += charSize.Height + RowSpace
+                                            drawY += charSize.Height + 字符行距
                                             drawX = _OffSet.X
                                             ' Stop once the next line would start below the
                                             ' visible area. This exits the whole item loop.
-                                            If drawY >= Me.Size.Height + _OffSet.Y Then
+                                            If drawY >= Me.画布尺寸.Height + _OffSet.Y Then
                                                 Exit For
                                             End If
                                         End If
@@ -228,7 +228,7 @@ Namespace ZENRILIN
                                 ' Tags inside a hidden block have already been applied above, so
                                 ' colour, font and link state still change even though nothing in
                                 ' the block is drawn.
-                                If 神扩展.神扩展.存在(Of 文本块)(currentBlock) AndAlso Not currentBlock.Visible Then
+                                If 神扩展.神扩展.存在(Of 文本块)(currentBlock) AndAlso Not currentBlock.可见 Then
                                     Continue For
                                 End If
 
@@ -237,12 +237,12 @@ Namespace ZENRILIN
                                     ' row height. The rule runs from after that width to the right
                                     ' edge, at half height minus 1. The current text height is
                                     ' recorded as the start of a new line.
-                                    charBounds = G.MeasureCharacterRanges(IntConstOps.KMPqk3wUM(30072, IntConstOps.CIGTaprou), TextFont, New RectangleF(0, 0, Integer.MaxValue, Integer.MaxValue), SF)(0).GetBounds(G)
+                                    charBounds = G.MeasureCharacterRanges(IntConstOps.KMPqk3wUM(30072, IntConstOps.CIGTaprou), 字体, New RectangleF(0, 0, Integer.MaxValue, Integer.MaxValue), SF)(0).GetBounds(G)
                                     charSizeF = charBounds.Size
                                     charSize = charSizeF.ToSize()
-                                    lineColor = GetLineColor(state.Block.Tag)
-                                    lineWidth = GetLineWidth(state.Block.Tag)
-                                    G.DrawLine(New Pen(lineColor, lineWidth), New Point(drawX + charSize.Width + WordSpace, CInt(drawY + charSize.Height / 2 - 1)), New Point(Me.Size.Width - 1, CInt(drawY + charSize.Height / 2 - 1)))
+                                    lineColor = GetLineAColor(state.Block.Key)
+                                    lineWidth = getLineAWidth(state.Block.Key)
+                                    G.DrawLine(New Pen(lineColor, lineWidth), New Point(drawX + charSize.Width + 字符间距, CInt(drawY + charSize.Height / 2 - 1)), New Point(Me.画布尺寸.Width - 1, CInt(drawY + charSize.Height / 2 - 1)))
                                     drawX = _OffSet.X
                                     所有行Y坐标位置.Add(textSize.Height)
                                     drawLine = False
@@ -259,44 +259,44 @@ Namespace ZENRILIN
                                             ' while the editor has no Owner. The editor's value is
                                             ' put before the block text with a prefix. Any failure
                                             ' leaves the text unchanged, and drawing goes on.
-                                            Dim valueEditor As 数值调整 = FindValueEditor(state.Block.Tag)
+                                            Dim valueEditor As 数值调整 = _Find调整控件(state.Block.Key)
                                             If valueEditor Is Nothing Then
-                                                valueEditor = CreateValueEditor(state.Block.Tag)
+                                                valueEditor = _Get调整控件(state.Block.Key)
                                             End If
-                                            If valueEditor.Owner Is Nothing Then
-                                                valueEditor.Host = 宿主
-                                                valueEditor.Initialize()
+                                            If valueEditor.TargetControl Is Nothing Then
+                                                valueEditor.TargetControl = 宿主
+                                                valueEditor.ResolveBoundProperty()
                                             End If
-                                            DrawValueEditor(G, valueEditor, drawX, drawY)
+                                            GetChValueRects(G, valueEditor, drawX, drawY)
                                             ChValueList.Add(valueEditor)
-                                            state.Block.Text = IntConstOps.KMPqk3wUM(2362, IntConstOps.CIGTaprou) & valueEditor.Value & state.Block.Text
+                                            state.Block.Value = IntConstOps.KMPqk3wUM(2362, IntConstOps.CIGTaprou) & valueEditor.Value & state.Block.Value
                                         Catch ex As Exception
                                         End Try
                                         valueEditorPending = False
                                     End If
 
                                     '请求的图像
-                                    If IsImageTag(state.Block.Tag) Then
+                                    If _IsImage(state.Block.Key) Then
                                         img = Nothing
                                         imgInfo = New 图像信息
                                         With imgInfo
-                                            imgTag = state.Block.Tag
+                                            imgTag = state.Block.Key
                                             If LCase(imgTag).Contains(IntConstOps.KMPqk3wUM(30078, IntConstOps.CIGTaprou)) Then
                                                 imgRest = imgTag.Substring(imgTag.IndexOf(IntConstOps.KMPqk3wUM(1034, IntConstOps.CIGTaprou)) + 1)
-                                                .Name = Trim(imgRest.Substring(0, imgRest.IndexOf(IntConstOps.KMPqk3wUM(2764, IntConstOps.CIGTaprou))))
-                                                .Args = imgTag.Substring(imgTag.IndexOf(IntConstOps.KMPqk3wUM(30078, IntConstOps.CIGTaprou)) + 5)
+                                                .Caption = Trim(imgRest.Substring(0, imgRest.IndexOf(IntConstOps.KMPqk3wUM(2764, IntConstOps.CIGTaprou))))
+                                                .Path = imgTag.Substring(imgTag.IndexOf(IntConstOps.KMPqk3wUM(30078, IntConstOps.CIGTaprou)) + 5)
                                             ElseIf imgTag.Contains(IntConstOps.KMPqk3wUM(2764, IntConstOps.CIGTaprou)) Then
-                                                .Name = Trim(imgTag.Substring(0, imgTag.IndexOf(IntConstOps.KMPqk3wUM(2764, IntConstOps.CIGTaprou))))
+                                                .Caption = Trim(imgTag.Substring(0, imgTag.IndexOf(IntConstOps.KMPqk3wUM(2764, IntConstOps.CIGTaprou))))
                                             Else
-                                                .Name = Trim(imgTag.Substring(imgTag.IndexOf(IntConstOps.KMPqk3wUM(1034, IntConstOps.CIGTaprou)) + 1))
+                                                .Caption = Trim(imgTag.Substring(imgTag.IndexOf(IntConstOps.KMPqk3wUM(1034, IntConstOps.CIGTaprou)) + 1))
                                             End If
                                         End With
-                                        drawX += WordSpace
-                                        RaiseEvent 请求Img元素(imgInfo.Key, img)
+                                        drawX += 字符间距
+                                        RaiseEvent 请求Img元素(imgInfo.Caption, img)
                                         ' When img is still Nothing after the event, only the
-                                        ' WordSpace advance from above remains.
+                                        ' 字符间距 advance from above remains.
                                         If img IsNot Nothing Then
-                                            imgSize = GetTagSize(state.Block.Tag)
+                                            imgSize = _GetImageSize(state.Block.Key)
                                             ' A zero tag size keeps the bitmap's own size.
                                             ' Otherwise the image is scaled into a new bitmap of
                                             ' the tag size, and the scratch bitmap is disposed
@@ -311,18 +311,18 @@ Namespace ZENRILIN
                                                 img = CType(sizedImg.Clone(), Bitmap)
                                                 sizedImg.Dispose()
                                             End If
-                                            charBounds = G.MeasureCharacterRanges(IntConstOps.KMPqk3wUM(30072, IntConstOps.CIGTaprou), TextFont, New RectangleF(0, 0, Integer.MaxValue, Integer.MaxValue), SF)(0).GetBounds(G)
+                                            charBounds = G.MeasureCharacterRanges(IntConstOps.KMPqk3wUM(30072, IntConstOps.CIGTaprou), 字体, New RectangleF(0, 0, Integer.MaxValue, Integer.MaxValue), SF)(0).GetBounds(G)
                                             charSizeF = charBounds.Size
                                             charSize = charSizeF.ToSize()
-                                            drawX += img.Width + WordSpace + 2
-                                            If drawX >= Me.Size.Width - 1 Then
+                                            drawX += img.Width + 字符间距 + 2
+                                            If drawX >= Me.画布尺寸.Width - 1 Then
                                                 drawX = _OffSet.X
-                                                drawY += charSize.Height + RowSpace
+                                                drawY += charSize.Height + 字符行距
                                             End If
                                             ' Images are centred vertically on the text row, so an
                                             ' image taller than the row extends above drawY.
                                             imgY = CInt(drawY + (charSize.Height - img.Height) / 2)
-                                            drawX += WordSpace - img.Width - 2
+                                            drawX += 字符间距 - img.Width - 2
                                             ' After a wrap, drawX is _OffSet.X, and the step back
                                             ' on the line above would put it left of the margin,
                                             ' so it is clamped back to the left edge.
@@ -333,7 +333,7 @@ Namespace ZENRILIN
                                             ' Bounds are stored and the image is added to _ImgsRct
                                             ' before 创建图像 is raised, so handlers and hit testing
                                             ' see the final position.
-                                            imgInfo.Bounds = imgRect
+                                            imgInfo.Region = imgRect
                                             _ImgsRct.Add(imgInfo)
                                             RaiseEvent 创建图像(imgInfo)
                                             ' When redraw areas may be reset, the clip is narrowed
@@ -343,9 +343,9 @@ Namespace ZENRILIN
                                             If Not 禁止重设绘制区域 Then
                                                 G.Clip = New Region(New Rectangle(imgRect.X - 2, imgRect.Y - 2, imgRect.Width + 4, imgRect.Height + 4))
                                             End If
-                                            G.SmoothingMode = SmoothingMode
+                                            G.SmoothingMode = 图像清晰度
                                             G.DrawImage(img, imgRect, New Rectangle(0, 0, img.Width, img.Height), GraphicsUnit.Pixel)
-                                            drawX += WordSpace + img.Width + 2
+                                            drawX += 字符间距 + img.Width + 2
                                             ' The bitmap is disposed after drawing. When no resize
                                             ' happened, this is the bitmap the event handler
                                             ' supplied, so a handler must not keep using it.
@@ -354,25 +354,25 @@ Namespace ZENRILIN
                                     End If
 
                                     '直接读取的图像
-                                    If IsImageFileTag(state.Block.Tag) Then
+                                    If _IsSImage(state.Block.Key) Then
                                         fileImg = Nothing
                                         fileImgInfo = New 图像信息
                                         With fileImgInfo
-                                            fileImgTag = state.Block.Tag
+                                            fileImgTag = state.Block.Key
                                             If LCase(fileImgTag).Contains(IntConstOps.KMPqk3wUM(30078, IntConstOps.CIGTaprou)) Then
                                                 fileImgRest = fileImgTag.Substring(fileImgTag.IndexOf(IntConstOps.KMPqk3wUM(1034, IntConstOps.CIGTaprou)) + 1)
-                                                .Name = Trim(fileImgRest.Substring(0, fileImgRest.IndexOf(IntConstOps.KMPqk3wUM(2764, IntConstOps.CIGTaprou))))
-                                                .Args = fileImgTag.Substring(fileImgTag.IndexOf(IntConstOps.KMPqk3wUM(30078, IntConstOps.CIGTaprou)) + 5)
+                                                .Caption = Trim(fileImgRest.Substring(0, fileImgRest.IndexOf(IntConstOps.KMPqk3wUM(2764, IntConstOps.CIGTaprou))))
+                                                .Path = fileImgTag.Substring(fileImgTag.IndexOf(IntConstOps.KMPqk3wUM(30078, IntConstOps.CIGTaprou)) + 5)
                                             ElseIf fileImgTag.Contains(IntConstOps.KMPqk3wUM(2764, IntConstOps.CIGTaprou)) Then
-                                                .Name = Trim(fileImgTag.Substring(0, fileImgTag.IndexOf(IntConstOps.KMPqk3wUM(2764, IntConstOps.CIGTaprou))))
+                                                .Caption = Trim(fileImgTag.Substring(0, fileImgTag.IndexOf(IntConstOps.KMPqk3wUM(2764, IntConstOps.CIGTaprou))))
                                             Else
-                                                .Name = Trim(fileImgTag.Substring(fileImgTag.IndexOf(IntConstOps.KMPqk3wUM(1034, IntConstOps.CIGTaprou)) + 1))
+                                                .Caption = Trim(fileImgTag.Substring(fileImgTag.IndexOf(IntConstOps.KMPqk3wUM(1034, IntConstOps.CIGTaprou)) + 1))
                                             End If
                                         End With
-                                        drawX += WordSpace
-                                        fileImg = GetTagImage(state.Block.Tag)
+                                        drawX += 字符间距
+                                        fileImg = _GetSImage(state.Block.Key)
                                         If fileImg IsNot Nothing Then
-                                            fileImgSize = GetTagSize(state.Block.Tag)
+                                            fileImgSize = _GetImageSize(state.Block.Key)
                                             If fileImgSize <> New Size(0, 0) Then
                                                 sizedFileImg = New Bitmap(fileImgSize.Width, fileImgSize.Height)
                                                 Using fileImgGraphics As Graphics = Graphics.FromImage(sizedFileImg)
@@ -383,130 +383,130 @@ Namespace ZENRILIN
                                                 fileImg = CType(sizedFileImg.Clone(), Bitmap)
                                                 sizedFileImg.Dispose()
                                             End If
-                                            charBounds = G.MeasureCharacterRanges(IntConstOps.KMPqk3wUM(30072, IntConstOps.CIGTaprou), TextFont, New RectangleF(0, 0, Integer.MaxValue, Integer.MaxValue), SF)(0).GetBounds(G)
+                                            charBounds = G.MeasureCharacterRanges(IntConstOps.KMPqk3wUM(30072, IntConstOps.CIGTaprou), 字体, New RectangleF(0, 0, Integer.MaxValue, Integer.MaxValue), SF)(0).GetBounds(G)
                                             charSizeF = charBounds.Size
                                             charSize = charSizeF.ToSize()
-                                            drawX += fileImg.Width + WordSpace + 2
-                                            If drawX >= Me.Size.Width - 1 Then
+                                            drawX += fileImg.Width + 字符间距 + 2
+                                            If drawX >= Me.画布尺寸.Width - 1 Then
                                                 drawX = _OffSet.X
-                                                drawY += charSize.Height + RowSpace
+                                                drawY += charSize.Height + 字符行距
                                             End If
                                             fileImgY = CInt(drawY + (charSize.Height - fileImg.Height) / 2)
-                                            drawX += WordSpace - fileImg.Width - 2
+                                            drawX += 字符间距 - fileImg.Width - 2
                                             If drawX < _OffSet.X Then
                                                 drawX = _OffSet.X
                                             End If
                                             fileImgRect = New Rectangle(drawX, fileImgY, fileImg.Width, fileImg.Height)
-                                            fileImgInfo.Bounds = fileImgRect
+                                            fileImgInfo.Region = fileImgRect
                                             _ImgsRct.Add(fileImgInfo)
                                             RaiseEvent 创建图像(fileImgInfo)
                                             If Not 禁止重设绘制区域 Then
                                                 G.Clip = New Region(New Rectangle(fileImgRect.X - 2, fileImgRect.Y - 2, fileImgRect.Width + 4, fileImgRect.Height + 4))
                                             End If
-                                            G.SmoothingMode = SmoothingMode
+                                            G.SmoothingMode = 图像清晰度
                                             G.DrawImage(fileImg, fileImgRect, New Rectangle(0, 0, fileImg.Width, fileImg.Height), GraphicsUnit.Pixel)
-                                            drawX += WordSpace + fileImg.Width + 2
+                                            drawX += 字符间距 + fileImg.Width + 2
                                             fileImg.Dispose()
                                         End If
                                     End If
 
                                     '请求的链接图像
-                                    If IsLinkImageTag(state.Block.Tag) Then
+                                    If _IsLinkImg(state.Block.Key) Then
                                         Try
-                                            linkImg = GetLinkImage(state.Block.Tag)
+                                            linkImg = _GetLinkImg(state.Block.Key)
                                             ' Continue For skips everything else for this item,
                                             ' including its text and its contribution to
                                             ' _OutputText.
                                             If linkImg Is Nothing Then
                                                 Continue For
                                             End If
-                                            drawX += WordSpace
-                                            RaiseEvent 请求Img元素(linkImg.Key, linkImg.ImageValue)
-                                            If linkImg.Image IsNot Nothing Then
-                                                linkImgSize = GetTagSize(state.Block.Tag)
+                                            drawX += 字符间距
+                                            RaiseEvent 请求Img元素(linkImg.Source, linkImg.Picture)
+                                            If linkImg.Picture IsNot Nothing Then
+                                                linkImgSize = _GetImageSize(state.Block.Key)
                                                 If linkImgSize <> New Size(0, 0) Then
                                                     sizedLinkImg = New Bitmap(linkImgSize.Width, linkImgSize.Height)
                                                     Using linkImgGraphics As Graphics = Graphics.FromImage(sizedLinkImg)
                                                         linkImgGraphics.Clip = New Region(New Rectangle(0, 0, linkImgSize.Width, linkImgSize.Height))
                                                         linkImgGraphics.CompositingQuality = CompositingQuality.HighQuality
-                                                        linkImgGraphics.DrawImage(linkImg.ImageValue, New Rectangle(0, 0, linkImgSize.Width, linkImgSize.Height), New Rectangle(0, 0, linkImg.ImageValue.Width, linkImg.ImageValue.Height), GraphicsUnit.Pixel)
+                                                        linkImgGraphics.DrawImage(linkImg.Picture, New Rectangle(0, 0, linkImgSize.Width, linkImgSize.Height), New Rectangle(0, 0, linkImg.Picture.Width, linkImg.Picture.Height), GraphicsUnit.Pixel)
                                                     End Using
-                                                    linkImg.ImageValue = CType(sizedLinkImg.Clone(), Bitmap)
+                                                    linkImg.Picture = CType(sizedLinkImg.Clone(), Bitmap)
                                                     sizedLinkImg.Dispose()
                                                 End If
-                                                charBounds = G.MeasureCharacterRanges(IntConstOps.KMPqk3wUM(30072, IntConstOps.CIGTaprou), TextFont, New RectangleF(0, 0, Integer.MaxValue, Integer.MaxValue), SF)(0).GetBounds(G)
+                                                charBounds = G.MeasureCharacterRanges(IntConstOps.KMPqk3wUM(30072, IntConstOps.CIGTaprou), 字体, New RectangleF(0, 0, Integer.MaxValue, Integer.MaxValue), SF)(0).GetBounds(G)
                                                 charSizeF = charBounds.Size
                                                 charSize = charSizeF.ToSize()
-                                                drawX += linkImg.Image.Width + WordSpace + 2
-                                                If drawX >= Me.Size.Width - 1 Then
+                                                drawX += linkImg.Picture.Width + 字符间距 + 2
+                                                If drawX >= Me.画布尺寸.Width - 1 Then
                                                     drawX = _OffSet.X
-                                                    drawY += charSize.Height + RowSpace + 2
+                                                    drawY += charSize.Height + 字符行距 + 2
                                                 End If
-                                                linkImgY = CInt(drawY + (charSize.Height - linkImg.Image.Height) / 2)
-                                                drawX += WordSpace - linkImg.Image.Width - 2
+                                                linkImgY = CInt(drawY + (charSize.Height - linkImg.Picture.Height) / 2)
+                                                drawX += 字符间距 - linkImg.Picture.Width - 2
                                                 If drawX < _OffSet.X Then
                                                     drawX = _OffSet.X
                                                 End If
-                                                linkImgRect = New Rectangle(drawX, linkImgY, linkImg.Image.Width, linkImg.Image.Height)
-                                                linkImg.Bounds = linkImgRect
+                                                linkImgRect = New Rectangle(drawX, linkImgY, linkImg.Picture.Width, linkImg.Picture.Height)
+                                                linkImg.Area = linkImgRect
                                                 If Not 禁止重设绘制区域 Then
                                                     G.Clip = New Region(New Rectangle(linkImgRect.X - 2, linkImgRect.Y - 2, linkImgRect.Width + 4, linkImgRect.Height + 4))
                                                 End If
-                                                G.SmoothingMode = SmoothingMode
-                                                G.DrawImage(linkImg.Image, linkImgRect, New Rectangle(0, 0, linkImg.Image.Width, linkImg.Image.Height), GraphicsUnit.Pixel)
+                                                G.SmoothingMode = 图像清晰度
+                                                G.DrawImage(linkImg.Picture, linkImgRect, New Rectangle(0, 0, linkImg.Picture.Width, linkImg.Picture.Height), GraphicsUnit.Pixel)
                                                 ' Link images go into LinkImgList with their Bounds
                                                 ' for hit testing.
                                                 LinkImgList.Add(linkImg)
-                                                drawX += WordSpace + linkImg.Image.Width + 2
-                                                linkImg.Image.Dispose()
+                                                drawX += 字符间距 + linkImg.Picture.Width + 2
+                                                linkImg.Picture.Dispose()
                                             End If
                                         Catch ex As Exception
                                         End Try
                                     End If
 
                                     '直接读取的链接图像
-                                    If IsLocalLinkImageTag(state.Block.Tag) Then
+                                    If _IsLinksImg(state.Block.Key) Then
                                         Try
-                                            localLinkImg = GetLocalLinkImage(state.Block.Tag)
+                                            localLinkImg = _GetLinksImg(state.Block.Key)
                                             If localLinkImg Is Nothing Then
                                                 Continue For
                                             End If
-                                            drawX += WordSpace
-                                            If localLinkImg.Image IsNot Nothing Then
-                                                localLinkImgSize = GetTagSize(state.Block.Tag)
+                                            drawX += 字符间距
+                                            If localLinkImg.Picture IsNot Nothing Then
+                                                localLinkImgSize = _GetImageSize(state.Block.Key)
                                                 If localLinkImgSize <> New Size(0, 0) Then
                                                     sizedLocalLinkImg = New Bitmap(localLinkImgSize.Width, localLinkImgSize.Height)
                                                     Using localLinkImgGraphics As Graphics = Graphics.FromImage(sizedLocalLinkImg)
                                                         localLinkImgGraphics.Clip = New Region(New Rectangle(0, 0, localLinkImgSize.Width, localLinkImgSize.Height))
                                                         localLinkImgGraphics.CompositingQuality = CompositingQuality.HighQuality
-                                                        localLinkImgGraphics.DrawImage(localLinkImg.ImageValue, New Rectangle(0, 0, localLinkImgSize.Width, localLinkImgSize.Height), New Rectangle(0, 0, localLinkImg.ImageValue.Width, localLinkImg.ImageValue.Height), GraphicsUnit.Pixel)
+                                                        localLinkImgGraphics.DrawImage(localLinkImg.Picture, New Rectangle(0, 0, localLinkImgSize.Width, localLinkImgSize.Height), New Rectangle(0, 0, localLinkImg.Picture.Width, localLinkImg.Picture.Height), GraphicsUnit.Pixel)
                                                     End Using
-                                                    localLinkImg.ImageValue = CType(sizedLocalLinkImg.Clone(), Bitmap)
+                                                    localLinkImg.Picture = CType(sizedLocalLinkImg.Clone(), Bitmap)
                                                     sizedLocalLinkImg.Dispose()
                                                 End If
-                                                charBounds = G.MeasureCharacterRanges(IntConstOps.KMPqk3wUM(30072, IntConstOps.CIGTaprou), TextFont, New RectangleF(0, 0, Integer.MaxValue, Integer.MaxValue), SF)(0).GetBounds(G)
+                                                charBounds = G.MeasureCharacterRanges(IntConstOps.KMPqk3wUM(30072, IntConstOps.CIGTaprou), 字体, New RectangleF(0, 0, Integer.MaxValue, Integer.MaxValue), SF)(0).GetBounds(G)
                                                 charSizeF = charBounds.Size
                                                 charSize = charSizeF.ToSize()
-                                                drawX += localLinkImg.Image.Width + WordSpace
-                                                If drawX >= Me.Size.Width - 1 Then
+                                                drawX += localLinkImg.Picture.Width + 字符间距
+                                                If drawX >= Me.画布尺寸.Width - 1 Then
                                                     drawX = _OffSet.X
-                                                    drawY += charSize.Height + RowSpace + 2
+                                                    drawY += charSize.Height + 字符行距 + 2
                                                 End If
-                                                localLinkImgY = CInt(drawY + (charSize.Height - localLinkImg.Image.Height) / 2)
-                                                drawX += WordSpace - localLinkImg.Image.Width - 2
+                                                localLinkImgY = CInt(drawY + (charSize.Height - localLinkImg.Picture.Height) / 2)
+                                                drawX += 字符间距 - localLinkImg.Picture.Width - 2
                                                 If drawX < _OffSet.X Then
                                                     drawX = _OffSet.X
                                                 End If
-                                                localLinkImgRect = New Rectangle(drawX, localLinkImgY, localLinkImg.Image.Width, localLinkImg.Image.Height)
-                                                localLinkImg.Bounds = localLinkImgRect
+                                                localLinkImgRect = New Rectangle(drawX, localLinkImgY, localLinkImg.Picture.Width, localLinkImg.Picture.Height)
+                                                localLinkImg.Area = localLinkImgRect
                                                 If Not 禁止重设绘制区域 Then
                                                     G.Clip = New Region(New Rectangle(localLinkImgRect.X - 2, localLinkImgRect.Y - 2, localLinkImgRect.Width + 4, localLinkImgRect.Height + 4))
                                                 End If
-                                                G.SmoothingMode = SmoothingMode
-                                                G.DrawImage(localLinkImg.Image, localLinkImgRect, New Rectangle(0, 0, localLinkImg.Image.Width, localLinkImg.Image.Height), GraphicsUnit.Pixel)
+                                                G.SmoothingMode = 图像清晰度
+                                                G.DrawImage(localLinkImg.Picture, localLinkImgRect, New Rectangle(0, 0, localLinkImg.Picture.Width, localLinkImg.Picture.Height), GraphicsUnit.Pixel)
                                                 LinkImgList.Add(localLinkImg)
-                                                drawX += WordSpace + localLinkImg.Image.Width + 2
-                                                localLinkImg.Image.Dispose()
+                                                drawX += 字符间距 + localLinkImg.Picture.Width + 2
+                                                localLinkImg.Picture.Dispose()
                                             End If
                                         Catch ex As Exception
                                         End Try
@@ -514,9 +514,9 @@ Namespace ZENRILIN
 
                                     ' Block text is decoded from Base64 as UTF-8 before drawing.
                                     ' Text that is not valid Base64 is drawn as it stands.
-                                    If _Bs64 Then
+                                    If _base64Mode Then
                                         Try
-                                            state.Block.Text = Encoding.UTF8.GetString(Convert.FromBase64String(state.Block.Text))
+                                            state.Block.Value = Encoding.UTF8.GetString(Convert.FromBase64String(state.Block.Value))
                                         Catch ex As Exception
                                         End Try
                                     End If
@@ -527,9 +527,9 @@ Namespace ZENRILIN
                                         ' The link comes from the tag, carries this block's text
                                         ' and is kept in LinkList for hit testing. _LastLink
                                         ' drives the per-character underline and colour below.
-                                        link = GetLink(state.Block.Tag)
-                                        link.Text = state.Block.Text
-                                        DrawLink(G, link, state.Block.Text, drawX, drawY)
+                                        link = _GetLink(state.Block.Key)
+                                        link.Text = state.Block.Value
+                                        GetLinkRects(G, link, state.Block.Value, drawX, drawY)
                                         LinkList.Add(link)
                                         _LastLink = link
                                         RaiseEvent 创建链接(link)
@@ -540,8 +540,8 @@ Namespace ZENRILIN
                                     '链接编辑
                                     If _LinkEditor Then
                                         linkEditor = New 链接编辑
-                                        linkEditor = GetLinkEditor(state.Block.Tag)
-                                        DrawLinkEditor(G, linkEditor, state.Block.Text, drawX, drawY)
+                                        linkEditor = _GetLinkEditor(state.Block.Key)
+                                        GetLinkEditorRects(G, linkEditor, state.Block.Value, drawX, drawY)
                                         LinkEditorList.Add(linkEditor)
                                         _LastLinkEditor = linkEditor
                                     Else
@@ -551,13 +551,13 @@ Namespace ZENRILIN
                                     ' _OutputText collects the plain text as drawn, including
                                     ' editor values and decoded Base64, but not items skipped by
                                     ' Continue For.
-                                    _OutputText &= state.Block.Text
+                                    _OutputText &= state.Block.Value
 
                                     '逐字渲染
-                                    For charIndex = 0 To state.Block.Text.Length - 1
-                                        If state.Block.Text IsNot Nothing Then
-                                            If state.Block.Text.Length <> 0 Then
-                                                charText = state.Block.Text.Chars(charIndex).ToString()
+                                    For charIndex = 0 To state.Block.Value.Length - 1
+                                        If state.Block.Value IsNot Nothing Then
+                                            If state.Block.Value.Length <> 0 Then
+                                                charText = state.Block.Value.Chars(charIndex).ToString()
                                                 ' Two specific characters are replaced by
                                                 ' substitutes before they are measured and drawn.
                                                 If charText = IntConstOps.KMPqk3wUM(5498, IntConstOps.CIGTaprou) Then
@@ -566,20 +566,20 @@ Namespace ZENRILIN
                                                 If charText = IntConstOps.KMPqk3wUM(30092, IntConstOps.CIGTaprou) Then
                                                     charText = IntConstOps.KMPqk3wUM(12190, IntConstOps.CIGTaprou)
                                                 End If
-                                                ' Widths come from TextFont while drawing uses
+                                                ' Widths come from 字体 while drawing uses
                                                 ' TextFont2, so bold, italic and font tags change
                                                 ' how glyphs look but not the advance between
                                                 ' characters.
-                                                charRegions = G.MeasureCharacterRanges(charText, TextFont, New Rectangle(0, 0, Integer.MaxValue, Integer.MaxValue), SF)
+                                                charRegions = G.MeasureCharacterRanges(charText, 字体, New Rectangle(0, 0, Integer.MaxValue, Integer.MaxValue), SF)
                                                 ' The test reads the original character, not the
                                                 ' substituted charText. A break starts a new line
                                                 ' only while blockVisible. The row height comes from
                                                 ' the last measured charSize, because this branch
                                                 ' does not measure.
-                                                If state.Block.Text.Chars(charIndex).ToString() = IntConstOps.KMPqk3wUM(2534, IntConstOps.CIGTaprou) AndAlso blockVisible Then
+                                                If state.Block.Value.Chars(charIndex).ToString() = IntConstOps.KMPqk3wUM(2534, IntConstOps.CIGTaprou) AndAlso blockVisible Then
                                                     '换行
                                                     lineCount += 1
-                                                    drawY += charSize.Height + RowSpace + 2
+                                                    drawY += charSize.Height + 字符行距 + 2
                                                     drawX = _OffSet.X
                                                 Else
                                                     charBounds = charRegions(0).GetBounds(G)
@@ -587,15 +587,15 @@ Namespace ZENRILIN
                                                     charSize = charSizeF.ToSize()
                                                     If Not 禁止重设绘制区域 Then
                                                         ' The clip is the character cell widened by
-                                                        ' WordSpace + 8 and heightened by RowSpace + 4, so
+                                                        ' 字符间距 + 8 and heightened by 字符行距 + 4, so
                                                         ' the outline and underline fit.
-                                                        G.Clip = New Region(New Rectangle(drawX - 2, drawY - 2, charSize.Width + WordSpace + 8, charSize.Height + RowSpace + 4))
+                                                        G.Clip = New Region(New Rectangle(drawX - 2, drawY - 2, charSize.Width + 字符间距 + 8, charSize.Height + 字符行距 + 4))
                                                     End If
                                                     '描边
-                                                    If EnableOutline Then
-                                                        outlineTint = OutlineColor
+                                                    If 绘制描边 Then
+                                                        outlineTint = 描边颜色
                                                         If outlineTint.A <> 0 Then
-                                                            Using outlineBrush As New SolidBrush(OutlineColor)
+                                                            Using outlineBrush As New SolidBrush(描边颜色)
                                                                 G.DrawString(charText, TextFont2, outlineBrush, New Point(drawX - 1, drawY - 1))
                                                                 G.DrawString(charText, TextFont2, outlineBrush, New Point(drawX - 1, drawY + 1))
                                                                 G.DrawString(charText, TextFont2, outlineBrush, New Point(drawX - 1, drawY))
@@ -607,38 +607,38 @@ Namespace ZENRILIN
                                                             End Using
                                                         End If
                                                     End If
-                                                    ' Link and editor text starts from LinkColor, or
+                                                    ' Link and editor text starts from 链接颜色, or
                                                     ' from the disabled colour when drawing disabled.
-                                                    textColor = LinkColor
+                                                    textColor = 链接颜色
                                                     If _绘制禁用颜色 Then
                                                         textColor = 禁用文本颜色
                                                     End If
                                                     '链接下划线
                                                     If _LastLink IsNot Nothing Then
-                                                        ' Each underline segment runs from WordSpace before
+                                                        ' Each underline segment runs from 字符间距 before
                                                         ' the character to 2 px past it, so segments of
                                                         ' neighbouring characters join into one line. The
-                                                        ' link's own colour wins over LinkLineColor, and the
+                                                        ' link's own colour wins over 链接下划线颜色, and the
                                                         ' disabled colour wins over both.
                                                         underlineMode = _链接下划线
-                                                        If underlineMode = _下划线.总是显示 Then
+                                                        If underlineMode = _下划线.始终显示 Then
                                                             linkLineY = drawY + charSize.Height + _LinkLineOffSet
-                                                            linkLineStart = New Point(drawX - WordSpace, linkLineY)
+                                                            linkLineStart = New Point(drawX - 字符间距, linkLineY)
                                                             linkLineEnd = New Point(drawX + charSize.Width + 2, linkLineY)
-                                                            G.DrawLine(New Pen(If(Not _绘制禁用颜色 AndAlso _LastLink.Enabled, If(_LastLink.Color <> Color.Empty, _LastLink.Color, LinkLineColor), 禁用文本颜色)), linkLineStart, linkLineEnd)
+                                                            G.DrawLine(New Pen(If(Not _绘制禁用颜色 AndAlso _LastLink.Enabled, If(_LastLink.LinkColor <> Color.Empty, _LastLink.LinkColor, 链接下划线颜色), 禁用文本颜色)), linkLineStart, linkLineEnd)
                                                         ElseIf underlineMode = _下划线.鼠标悬浮时显示 Then
-                                                            If _LastLink.IsMouseOver AndAlso _LastLink.Enabled Then
-                                                                textColor = LinkHoverColor
-                                                                If _LastLink.Color <> Color.Empty Then
-                                                                    textColor = _LastLink.Color
+                                                            If _LastLink.Locked AndAlso _LastLink.Enabled Then
+                                                                textColor = 链接热点颜色
+                                                                If _LastLink.LinkColor <> Color.Empty Then
+                                                                    textColor = _LastLink.LinkColor
                                                                 End If
                                                                 If _绘制禁用颜色 OrElse Not _LastLink.Enabled Then
                                                                     textColor = 禁用文本颜色
                                                                 End If
                                                                 hoverLineY = drawY + charSize.Height + _LinkLineOffSet
-                                                                hoverLineStart = New Point(drawX - WordSpace, hoverLineY)
+                                                                hoverLineStart = New Point(drawX - 字符间距, hoverLineY)
                                                                 hoverLineEnd = New Point(drawX + charSize.Width + 2, hoverLineY)
-                                                                G.DrawLine(New Pen(If(Not _绘制禁用颜色 AndAlso _LastLink.Enabled, If(_LastLink.Color <> Color.Empty, _LastLink.Color, LinkLineColor), 禁用文本颜色)), hoverLineStart, hoverLineEnd)
+                                                                G.DrawLine(New Pen(If(Not _绘制禁用颜色 AndAlso _LastLink.Enabled, If(_LastLink.LinkColor <> Color.Empty, _LastLink.LinkColor, 链接下划线颜色), 禁用文本颜色)), hoverLineStart, hoverLineEnd)
                                                             End If
                                                         End If
                                                     End If
@@ -646,8 +646,8 @@ Namespace ZENRILIN
                                                     ' default and hover colours, and the disabled state
                                                     ' overrides everything.
                                                     If _Link Then
-                                                        If _LastLink.Color <> Color.Empty Then
-                                                            textColor = _LastLink.Color
+                                                        If _LastLink.LinkColor <> Color.Empty Then
+                                                            textColor = _LastLink.LinkColor
                                                         End If
                                                         If _绘制禁用颜色 OrElse Not _LastLink.Enabled Then
                                                             textColor = 禁用文本颜色
@@ -657,23 +657,23 @@ Namespace ZENRILIN
                                                     '链接编辑下划线
                                                     If _LastLinkEditor IsNot Nothing Then
                                                         ' Link editors follow the same underline setting as
-                                                        ' links, but always use LinkLineColor.
+                                                        ' links, but always use 链接下划线颜色.
                                                         editorUnderlineMode = _链接下划线
-                                                        If editorUnderlineMode = _下划线.总是显示 Then
+                                                        If editorUnderlineMode = _下划线.始终显示 Then
                                                             editorLineY = drawY + charSize.Height + _LinkLineOffSet
-                                                            editorLineStart = New Point(drawX - WordSpace, editorLineY)
+                                                            editorLineStart = New Point(drawX - 字符间距, editorLineY)
                                                             editorLineEnd = New Point(drawX + charSize.Width + 2, editorLineY)
-                                                            G.DrawLine(New Pen(If(_绘制禁用颜色, 禁用文本颜色, LinkLineColor)), editorLineStart, editorLineEnd)
+                                                            G.DrawLine(New Pen(If(_绘制禁用颜色, 禁用文本颜色, 链接下划线颜色)), editorLineStart, editorLineEnd)
                                                         ElseIf editorUnderlineMode = _下划线.鼠标悬浮时显示 Then
-                                                            If _LastLinkEditor.IsMouseOver Then
-                                                                textColor = LinkHoverColor
+                                                            If _LastLinkEditor.区域匹配 Then
+                                                                textColor = 链接热点颜色
                                                                 If _绘制禁用颜色 Then
                                                                     textColor = 禁用文本颜色
                                                                 End If
                                                                 editorHoverLineY = drawY + charSize.Height + _LinkLineOffSet
-                                                                editorHoverLineStart = New Point(drawX - WordSpace, editorHoverLineY)
+                                                                editorHoverLineStart = New Point(drawX - 字符间距, editorHoverLineY)
                                                                 editorHoverLineEnd = New Point(drawX + charSize.Width + 2, editorHoverLineY)
-                                                                G.DrawLine(New Pen(If(_绘制禁用颜色, 禁用文本颜色, LinkLineColor)), editorHoverLineStart, editorHoverLineEnd)
+                                                                G.DrawLine(New Pen(If(_绘制禁用颜色, 禁用文本颜色, 链接下划线颜色)), editorHoverLineStart, editorHoverLineEnd)
                                                             End If
                                                         End If
                                                     End If
@@ -692,31 +692,31 @@ Namespace ZENRILIN
                                                         End If
                                                     End If
                                                     '下一字符位置
-                                                    If index < _items.Count - 1 OrElse charIndex < state.Block.Text.Length - 1 Then
+                                                    If index < _items.Count - 1 OrElse charIndex < state.Block.Value.Length - 1 Then
                                                         ' The wrap check looks one character ahead and needs
-                                                        ' room for two characters plus WordSpace. For
-                                                        ' example, with width 200, offset 0, WordSpace 2,
+                                                        ' room for two characters plus 字符间距. For
+                                                        ' example, with width 200, offset 0, 字符间距 2,
                                                         ' drawX 170 and a 14 px character: 170 + 28 + 2 =
                                                         ' 200 ≥ 197, so the line wraps. Without _NextLine,
                                                         ' drawX keeps growing past the right edge. Exit For
                                                         ' here leaves only the character loop, and later
                                                         ' items are still processed.
-                                                        If drawX + charSize.Width * 2 + WordSpace >= Me.Size.Width - 1 - WordSpace + _OffSet.X AndAlso _NextLine Then
+                                                        If drawX + charSize.Width * 2 + 字符间距 >= Me.画布尺寸.Width - 1 - 字符间距 + _OffSet.X AndAlso _NextLine Then
                                                             lineCount += 1
-                                                            drawY += charSize.Height + RowSpace + 2
+                                                            drawY += charSize.Height + 字符行距 + 2
                                                             drawX = _OffSet.X
-                                                            If drawY >= Me.Size.Height + _OffSet.Y Then
+                                                            If drawY >= Me.画布尺寸.Height + _OffSet.Y Then
                                                                 Exit For
                                                             End If
                                                         Else
-                                                            drawX += charSize.Width + WordSpace
+                                                            drawX += charSize.Width + 字符间距
                                                         End If
                                                     End If
-                                                    ' The terms simplify to drawY + RowSpace +
-                                                    ' charSize.Height. For example, drawY 40, RowSpace 4
+                                                    ' The terms simplify to drawY + 字符行距 +
+                                                    ' charSize.Height. For example, drawY 40, 字符行距 4
                                                     ' and a 16 px character give 60. One entry is added
                                                     ' per drawn character, not per line.
-                                                    textSize.Height = drawY + RowSpace * (lineCount + 1) - (RowSpace * lineCount - charSize.Height)
+                                                    textSize.Height = drawY + 字符行距 * (lineCount + 1) - (字符行距 * lineCount - charSize.Height)
                                                     所有行Y坐标位置.Add(textSize.Height)
                                                 End If
                                             End If
@@ -729,7 +729,10 @@ Namespace ZENRILIN
                     End Using
                     ' The final height uses the same formula as each character, taken at the last
                     ' position reached.
-                    textSize.Height = drawY + RowSpace * (lineCount + 1) - (RowSpace * lineCount - charSize.Height)
+                    textSize.Height = drawY + 字符行距 * (lineCount + 1) - (字符行距 * lineCount - charSize.Height)
+                    ' The measured size is what 上次绘制总尺寸 reports.
+                    SizeWidth = textSize.Width
+                    SizeHeight = textSize.Height
                     G.Restore(mBackupState)
                 Catch ex As Exception
                     G.Restore(mBackupState)

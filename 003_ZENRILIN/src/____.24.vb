@@ -57,12 +57,12 @@ Namespace ZENRILIN
                 Using m As New Bitmap(g, 10)
                     Using n As Graphics = Graphics.FromImage(m)
                         Dim y As New 彩色文字图像
-                        y.Font = CType(e, Font)
-                        y.行间距 = i
-                        y.字间距 = k
-                        ' The result is read from y.Size after drawing, not from the bitmap size.
-                        y.绘制(n, New Rectangle(0, 0, m.Width, m.Height), CType(b, String), Color.White, True, False)
-                        l = y.Size
+                        y.字体 = CType(e, Font)
+                        y.字符行距 = i
+                        y.字符间距 = k
+                        ' The result is read from y.上次绘制总尺寸 after drawing, not from the bitmap size.
+                        y.绘制到Graphic(n, New Rectangle(0, 0, m.Width, m.Height), CType(b, String), Color.White, True, False)
+                        l = y.上次绘制总尺寸
                     End Using
                 End Using
                 Return l

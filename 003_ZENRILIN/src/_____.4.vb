@@ -66,7 +66,7 @@ Namespace ZENRILIN
                 Try
                     ' Null input leaves the block set unchanged.
                     If S Is Nothing Then Return
-                    遍历(Of String)(DirectCast(InStr_New(S.Replace("扩展属性块(", "[块分隔]"), "扩展属性块(", ")", "", False), ICollection(Of String)), AddressOf BuildBlocks)
+                    遍历(Of String)(DirectCast(提取所有中间文本(S.Replace("扩展属性块(", "[块分隔]"), "扩展属性块(", ")", "", False), ICollection(Of String)), AddressOf BuildBlocks)
                 Catch ex As Exception
 
                 End Try
@@ -74,19 +74,19 @@ Namespace ZENRILIN
 
             Private Function 提取块颜色(S As String) As Drawing.Color
                 Try
-                    If 是否数字(S, True) Then
+                    If 是纯数字(S, True) Then
                         提取块颜色 = Drawing.Color.Empty
                         Exit Function
                     End If
                     ' Only two or three commas qualify, meaning three values for RGB or four for
                     ' ARGB.
-                    If 介于(出现次数(S, ",", True), 2, 3, True) Then
-                        If 是否数字(分割(S, {","}), False) Then
+                    If {2, 3}.Contains(统计出现次数(",", S, True)) Then
+                        If 分割(S, {","}).All(Function(v) 是纯数字(v.Trim())) Then
                             Dim Col As New ColorParts()
                             Dim 值 As String() = 分割(S, ",", True)
                             Col._values = New List(Of Integer)
-                            遍历(Of String)(值, AddressOf Col.AddValue)
-                            遍历(Of Integer)(Col._values, AddressOf ChannelValue.Instance.ClampChannel)
+                            遍历(Of String)(DirectCast(值, ICollection(Of String)), AddressOf Col.AddValue)
+                            遍历(Of Integer)(DirectCast(Col._values, ICollection(Of Integer)), AddressOf ChannelValue.Instance.ClampChannel)
                             Dim 颜色 As Drawing.Color = Drawing.Color.Empty
                             ' dp is the comma count. Any other count returns Color.Empty.
                             Dim dp As Integer = 值.Length - 1
@@ -107,7 +107,7 @@ Namespace ZENRILIN
                 Try
                     ' The key must follow "·". A missing key returns Nothing, not an empty string.
                     If Not 包含(S, "·" & Key, True) Then Return Nothing
-                    提取值 = Trim(S.SubString("·" & Key, ":", "", False))
+                    提取值 = Trim(S.提取中间文本("·" & Key, ":", "", False))
                 Catch ex As Exception
                     提取值 = Nothing
                 End Try

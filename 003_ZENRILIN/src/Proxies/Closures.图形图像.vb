@@ -3,7 +3,7 @@
 Imports System.Text
 
 Namespace ZENRILIN
-    Partial Public Class 图形图像
+    Partial Friend Class CT图形图像
         Partial Public Class 彩色文字图像
 
             ''' <summary>The text piece being drawn (____.13.vb); a block matches when the piece's tag names it.</summary>
@@ -13,34 +13,9 @@ Namespace ZENRILIN
                     If other IsNot Nothing Then Block = other.Block
                 End Sub
                 Friend Function MatchesBlock(b As 文本块) As Boolean
-                    Return CStr(CObj(Block).Tag).Contains(b.名称)
+                    Return Block.Key.Contains(b.名称)
                 End Function
             End Class
-
-            ''' <summary>The text piece being laid out (_________.vb); a block matches when the piece's tag names it.</summary>
-            Friend NotInheritable Class PageFilterScope
-                Public Item As StringItem
-                Public Filter As Func(Of 文本块, Boolean)
-                Public Sub New(other As PageFilterScope)
-                    If other IsNot Nothing Then Item = other.Item : Filter = other.Filter
-                End Sub
-                Friend Function MatchesBlock(b As 文本块) As Boolean
-                    Return CStr(CObj(Item).Tag).Contains(b.名称)
-                End Function
-            End Class
-
-            ''' <summary>A block of the same name as the new one (__.__.2.vb).</summary>
-            Friend NotInheritable Class BlockMatcher
-                Public Target As 文本块
-                Friend Function IsSameName(b As 文本块) As Boolean
-                    Return b.名称 = Target.名称
-                End Function
-            End Class
-        End Class
-    End Class
-
-    Partial Friend Class CT图形图像
-        Partial Public Class 彩色文字图像
 
             ''' <summary>The channel values of a block colour (_____.4.vb).</summary>
             Friend NotInheritable Class ColorParts
