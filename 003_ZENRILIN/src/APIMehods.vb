@@ -8,10 +8,30 @@ Partial Public Class CalteVia
         Friend Cache As Object
 
         ''' <summary>
+        ''' The handler method; kept in 方法, which the two-argument constructor sets.
+        ''' </summary>
+        Friend Property Method As MethodInfo
+            Get
+                Return DirectCast(方法, MethodInfo)
+            End Get
+            Set(value As MethodInfo)
+                方法 = value
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' Points the checks (Validate) and the documentation (BuildMethodDoc) at the handler method.
+        ''' </summary>
+        Friend Sub Initialize()
+            动态入口点 = Method
+            TargetMethod = Method
+        End Sub
+
+        ''' <summary>
         ''' Returns "" when there is nothing to report or anything throws; otherwise sets HTTP 400
         ''' and returns the messages joined with ", ", ending with the CODE_0027 text.
         ''' </summary>
-        Friend Function BuildErrorMessage(ByVal b As WebAPI客户端) As String
+        Friend Function Validate(ByVal b As WebAPI客户端) As String
 
             Dim i As Int32
             Dim parameters As ParameterInfo()
@@ -24,7 +44,7 @@ Partial Public Class CalteVia
                 i = 0
                 If Me.动态入口点.ReturnType.FullName.Replace("", "").Contains("") Then
                     b._context.Response.StatusCode = 400
-                    NamedParams.Add("" & ASCII码(错误代码.CODE_0026, Me.动态入口点.Name))
+                    NamedParams.Add("" & 错误信息内容(错误代码.CODE_0026, Me.动态入口点.Name))
                 End If
                 parameters = Me.动态入口点.GetParameters()
                 For n As Integer = 0 To parameters.Length - 1
@@ -37,7 +57,7 @@ Partial Public Class CalteVia
                     ' once; Summary then holds that second parameter's name.
                     If i > 1 Then
                         b._context.Response.StatusCode = 400
-                        NamedParams.Add("" & ASCII码(错误代码.CODE_0025, Me.动态入口点.Name))
+                        NamedParams.Add("" & 错误信息内容(错误代码.CODE_0025, Me.动态入口点.Name))
                         Exit For
                     End If
                 Next
@@ -45,7 +65,7 @@ Partial Public Class CalteVia
                 If i <> 0 Then Me.IsPublic = True
                 If NamedParams.Count = 0 Then Return ""
                 b._context.Response.StatusCode = 400
-                NamedParams.Add(ASCII码(错误代码.CODE_0027, Me.动态入口点.Name))
+                NamedParams.Add(错误信息内容(错误代码.CODE_0027, Me.动态入口点.Name))
                 Return String.Join(", ", NamedParams.ToArray())
             Catch ex As Exception
                 Return ""

@@ -53,7 +53,7 @@ Partial Public Class CalteVia
                     ' documentation text reports the DS key token first.
                     For Each _Token As 令牌系统.验证令牌 In _验证令牌
                         Select Case _Token._tokenType
-                            Case 令牌系统.令牌类型.普通令牌
+                            Case 令牌系统.令牌类型.DS时效令牌
                                 _I.HasParameters = True
                             Case 令牌系统.令牌类型.DS密钥令牌
                                 _I.IsLocked = True
@@ -75,7 +75,7 @@ Partial Public Class CalteVia
                 webApi._methods.Add(_I)
                 ' Documentation entries are built only when the class was found in the server
                 ' info.
-                If 存在(_类) Then
+                If _类.存在 Then
                     Dim _API As New API信息
                     With _API
                         ._名称 = _Me.Name
@@ -148,12 +148,12 @@ Partial Public Class CalteVia
         If _Attr Is Nothing OrElse _Attr.Length = 0 Then
             Exit Sub
         End If
-        Dim _错误 As String = CheckDefaultMethod(e)
+        Dim _错误 As String = ResolveApiName(e)
         If _错误 IsNot Nothing Then
             Throw New Exception($"默认执行方法无效：{_错误}，方法：{e.Name}")
         End If
         If Not _handlerMethod Is Nothing Then
-            Throw New Exception($"默认执行方法无效：{CodeIDMsg(错误代码.CODE_0015, Nothing)}，方法：{e.Name}")
+            Throw New Exception($"默认执行方法无效：{错误信息内容(错误代码.CODE_0015, Nothing)}，方法：{e.Name}")
         Else
             _handlerMethod = e
         End If

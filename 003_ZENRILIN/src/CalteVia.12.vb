@@ -44,9 +44,9 @@ Partial Public Class CalteVia
 
     Private Function FindApiInfo(ByVal 请求字段 As String) As API信息
         For Each apiClass In _serverInfo._API类
-            For Each api In apiClass.API们
+            For Each api In apiClass._API列表
                 ' The first match wins. Nothing is returned when none matches.
-                If api.请求减少字段 = 请求字段 Then Return api
+                If api._名称 = 请求字段 Then Return api
             Next
         Next
 

@@ -11,7 +11,7 @@ Partial Public Class CalteVia
             Dim 客户端类型名 As String = GetType(WebAPI客户端).Name
 
             Try
-                Dim 信息 As API信息 = 获取API信息(方法.Method.Name)
+                Dim 信息 As API信息 = FindApiInfo(方法.Method.Name)
                 If 信息.存在 Then
                     信息._请求次数 += 1
                 Else
@@ -38,7 +38,7 @@ Partial Public Class CalteVia
                     RaiseEvent 请求访问权限(客户端, 访问级别)
                     If 访问级别 <> 方法.Priority Then
                         客户端._context.Response.StatusCode = 403
-                        Return 标准输出(错误代码.CODE_0032, Nothing)
+                        Return 错误信息内容(错误代码.CODE_0032, Nothing)
                     End If
                     已验证 = True
                 ElseIf 方法.IsDistributed Then
@@ -48,7 +48,7 @@ Partial Public Class CalteVia
                         已验证 = True
                     Else
                         客户端._context.Response.StatusCode = 403
-                        Return 标准输出(错误代码.CODE_0032, Nothing)
+                        Return 错误信息内容(错误代码.CODE_0032, Nothing)
                     End If
                 Else
                     已验证 = True
@@ -59,34 +59,34 @@ Partial Public Class CalteVia
 
             If Not 已验证 Then
                 客户端._context.Response.StatusCode = 403
-                Return 标准输出(错误代码.CODE_0014, Nothing)
+                Return 错误信息内容(错误代码.CODE_0014, Nothing)
             End If
 
             If 方法.HasParameters Then
-                Dim 访问时效码 As New 令牌系统.DS时效令牌(客户端.令牌)
+                Dim 访问时效码 As 令牌系统.DS时效令牌 = 令牌系统.DS时效令牌.解析时效令牌(客户端.令牌)
                 If 访问时效码 Is Nothing Then
                     客户端._context.Response.StatusCode = 403
-                    Return 标准输出(错误代码.CODE_0028, Nothing)
+                    Return 错误信息内容(错误代码.CODE_0028, Nothing)
                 End If
-                If Not 访问时效码.令牌相同 Then
+                If Not 访问时效码.有效 Then
                     客户端._context.Response.StatusCode = 403
-                    Return 标准输出(错误代码.CODE_0029, Nothing)
+                    Return 错误信息内容(错误代码.CODE_0029, Nothing)
                 End If
             End If
 
             If 方法.IsLocked Then
-                Dim 授权码 As New 令牌系统.DS密钥令牌(客户端.令牌)
+                Dim 授权码 As 令牌系统.DS密钥令牌 = 令牌系统.DS密钥令牌.解析密钥令牌(客户端.令牌)
                 If 授权码 Is Nothing Then
                     客户端._context.Response.StatusCode = 403
-                    Return 标准输出(错误代码.CODE_0028, Nothing)
+                    Return 错误信息内容(错误代码.CODE_0028, Nothing)
                 End If
-                If Not 授权码.Status Then
+                If Not 授权码.有效() Then
                     客户端._context.Response.StatusCode = 403
-                    Return 标准输出(错误代码.CODE_0031, Nothing)
+                    Return 错误信息内容(错误代码.CODE_0031, Nothing)
                 End If
             End If
 
-            Dim 客户端参数 As List(Of CalteVia.查询.参数) = 获取默认参数(客户端, 方法.Method.GetParameters.Length, 方法.IsPublic)
+            Dim 客户端参数 As List(Of CalteVia.查询.参数) = BuildQueryParameters(客户端, 方法.Method.GetParameters.Length, 方法.IsPublic)
             Dim 合并参数 As New List(Of CalteVia.查询.参数)
             If 查询.存在 Then
                 If 查询.参数列表.Count <> 0 Then
@@ -100,9 +100,9 @@ Partial Public Class CalteVia
 
             If Not 方法.IsPublic AndAlso 方法.Method.GetParameters.Length <> 1 Then
                 If 方法.Method.GetParameters.Length <> 0 AndAlso 查询.参数列表.Length = 0 Then
-                    If CType(方法.Method, MethodInfo).GetParameters.Length <> 0 AndAlso 客户端.台账.不存在 Then
+                    If CType(方法.Method, MethodInfo).GetParameters.Length <> 0 AndAlso 客户端.POST数据.不存在 Then
                         客户端._context.Response.StatusCode = 400
-                        Return 标准输出(错误代码.CODE_0009, Nothing)
+                        Return 错误信息内容(错误代码.CODE_0009, Nothing)
                     End If
                 End If
 
@@ -117,12 +117,12 @@ Partial Public Class CalteVia
                 If 客户端参数.不存在 Then
                     If 校验 <> 2 Then
                         客户端._context.Response.StatusCode = 400
-                        Return 标准输出(错误代码.CODE_0000, Nothing)
+                        Return 错误信息内容(错误代码.CODE_0000, Nothing)
                     End If
                 ElseIf 方法参数.Length > 客户端参数.Count Then
                     If 方法.Method.GetParameters.Length <> 客户端参数.Count Then
                         客户端._context.Response.StatusCode = 400
-                        Return 标准输出(错误代码.CODE_0000, Nothing)
+                        Return 错误信息内容(错误代码.CODE_0000, Nothing)
                     End If
                 End If
             End If
@@ -153,7 +153,7 @@ Partial Public Class CalteVia
                     For Each 项 As CalteVia.查询.参数 In 查询.参数列表
                         If Len(Trim(项.名称)) = 0 Then
                             客户端._context.Response.StatusCode = 400
-                            Return 标准输出(错误代码.CODE_0010, Nothing)
+                            Return 错误信息内容(错误代码.CODE_0010, Nothing)
                         End If
                     Next
                 End If
@@ -167,7 +167,7 @@ Partial Public Class CalteVia
                         If 参数信息.ParameterType.Name <> "" Then
                             调用参数.Add(Convert.ChangeType(参数列表(序号).值, 参数信息.ParameterType))
                         Else
-                            调用参数.Add(CObj(客户端.台账))
+                            调用参数.Add(CObj(客户端.POST数据))
                         End If
                     ElseIf 参数信息.IsOptional Then
                         调用参数.Add(参数信息.DefaultValue)
@@ -176,7 +176,7 @@ Partial Public Class CalteVia
             Else
                 For 序号 As Integer = 0 To 参数表.Length - 1
                     Dim 参数信息 As ParameterInfo = 参数表(序号)
-                    Dim 匹配参数 As CalteVia.查询.参数 = 查找参数(客户端, 参数列表, 参数信息)
+                    Dim 匹配参数 As CalteVia.查询.参数 = MatchParameter(客户端, 参数列表, 参数信息)
                     If 匹配参数 IsNot Nothing Then
                         调用参数.Add(Convert.ChangeType(匹配参数.值, 参数信息.ParameterType))
                     ElseIf 参数信息.IsOptional Then
@@ -188,13 +188,13 @@ Partial Public Class CalteVia
             If 参数表.Length = 1 Then
                 If 方法.IsPublic Then
                     调用参数.Clear()
-                    调用参数.Add(CObj(客户端.台账))
+                    调用参数.Add(CObj(客户端.POST数据))
                 End If
             End If
 
             If 调用参数.Count <> 参数表.Count Then
                 客户端._context.Response.StatusCode = 400
-                Return 标准输出(错误代码.CODE_0000, Nothing)
+                Return 错误信息内容(错误代码.CODE_0000, Nothing)
             End If
 
             Dim 参数数量 As Integer = 调用参数.Count
@@ -206,18 +206,18 @@ Partial Public Class CalteVia
                     Dim 内容 As 返回内容 = CType(结果, 返回内容)
                     内容._owner = Me
                     内容._client = 客户端
-                    内容.初始化(客户端)
+                    内容.WriteResponse(客户端)
                     If Len(内容._text) <> 0 Then
                         Return 内容._text
                     Else
-                        Return 内容.内容
+                        Return 内容.数据
                     End If
                 ElseIf 类型名 = "" Then
                     Return 图像输出(CType(结果, Image))
                 ElseIf 类型名 = "" Then
-                    Return 位图输出(CType(结果, Bitmap))
+                    Return 图像输出(CType(结果, Bitmap))
                 ElseIf TypeOf 结果 Is DataTable Then
-                    Return 数据表输出(CType(结果, DataTable))
+                    Return 反射.Json序列化.DataTable序列化(CType(结果, DataTable))
                 Else
                     Return 结果
                 End If
@@ -230,26 +230,26 @@ Partial Public Class CalteVia
                     Dim 内容 As 返回内容 = CType(结果, 返回内容)
                     内容._owner = Me
                     内容._client = 客户端
-                    内容.初始化(客户端)
+                    内容.WriteResponse(客户端)
                     If Len(内容._text) = 0 Then
-                        Return 内容.内容
+                        Return 内容.数据
                     Else
                         Return 内容._text
                     End If
                 ElseIf 类型名 = "" Then
                     Return 图像输出(CType(结果, Image))
                 ElseIf 类型名 = "" Then
-                    Return 位图输出(CType(结果, Bitmap))
+                    Return 图像输出(CType(结果, Bitmap))
                 ElseIf TypeOf 结果 Is DataTable Then
-                    Return 数据表输出(CType(结果, DataTable))
+                    Return 反射.Json序列化.DataTable序列化(CType(结果, DataTable))
                 Else
                     Return 结果
                 End If
             End If
         Catch ex As Exception
-            写错误日志(ex.Message, "", "", Nothing)
-            写错误日志(ex.StackTrace, "", "", Nothing)
-            Return 异常输出(ex)
+            WriteLog(ex.Message, "", "", Nothing)
+            WriteLog(ex.StackTrace, "", "", Nothing)
+            Return BuildErrorResponse(ex)
         End Try
     End Function
 

@@ -9,7 +9,7 @@ Partial Public Class CalteVia
             ' Failures while looking up or counting are swallowed, so they never block the call.
             ' Only a missing info record stops it.
             Try
-                Dim 信息 As API信息 = 获取API信息(Me, ApiMehod.Method.Name)
+                Dim 信息 As API信息 = FindApiInfo(ApiMehod.Method.Name)
                 If Not Global.ZENRILIN.神扩展.神扩展.存在(信息) Then
                     Return Nothing
                 End If
@@ -48,7 +48,7 @@ Partial Public Class CalteVia
             Dim 命名 As Boolean = False
             If 请求.参数列表.Length <> 0 Then
                 For Each 参数 As 查询.参数 In 请求.参数列表
-                    If Len(参数.键.Trim) <> 0 Then
+                    If Len(参数.名称.Trim) <> 0 Then
                         命名 = True
                         Exit For
                     End If
@@ -57,7 +57,7 @@ Partial Public Class CalteVia
                 ' CODE_0010.
                 If 命名 Then
                     For Each 参数 As 查询.参数 In 请求.参数列表
-                        If Len(参数.键.Trim) = 0 Then
+                        If Len(参数.名称.Trim) = 0 Then
                             Return New 返回内容(错误代码.CODE_0010, Nothing)
                         End If
                     Next
@@ -67,7 +67,7 @@ Partial Public Class CalteVia
             If 命名 Then
                 For 序 As Integer = 0 To 方法参数.Length - 1
                     Dim 方法参数1 As ParameterInfo = 方法参数(序)
-                    Dim 参数1 As 查询.参数 = 调用(Me, Nothing, 参数存, 方法参数1)
+                    Dim 参数1 As 查询.参数 = MatchParameter(Nothing, 参数存, 方法参数1)
                     If 参数1 IsNot Nothing Then
                         返回s.Add(CTypeDynamic(参数1.值, 方法参数1.ParameterType))
                     ElseIf 方法参数1.IsOptional Then
@@ -106,7 +106,7 @@ Partial Public Class CalteVia
                 Dim 类型名 As String = 结果.GetType.FullName.ToString.Replace("§", "$")
                 If 类型名 <> "常规XML" Then
                     If TypeOf 结果 Is DataTable Then
-                        Return 唯一ID(CType(结果, DataTable))
+                        Return 反射.Json序列化.DataTable序列化(CType(结果, DataTable))
                     End If
                     Return 结果
                 End If
@@ -114,7 +114,7 @@ Partial Public Class CalteVia
                 返回._owner = Me
                 ' An empty _text falls back to 返回值.
                 If Len(返回._text) = 0 Then
-                    Return 返回.返回值
+                    Return 返回.数据
                 End If
                 Return 返回._text
             Else
@@ -127,19 +127,19 @@ Partial Public Class CalteVia
                 Dim 类型名 As String = 结果.GetType.FullName.ToString.Replace("§", "$")
                 If 类型名 <> "常规XML" Then
                     If TypeOf 结果 Is DataTable Then
-                        Return 唯一ID(CType(结果, DataTable))
+                        Return 反射.Json序列化.DataTable序列化(CType(结果, DataTable))
                     End If
                     Return 结果
                 End If
                 Dim 返回 As 返回内容 = CType(结果, 返回内容)
                 返回._owner = Me
                 If Len(返回._text) = 0 Then
-                    Return 返回.返回值
+                    Return 返回.数据
                 End If
                 Return 返回._text
             End If
         Catch ex As Exception
-            Return 验证AuthError(Me, ex)
+            Return BuildErrorResponse(ex)
         End Try
     End Function
 

@@ -26,11 +26,11 @@ Partial Public Class CalteVia
 
             End If
 
-            If IsNothing(client.HttpContext) Then
+            If IsNothing(client.当前会话上下文) Then
                 Return Nothing
             End If
 
-            Dim parts As String() = 分割文本(读取请求文本(DefaultEncoding, client.HttpContext), "", True)
+            Dim parts As String() = 分割文本(读取请求文本(DefaultEncoding, client), "", True)
             If IsNothing(parts) Then
 
                 Return Nothing
@@ -61,7 +61,7 @@ Partial Public Class CalteVia
 
             ' With one or no expected parameter, the whole request text becomes a single parameter
             ' with an empty name.
-            Return New List(Of 查询.参数) From {New 查询.参数("", 读取请求文本(DefaultEncoding, client.HttpContext))}
+            Return New List(Of 查询.参数) From {New 查询.参数("", 读取请求文本(DefaultEncoding, client))}
 
         Catch ex As Exception
 
@@ -81,7 +81,7 @@ Partial Public Class CalteVia
 
             For Each item In parameters
 
-                If (item.Name.ToLower().Trim() = info.Name.ToLower().Trim()) Then
+                If (item.名称.ToLower().Trim() = info.Name.ToLower().Trim()) Then
 
                     ' A null value throws at GetType, so the method returns Nothing.
                     If (item._parameterValue.GetType().FullName <> info.ParameterType.FullName) Then
@@ -100,7 +100,7 @@ Partial Public Class CalteVia
 
                             End If
 
-                            item._parameterValue = client.HttpContext
+                            item._parameterValue = client.当前会话上下文
 
                         Else
 
@@ -141,7 +141,7 @@ Partial Public Class CalteVia
                 If (client Is Nothing) Then
                     Return Nothing
                 End If
-                Return client.HttpContext
+                Return client.当前会话上下文
 
             Else
 
@@ -177,7 +177,7 @@ Partial Public Class CalteVia
                 Return New 包数据(B)
             End If
 
-            B = 压缩数据(B)
+            B = 压缩Bytes数组(B)
             Return New 包数据(B)
 
         Catch ex As Exception

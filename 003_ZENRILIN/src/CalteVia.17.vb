@@ -65,7 +65,7 @@ Namespace ZENRILIN
         Friend Function SerializeToBytes() As Byte()
             ' Serializes first and then compresses, so a reader must decompress before
             ' deserializing.
-            Return ZENRILIN.神扩展.神扩展.压缩Bytes数组(ZENRILIN.神扩展.神扩展.序列化成Bytes数组_DS格式(Of CalteVia信息)(Me))
+            Return ZENRILIN.神扩展.神扩展.压缩Bytes数组(ZENRILIN.神扩展.神扩展.序列化成Bytes数组_DS格式(Of CalteVia信息)(Me.服务端信息))
         End Function
 
         ''' <summary>
@@ -73,7 +73,7 @@ Namespace ZENRILIN
         ''' method's timestamps, then sleeps 30 ms.
         ''' </summary>
         Friend Sub RemoveExpiredRequests()
-            Do While Me.ScanAPI
+            Do While Me.配置.启用单IP调用限制
                 ' Any exception, such as a list changing during For Each, only abandons this pass;
                 ' the loop tries again after the sleep.
                 Try

@@ -20,7 +20,7 @@ Partial Public Class CalteVia
                     For Each sub_ele In ele._methods
                         Dim 统计 As New 调用统计信息
                         With 统计
-                            ._方法名 = sub_ele.方法名
+                            ._方法名 = sub_ele.Method.Name
                             ._类名 = ele.ToString()
                             ' The call count is taken from LastCallTicks, which 清理调用次数 resets to
                             ' 0.
@@ -36,7 +36,7 @@ Partial Public Class CalteVia
                 Next
             Catch ex As Exception
                 WriteException(ex)
-                ExternalEvents.RunEvent()
+                RaiseEvent 遇到错误(ex)
             End Try
 
             ' After an exception, the entries collected before it are still returned.
@@ -51,12 +51,12 @@ Partial Public Class CalteVia
             For Each ele In Me._webApis
                 For Each sub_ele In ele._methods
                     If sub_ele.ParameterNames Is Nothing Then Continue For
-                    ClearStrings(sub_ele.ParameterNames)
+                    sub_ele.ParameterNames.Clear()
                 Next
             Next
         Catch ex As Exception
             WriteException(ex)
-            ExternalEvents.RunEvent()
+            RaiseEvent 遇到错误(ex)
         End Try
     End Sub
     ''' <summary>
@@ -71,7 +71,7 @@ Partial Public Class CalteVia
             Next
         Catch ex As Exception
             WriteException(ex)
-            ExternalEvents.RunEvent()
+            RaiseEvent 遇到错误(ex)
         End Try
     End Sub
 
@@ -88,26 +88,26 @@ Partial Public Class CalteVia
             ' ignores case, so input that already holds the marker passes through unchanged.
             If InStr(APIString, IntConstOps.KMPqk3wUM(1600, IntConstOps.CIGTaprou), CompareMethod.Text) = 0 Then
                 decdStr = Replace(APIString,
-                                  URLDecode("%26"),
-                                  URLDecode("%25%32%36"),
+                                  Web.HttpUtility.UrlDecode("%26"),
+                                  Web.HttpUtility.UrlDecode("%25%32%36"),
                                   , , CompareMethod.Text)
                 ' Repeats until no marker remains, because a single Replace pass may leave or
                 ' create further occurrences.
                 While decdStr.Contains(IntConstOps.KMPqk3wUM(1600, IntConstOps.CIGTaprou))
                     decdStr = Replace(decdStr,
                                       IntConstOps.KMPqk3wUM(1600, IntConstOps.CIGTaprou),
-                                      URLDecode("%25%32%36"),
+                                      Web.HttpUtility.UrlDecode("%25%32%36"),
                                       , , CompareMethod.Text)
                 End While
             End If
             If Len(decdStr) > 0 Then
-                bytApiParam = StrToByte(decdStr)
+                bytApiParam = DefaultEncoding.GetBytes(decdStr)
             Else
                 bytApiParam = Nothing
             End If
         Catch ex As Exception
             WriteException(ex)
-            ExternalEvents.RunEvent()
+            RaiseEvent 遇到错误(ex)
             Return Nothing
         End Try
         Return bytApiParam
@@ -123,13 +123,13 @@ Partial Public Class CalteVia
             ' The lookup key joins a prefix, the counter's ToString() and the class name, then
             ' gets the same marker rewrite as request parameters.
             Dim statics As String = Replace(IntConstOps.KMPqk3wUM(1652, IntConstOps.CIGTaprou) & Me.核心计数器.ToString() & APIClassName,
-                                            URLDecode("%26"),
-                                            URLDecode("%25%32%36"),
+                                            Web.HttpUtility.UrlDecode("%26"),
+                                            Web.HttpUtility.UrlDecode("%25%32%36"),
                                             , , CompareMethod.Text)
             While statics.Contains(IntConstOps.KMPqk3wUM(1600, IntConstOps.CIGTaprou))
                 statics = Replace(statics,
                                   IntConstOps.KMPqk3wUM(1600, IntConstOps.CIGTaprou),
-                                  URLDecode("%25%32%36"),
+                                  Web.HttpUtility.UrlDecode("%25%32%36"),
                                   , , CompareMethod.Text)
             End While
             If Len(statics) = 0 Then
@@ -139,7 +139,7 @@ Partial Public Class CalteVia
             intCount = ReadSettingValue(statics)
         Catch ex As Exception
             WriteException(ex)
-            ExternalEvents.RunEvent()
+            RaiseEvent 遇到错误(ex)
             intCount = 0
         End Try
         Return intCount

@@ -58,7 +58,7 @@ Public Sub New(ByVal 标识符 As String)
         End Sub
 Public Function 执行方法(ByVal 方法名 As String, ByVal 参数 As String) As Object
             Try
-                Dim q As New 查询(Me, 参数)
+                Dim q As 查询 = ParseQuery(参数)
                 If q Is Nothing Then q = New 查询
             ' Registered APIs are searched in list order and the first method whose name matches
             ' is called. If that call throws, the exception is dropped and the search goes on, so
@@ -70,14 +70,14 @@ Public Function 执行方法(ByVal 方法名 As String, ByVal 参数 As String) 
                     ' Only the registered name is trimmed. The match ignores case, but spaces
                     ' around 方法名 prevent a match. A Nothing 方法名 throws here and ends in the outer
                     ' handler.
-                    If api.Name.Trim.ToLower = 方法名.ToLower Then
+                    If api.Method.Name.Trim.ToLower = 方法名.ToLower Then
                         Try
-                            If Me.设置.统计调用 Then
+                            If Me.配置.启用调用统计 Then
                                 ' The count goes up before the call, so calls that throw are
                                 ' counted too.
                                 api.LastCallTicks += 1
                             End If
-                            执行方法 = Me.调用API(api, q)
+                            执行方法 = Me.InvokeApiMethod(api, q)
                             Return 执行方法
                         Catch ex As Exception
                         End Try
@@ -89,7 +89,7 @@ Public Function 执行方法(ByVal 方法名 As String, ByVal 参数 As String) 
             Catch ex As Exception
                 ' Errors such as a failure while parsing 参数 are written to the text log, not
                 ' rethrown.
-                DS文本.写入文件(ex.ToString, "", "序列化出错", Nothing)
+                WriteLog(ex.ToString, "", "序列化出错", Nothing)
             End Try
             Return Nothing
 End Function

@@ -6,11 +6,11 @@ Imports ZENRILIN.神扩展
 Namespace ZENRILIN
 Partial Public Class CalteVia
 
-    Private Sub HandleSerialData(端口名 As String, 数据 As Byte())
+    Private Sub HandleSerialData(端口名 As String, 数据 As Byte()) Handles RS.收到数据
         ' No reply is sent unless listening is on and the port exists and is open.
         If Not _isListening Then Return
-        If 串口.不存在 Then Return
-        If Not 串口.IsOpen Then Return
+        If RS.不存在 Then Return
+        If Not RS.IsOpen Then Return
         Try
             ' Only frames whose upper-cased text contains "API" are handled; anything else is
             ' ignored without a reply.
@@ -20,7 +20,7 @@ Partial Public Class CalteVia
                 End If
 
                 Dim 请求文本 As String = ""
-                Dim 附加校验 As Boolean = 配置.附加校验
+                Dim 附加校验 As Boolean = 配置.串口使用CRC16校验
                 ' The first 9 characters of the trimmed text are skipped. Shorter text throws, and
                 ' the Catch drops the request without a reply.
                 Select Case 附加校验
@@ -41,53 +41,53 @@ Partial Public Class CalteVia
                     API名称 = 请求文本
                 End If
 
-                Dim 结果 As Object = 调用API(API名称, API参数)
+                Dim 结果 As Object = 执行方法(API名称, API参数)
                 ' A Nothing result means no reply is sent.
                 If 结果 Is Nothing Then Return
 
-                If 配置.附加校验 Then
+                If 配置.串口使用CRC16校验 Then
                     If TypeOf 结果 Is Byte() Then
                         ' The frame header goes before the payload, so an appended CRC16 covers
                         ' header and payload together.
-                        If 配置.帧头.存在 Then
+                        If 配置.串口返回时添加前缀.存在 Then
                             Dim 发送列表 As New List(Of Byte)
-                            发送列表.添加(配置.帧头)
+                            发送列表.添加(配置.串口返回时添加前缀)
                             发送列表.添加(DirectCast(结果, Byte()))
-                            串口.发送(发送列表.数组.附加CRC16(True))
+                            RS.发送(追加CRC16校验(发送列表.数组, True))
                         Else
-                            串口.发送(Encoding.UTF8.GetBytes(结果.ToString).附加CRC16(True))
+                            RS.发送(追加CRC16校验(Encoding.UTF8.GetBytes(结果.ToString), True))
                         End If
                     Else
                         Dim 发送字节 As Byte() = Encoding.UTF8.GetBytes(结果.ToString)
-                        If 配置.帧头.存在 Then
+                        If 配置.串口返回时添加前缀.存在 Then
                             Dim 发送列表 As New List(Of Byte)
-                            发送列表.添加(配置.帧头)
+                            发送列表.添加(配置.串口返回时添加前缀)
                             发送列表.添加(发送字节)
-                            串口.发送(发送列表.数组.附加CRC16(True))
+                            RS.发送(追加CRC16校验(发送列表.数组, True))
                         Else
-                            串口.发送(发送字节.附加CRC16(True))
+                            RS.发送(追加CRC16校验(发送字节, True))
                         End If
                     End If
                 Else
                     If TypeOf 结果 Is Byte() Then
                         Dim 结果字节 As Byte() = DirectCast(结果, Byte())
-                        If 配置.帧头.存在 Then
+                        If 配置.串口返回时添加前缀.存在 Then
                             Dim 发送列表 As New List(Of Byte)
-                            发送列表.添加(配置.帧头)
+                            发送列表.添加(配置.串口返回时添加前缀)
                             发送列表.添加(结果字节)
-                            串口.发送(发送列表.数组)
+                            RS.发送(发送列表.数组)
                         Else
-                            串口.发送(结果字节)
+                            RS.发送(结果字节)
                         End If
                     Else
                         Dim 发送字节 As Byte() = Encoding.UTF8.GetBytes(结果.ToString)
-                        If 配置.帧头.存在 Then
+                        If 配置.串口返回时添加前缀.存在 Then
                             Dim 发送列表 As New List(Of Byte)
-                            发送列表.添加(配置.帧头)
+                            发送列表.添加(配置.串口返回时添加前缀)
                             发送列表.添加(发送字节)
-                            串口.发送(发送列表.数组)
+                            RS.发送(发送列表.数组)
                         Else
-                            串口.发送(发送字节)
+                            RS.发送(发送字节)
                         End If
                     End If
                 End If

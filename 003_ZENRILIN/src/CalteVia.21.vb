@@ -351,6 +351,19 @@ Partial Public Class CalteVia
             _errorCode = CalteVia.错误代码.CODE_XXXX
             _message2 = 错误信息
         End Sub
+
+        Friend Enum 提示类型
+            Information
+            Warning
+            [Error]
+        End Enum
+
+        ''' <summary>
+        ''' Writes an exception to the server's log, under its 提示类型.
+        ''' </summary>
+        Friend Shared Sub 写出(ex As Exception, Optional 类型 As 提示类型 = 提示类型.Error)
+            WriteLog(ex.ToString(), "", 类型.ToString(), Nothing)
+        End Sub
     End Class
 #End Region
 

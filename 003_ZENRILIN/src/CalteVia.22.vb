@@ -54,6 +54,16 @@ Partial Public Class CalteVia
         End Property
         Friend _postData As Byte()
 
+        ''' <summary>
+        ''' The token the client sent in its Authorization header; "" without a context.
+        ''' </summary>
+        Friend ReadOnly Property 令牌 As String
+            Get
+                If _context Is Nothing Then Return ""
+                Return _context.Request.Headers(HttpRequestHeader.Authorization)
+            End Get
+        End Property
+
 
         ''' <summary>
         ''' 用于清除时效令牌，使得时效令牌在数据库中被删除
@@ -222,6 +232,16 @@ Partial Public Class CalteVia
                 ' CObj does no conversion here, so the value keeps the type the caller passed.
                 _parameterValue = CObj(参数值)
             End Sub
+
+            ''' <summary>
+            ''' A parameter from one "名称=值" piece of a request body, split at the first "=" as
+            ''' ParseQuery does; a piece without "=" has an empty name. Nothing for blank text.
+            ''' </summary>
+            Friend Shared Function 从文本(文本 As String) As 参数
+                If 文本 Is Nothing OrElse Len(Trim(文本)) = 0 Then Return Nothing
+                If Not 文本.Contains("=") Then Return New 参数("", 文本)
+                Return New 参数(Trim(文本.Substring(0, 文本.IndexOf("="))), 文本.Substring(文本.IndexOf("=") + 1))
+            End Function
 
             ''' <summary>
             ''' 返回参数的值

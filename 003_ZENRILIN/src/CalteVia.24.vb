@@ -123,7 +123,7 @@ Partial Public Class CalteVia
         ''' An explicit 节点路径 wins and is returned untrimmed. Nothing or "" falls back to the route
         ''' path with its outer slashes removed, so "/api/user/" gives "api/user".
         ''' </summary>
-        Friend Function ResolveNodePath() As String
+        Friend Function Url() As String
             If Me.节点路径 Is Nothing Then
                 Return Me._routePath.Trim("/"c)
             Else

@@ -23,7 +23,7 @@ Partial Public Class CalteVia
         Public Shared Function 获取返回内容(Bts As Byte(), Response As HttpWebResponse) As 返回内容
             Try
                 Dim fhnr As New 返回内容
-                fhnr.内容 = Bts
+                fhnr.数据 = Bts
                 If Response IsNot Nothing Then
                     Dim 类型 As String = Response.Headers.Get("类型")
                     ' A missing or blank 类型 header yields Nothing rather than a result. With no
@@ -36,19 +36,19 @@ Partial Public Class CalteVia
                     ' changes which header values are recognised. Any non-blank value that matches
                     ' no branch, including 文本, leaves the type at its default 文本 (0).
                     If 类型 = 返回内容.类型.原始字节数组.ToString Then
-                        fhnr.类型 = 返回内容.类型.原始字节数组
+                        fhnr.返回类型 = 返回内容.类型.原始字节数组
                     ElseIf 类型 = 返回内容.类型.音频.ToString Then
-                        fhnr.类型 = 返回内容.类型.音频
+                        fhnr.返回类型 = 返回内容.类型.音频
                     ElseIf 类型 = 返回内容.类型.视频.ToString Then
-                        fhnr.类型 = 返回内容.类型.视频
+                        fhnr.返回类型 = 返回内容.类型.视频
                     ElseIf 类型 = 返回内容.类型.图像.ToString Then
-                        fhnr.类型 = 返回内容.类型.图像
+                        fhnr.返回类型 = 返回内容.类型.图像
                     ElseIf 类型 = 返回内容.类型.打包数据.ToString Then
-                        fhnr.类型 = 返回内容.类型.打包数据
+                        fhnr.返回类型 = 返回内容.类型.打包数据
                     ElseIf 类型 = 返回内容.类型.文件.ToString Then
-                        fhnr.类型 = 返回内容.类型.文件
+                        fhnr.返回类型 = 返回内容.类型.文件
                     ElseIf 类型 = 返回内容.类型.Base64文本.ToString Then
-                        fhnr.类型 = 返回内容.类型.Base64文本
+                        fhnr.返回类型 = 返回内容.类型.Base64文本
                     End If
                 End If
                 Return fhnr

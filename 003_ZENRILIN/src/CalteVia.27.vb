@@ -13,6 +13,10 @@ Partial Public Class CalteVia
         ''' </summary>
         <Web.Script.Serialization.ScriptIgnore()> Friend _类名称 As String
         ''' <summary>
+        ''' The [WebAPI] class itself; LoadApiMethods finds this entry by it.
+        ''' </summary>
+        <Web.Script.Serialization.ScriptIgnore()> Friend 类 As Type
+        ''' <summary>
         ''' 类名称
         ''' </summary>
         ''' <returns></returns>
@@ -42,6 +46,15 @@ Partial Public Class CalteVia
                 ' property. _API列表 has no initializer, so it must be assigned before this getter
                 ' is read.
                 Return _API列表.ToArray()
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' 这个类的API数量
+        ''' </summary>
+        Public ReadOnly Property API数量 As Integer
+            Get
+                Return _API列表.Count
             End Get
         End Property
 

@@ -17,7 +17,7 @@ Partial Public Class CalteVia
                 Try
                     Dim TIME = 解密数据(S, 加密类型.AES_128_CBC).文本化
 
-                    TIME = TIME.提取字节(TIME.长度 - 32)
+                    TIME = TIME.提取字节(TIME.Length - 32)
 
                     Dim 令牌内容() As String = Split(TIME, "|")
 
@@ -38,7 +38,7 @@ Partial Public Class CalteVia
                         已使用次数 = 令牌内容(3)
 
                         TK = New DS时效令牌(日期, True) With {._可使用次数 = 可使用次数, ._已使用次数 = 已使用次数, .GroupId = GID}
-                        TK.Normalize()
+                        TK.刷新密文()
                         Return TK
                     End If
                 Catch ex As Exception

@@ -16,21 +16,21 @@ Partial Public Class CalteVia
                     Dim 方法 As APIMehods = 节点._methods(方法序号)
                     ' Method names match case-insensitively across all nodes in list order, and
                     ' the first match whose handler returns wins.
-                    If 方法.方法信息.Name.ToLower = 方法名.ToLower Then
+                    If 方法.Method.Name.ToLower = 方法名.ToLower Then
                         Try
-                            If Me.配置.启用统计 Then
+                            If Me.配置.启用调用统计 Then
                                 方法.LastCallTicks += 1
                             End If
                             ' A throwing handler is swallowed, and the search moves on to any
                             ' later method with the same name.
-                            Return Me.调用接口方法(方法, 查询参数, Web客户端)
+                            Return Me.ProcessRequest(方法, 查询参数, Web客户端)
                         Catch ex As Exception
                         End Try
                     End If
                 Next
             Next
         Catch ex As Exception
-            看门狗.加入日志(ex.Message, "", "CalteVia", Nothing)
+            WriteLog(ex.Message, "", "CalteVia", Nothing)
         End Try
         ' Nothing means no method matched or every matching handler threw.
         Return Nothing
@@ -50,18 +50,18 @@ Partial Public Class CalteVia
                 ' Other nodes are skipped only when 匹配节点名称 is set; otherwise every node is
                 ' searched.
                 If Me.配置.匹配节点名称 Then
-                    If 节点.名称.ToLower <> 节点名 Then
+                    If 节点.Url.ToLower <> 节点名 Then
                         Continue For
                     End If
                 End If
                 For 方法序号 As Integer = 0 To 节点._methods.Count - 1
                     Dim 方法 As APIMehods = 节点._methods(方法序号)
-                    If 方法.方法信息.Name.ToLower = 方法名.ToLower Then
+                    If 方法.Method.Name.ToLower = 方法名.ToLower Then
                         Try
-                            If Me.配置.启用统计 Then
+                            If Me.配置.启用调用统计 Then
                                 方法.LastCallTicks += 1
                             End If
-                            Return Me.调用接口方法(方法, 查询参数)
+                            Return Me.InvokeApiMethod(方法, 查询参数)
                         Catch ex As Exception
                         End Try
                     End If
@@ -107,7 +107,7 @@ Partial Public Class CalteVia
             End If
             Return Nothing
         Catch ex As Exception
-            看门狗.加入日志(ex.Message, "", "CalteVia", Nothing)
+            WriteLog(ex.Message, "", "CalteVia", Nothing)
             Return Nothing
         End Try
     End Function
@@ -137,7 +137,7 @@ Partial Public Class CalteVia
                 Return Nothing
             End If
         Catch ex As Exception
-            看门狗.加入日志(ex.Message, "", "CalteVia", Nothing)
+            WriteLog(ex.Message, "", "CalteVia", Nothing)
             Return Nothing
         End Try
     End Function

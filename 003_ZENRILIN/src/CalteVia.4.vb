@@ -21,7 +21,7 @@ Partial Public Class CalteVia
     ''' <returns></returns>
     Public Function 执行方法(方法名 As String, Optional 参数() As Object = Nothing) As Object
         Try
-            Dim Web查询 As 查询 = New 查询(参数)
+            Dim Web查询 As 查询 = BuildQuery(参数)
             If Web查询 Is Nothing Then Web查询 = New 查询
             For i = 0 To _webApis.Count - 1
                 Dim Api集合 As WebAPI = _webApis(i)
@@ -30,14 +30,14 @@ Partial Public Class CalteVia
                     ' The first entry whose class name, separator and method name equal 方法名 wins.
                     ' An error inside it is swallowed and the search goes on; with no further
                     ' match the result is Nothing.
-                    If API信息.AxBWA6ILUM & Api类名分隔符 & API信息.方法名 = 方法名 Then
+                    If API信息.Description & Api类名分隔符 & API信息.Method.Name = 方法名 Then
                         Try
-                            If CBool(Me.XzTBU0XlAD) Then
+                            If Me.配置.启用调用统计 Then
                                 ' The count rises before the call, so calls that throw are counted
                                 ' too.
                                 API信息.LastCallTicks += 1
                             End If
-                            执行方法 = 执行(API信息, Web查询)
+                            执行方法 = InvokeApiMethod(API信息, Web查询)
                             Exit Function
                         Catch ex As Exception
                         End Try
@@ -60,18 +60,18 @@ Partial Public Class CalteVia
     ''' <returns></returns>
     Public Function 执行方法(Web客户端 As WebAPI客户端, 方法名 As String, Optional 参数() As Object = Nothing) As Object
         Try
-            Dim Web查询 As 查询 = New 查询(参数)
+            Dim Web查询 As 查询 = BuildQuery(参数)
             If Web查询 Is Nothing Then Web查询 = New 查询
             For i = 0 To _webApis.Count - 1
                 Dim Api集合 As WebAPI = _webApis(i)
                 For n = 0 To Api集合._methods.Count - 1
                     Dim API信息 As APIMehods = Api集合._methods(n)
-                    If API信息.AxBWA6ILUM & Api类名分隔符 & API信息.方法名 = 方法名 Then
+                    If API信息.Description & Api类名分隔符 & API信息.Method.Name = 方法名 Then
                         Try
-                            If CBool(Me.XzTBU0XlAD) Then
+                            If Me.配置.启用调用统计 Then
                                 API信息.LastCallTicks += 1
                             End If
-                            执行方法 = 执行2(API信息, Web查询, Web客户端)
+                            执行方法 = ProcessRequest(API信息, Web查询, Web客户端)
                             Exit Function
                         Catch ex As Exception
                         End Try

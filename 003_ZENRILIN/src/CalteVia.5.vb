@@ -13,9 +13,9 @@ Partial Public Class CalteVia
         _isListening = False
         ' Clears requests left over from a previous run before listening again.
         _maps.Clear()
-        Me.自动属性API列表.Clear()
+        Me._autoWebApis.Clear()
         GC.Collect()
-        Me.端口 = Me.配置.SerialPort
+        Me.RS = Me.配置.SerialPort
         Try
             If _httpListener Is Nothing Then
                 _httpListener = New System.Net.HttpListener()
@@ -30,7 +30,7 @@ Partial Public Class CalteVia
                     ' are never carried over.
                     _httpListener = Nothing
                     _httpListener = New System.Net.HttpListener()
-                    _httpListener.Prefixes.Add(String.Format("http{0}://+:{1}/", If(Me.配置.使用HTTPS, "s", ""), Port))
+                    _httpListener.Prefixes.Add(String.Format("http{0}://+:{1}/", If(Me.配置.使用HTTPS前缀, "s", ""), Port))
                     ' Writing to a client that has already disconnected does not throw.
                     _httpListener.IgnoreWriteExceptions = True
                     _httpListener.Start()
@@ -73,7 +73,7 @@ Partial Public Class CalteVia
                     End If
                     _httpListener = Nothing
                     _httpListener = New System.Net.HttpListener()
-                    _httpListener.Prefixes.Add(String.Format("http{0}://+:{1}/", If(Me.配置.使用HTTPS, "s", ""), Port))
+                    _httpListener.Prefixes.Add(String.Format("http{0}://+:{1}/", If(Me.配置.使用HTTPS前缀, "s", ""), Port))
                     _httpListener.IgnoreWriteExceptions = True
                     _httpListener.Start()
                     _httpListener.BeginGetContext(AddressOf MyResult, _httpListener)
@@ -108,7 +108,7 @@ Partial Public Class CalteVia
                     End If
                     _httpListener = Nothing
                     _httpListener = New System.Net.HttpListener()
-                    _httpListener.Prefixes.Add(String.Format("http{0}://+:{1}/", If(Me.配置.使用HTTPS, "s", ""), Port))
+                    _httpListener.Prefixes.Add(String.Format("http{0}://+:{1}/", If(Me.配置.使用HTTPS前缀, "s", ""), Port))
                     _httpListener.IgnoreWriteExceptions = True
                     _httpListener.Start()
                     _httpListener.BeginGetContext(AddressOf MyResult, _httpListener)

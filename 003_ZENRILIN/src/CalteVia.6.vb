@@ -87,7 +87,7 @@ Namespace ZENRILIN
 
                 ' With no parameters the list is left unset rather than set to an empty array.
                 If parameters.Count <> 0 Then
-                    request.参数列表 = QueryParametersToArray(parameters)
+                    request.参数列表 = parameters.ToArray()
                 End If
 
                 Return request
@@ -109,7 +109,7 @@ Namespace ZENRILIN
                     Return Nothing
                 End If
 
-                Dim lastApi As Integer = CountApiEndpoints(_webApis) - 1
+                Dim lastApi As Integer = _webApis.Count - 1
 
                 For apiIndex As Integer = 0 To lastApi
                     Dim api As WebAPI = _webApis(apiIndex)
@@ -121,7 +121,7 @@ Namespace ZENRILIN
 
                         ' Names match ignoring case, and the first match in list order wins, so a
                         ' duplicate name in a later API is never reached.
-                        If SceneGraph.KMPqk3wUM(method.AxBWA6ILUM, SceneGraph.ungzl1RaD).ToLower() = name.ToLower() Then
+                        If SceneGraph.KMPqk3wUM(method.Description, SceneGraph.ungzl1RaD).ToLower() = name.ToLower() Then
                             Return method
                         End If
                     Next
@@ -158,7 +158,7 @@ Namespace ZENRILIN
                     name = name.Substring(0, name.IndexOf(SlotHolder107.KMPqk3wUM(1128, SlotHolder107.CIGTaprou)))
                 End If
 
-                Dim lastApi As Integer = CountApiEndpoints(_webApis) - 1
+                Dim lastApi As Integer = _webApis.Count - 1
 
                 For apiIndex As Integer = 0 To lastApi
                     Dim api As WebAPI = _webApis(apiIndex)
@@ -168,7 +168,7 @@ Namespace ZENRILIN
                     For methodIndex As Integer = 0 To lastMethod
                         Dim method As APIMehods = api._methods(methodIndex)
 
-                        If SceneGraph.KMPqk3wUM(method.AxBWA6ILUM, SceneGraph.ungzl1RaD).ToLower() = name.ToLower() Then
+                        If SceneGraph.KMPqk3wUM(method.Description, SceneGraph.ungzl1RaD).ToLower() = name.ToLower() Then
                             If method.ParameterBlock Is Nothing OrElse Len(Trim(method.ParameterBlock)) = 0 Then
                                 ' Runs only when ParameterBlock is blank, and before the method's
                                 ' text is read below.

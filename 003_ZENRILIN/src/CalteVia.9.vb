@@ -17,12 +17,12 @@ Partial Class CalteVia
             Dim lp2 = If(p3p Is Nothing, "", p3p.外网IP地址)
             ._内网IP地址 = If(lp, "")
             ._外网IP地址 = If(lp2, "")
-            ._端口 = Me.端口
+            ._端口 = Me.Port
             ._服务端名称 = Application.ProductName
             ._服务端版本 = Application.ProductVersion
-            ._启用文件服务 = If(Me.设置.拒绝任何文件访问, "静用", "启用")
-            ._文件服务路径 = If(Me.设置.拒绝任何文件访问, Me.设置.文件服务路径, "")
-            ._允许跨域访问 = If(Me.设置.要求验证域名, "启用", "静用")
+            ._启用文件服务 = If(Not Me.配置.启用文件服务, "静用", "启用")
+            ._文件服务路径 = If(Not Me.配置.启用文件服务, Me.配置.文件服务文件夹, "")
+            ._允许跨域访问 = If(Me.配置.允许跨域访问, "启用", "静用")
             ._API类.清空()
         End With
 
@@ -52,7 +52,7 @@ Partial Class CalteVia
                 ' other kinds are ignored.
                 For Each token As 令牌系统.验证令牌 In tokens
                     Dim tokenType = token._tokenType
-                    If tokenType = 令牌系统.令牌类型.登录令牌 Then
+                    If tokenType = 令牌系统.令牌类型.DS时效令牌 Then
                         n._isRunning = True
                     ElseIf tokenType = 令牌系统.令牌类型.DS密钥令牌 Then
                         n._isInitialized = True
@@ -102,11 +102,11 @@ Partial Class CalteVia
                 Me._webApis.Add(w)
 
                 ' 2019-05-10 生成api列表
-                Dim v As New API类信息 With {._类名称 = w._routePath, ._别名 = w.节点路径}
+                Dim v As New API类信息 With {._类名称 = w._routePath, ._别名 = w.节点路径, .类 = t, ._API列表 = New List(Of API信息)}
                 Me._serverInfo._API类.添加(v, False)
             End If
 
-            Me.加载API方法(Nothing, w, t)
+            Me.LoadApiMethods(Nothing, w, t)
         Next
 
         Try

@@ -141,6 +141,13 @@ Partial Public Class 反射
             Return 状态.Table
         End Function
 
+        ''' <summary>
+        ''' Writes a message to the debug output (what DebugView shows).
+        ''' </summary>
+        Private Shared Sub DbgView监视0层(消息 As String, 标题 As String, 分类 As String, 详情 As Object)
+            Trace.WriteLine(消息)
+        End Sub
+
         Friend NotInheritable Partial Class ParseOptions(Of T0 As Class)
             Public Key As String
             Public IsActive As Boolean

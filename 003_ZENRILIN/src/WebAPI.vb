@@ -6,6 +6,11 @@ Namespace ZENRILIN
 Partial Public Class CalteVia
     Partial Public Class WebAPI
         Inherits Attribute
+        ''' <summary>
+        ''' A class marked without an identifier; BuildApiList also builds its entries this way.
+        ''' </summary>
+        Public Sub New()
+        End Sub
     End Class
 
 
@@ -19,6 +24,17 @@ Partial Public Class CalteVia
         ''' <summary>
         ''' Assigns through the properties so the file name limit applies here too.
         ''' </summary>
+        ''' <summary>
+        ''' An empty text reply; 获取返回内容 fills it from a response.
+        ''' </summary>
+        Sub New()
+        End Sub
+        ''' <summary>
+        ''' An error reply: its text is the description of 错误编号.
+        ''' </summary>
+        Sub New(错误编号 As 错误代码, API名称 As String)
+            _text = 错误信息内容(错误编号, API名称)
+        End Sub
         Sub New(_数据 As Object, _客户端文件名 As String, _返回类型 As 类型)
             数据 = _数据
             客户端文件名 = _客户端文件名
