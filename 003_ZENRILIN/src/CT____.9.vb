@@ -59,9 +59,9 @@ Namespace ZENRILIN
 						g = 1
 					End If
 
-					ApplySilhouette(b)
+					图形图像.ClampAlphaChannel(b)
 					' Blur radius is half of e; e 6 gives 3.
-					ApplyBlur(b, CInt(e / 2))
+					CompressBitmap(b, CInt(e / 2))
 					Try
 						' g is clamped to 1..50, so opacity runs from 0.02 to 1.0; g 25 gives 0.5.
 						q = g / 50
@@ -94,8 +94,8 @@ Namespace ZENRILIN
 							g_.DrawImage(b, New Rectangle(0, 0, b.Width, b.Height), New Rectangle(0, 0, b.Width, b.Height), GraphicsUnit.Pixel)
 						End Using
 
-						ApplySilhouette(bt)
-						ApplyBlur(bt, CInt(e / 2))
+						图形图像.ClampAlphaChannel(bt)
+						CompressBitmap(bt, CInt(e / 2))
 						Try
 							z = g / 50
 						Catch ex As Exception

@@ -48,7 +48,7 @@ Partial Class CT图形图像
 
     Friend Shared Function ResizeToSquare(ByVal b As Object, ByVal e As Integer) As Bitmap
         ' Width and height are both e, so the result is square whatever the source's aspect ratio.
-        Return 图片缩放(CType(b, Bitmap), e, e)
+        Return 图形图像.获取缩放指定范围的居中图像(CType(b, Bitmap), e, e)
     End Function
 
 End Class

@@ -42,7 +42,7 @@ Partial Public Class 图形图像
     ''' 将非透明的像素设为不透明的黑色
     ''' </summary>
     ''' <param name="b">要进行处理的图片</param>
-    Private Shared Sub ClampAlphaChannel(ByRef b As Bitmap)
+    Friend Shared Sub ClampAlphaChannel(ByRef b As Bitmap)
         Dim bmData As BitmapData = b.LockBits(New Rectangle(0, 0, b.Width, b.Height), ImageLockMode.WriteOnly, b.PixelFormat)
         Dim z(bmData.Stride * bmData.Height - 1) As Byte
         Marshal.Copy(bmData.Scan0, z, 0, z.Length)
@@ -92,19 +92,19 @@ Partial Public Class 图形图像
                     End Using
                     ClampAlphaChannel(bitM1)
                     ' CInt rounds halves to even, so a size of 5 gives a blur of 2.
-                    BlurImage(bitM1, CInt(影子大小 / 2))
+                    CT图形图像.CompressBitmap(bitM1, CInt(影子大小 / 2))
                     Dim d As Double
                     Try
                         d = 影子浓度 / 50
                     Catch ex As Exception
                     End Try
-                    SetOpacity(bitM1, CSng(d))
+                    CT图形图像.ApplyBrightness(bitM1, CSng(d))
                     Dim bm As New Bitmap(要应用挖空投影特效的图像.Width, 要应用挖空投影特效的图像.Height)
                     Using gr As Graphics = Graphics.FromImage(bm)
                         ' The shadow is drawn first so the original lands on top. Shadow pixels
                         ' pushed past the canvas edge are clipped.
                         gr.DrawImage(bitM1, New Rectangle(偏移量.X, 偏移量.Y, 要应用挖空投影特效的图像.Width, 要应用挖空投影特效的图像.Height), New Rectangle(0, 0, 要应用挖空投影特效的图像.Width, 要应用挖空投影特效的图像.Height), GraphicsUnit.Pixel)
-                        CutOutShape(bm, bmp)
+                        CT图形图像.CopyBitmapPixels(bm, bmp)
                         gr.DrawImage(bmp, New Rectangle(0, 0, 要应用挖空投影特效的图像.Width, 要应用挖空投影特效的图像.Height), New Rectangle(0, 0, 要应用挖空投影特效的图像.Width, 要应用挖空投影特效的图像.Height), GraphicsUnit.Pixel)
                     End Using
                     要应用挖空投影特效的图像 = bm

@@ -81,7 +81,7 @@ Partial Class CT图形图像
     End Sub
 
     '描边的图片。
-    Private Shared Sub CopyBitmapPixels(ByRef b As Bitmap, e As Object)
+    Friend Shared Sub CopyBitmapPixels(ByRef b As Bitmap, e As Object)
         Dim bits2 As BitmapData = New BitmapData()
         bits2 = b.LockBits(New Rectangle(0, 0, b.Width, b.Height), ImageLockMode.WriteOnly, PixelFormat.Format32bppArgb)
         Dim bits1 As BitmapData = New BitmapData()

@@ -21,15 +21,15 @@ Namespace ZENRILIN
                         Using 图形处理器 As Graphics = Graphics.FromImage(临时图片)
                             图形处理器.DrawImage(要应用投影特效的图像, New Rectangle(0, 0, 要应用投影特效的图像.Width, 要应用投影特效的图像.Height), New Rectangle(0, 0, 要应用投影特效的图像.Width, 要应用投影特效的图像.Height), GraphicsUnit.Pixel)
                         End Using
-                        临时图片.应用背景色()
-                        临时图片.应用虚化(影子大小 / 2)
+                        ClampAlphaChannel(临时图片)
+                        CT图形图像.CompressBitmap(临时图片, CInt(影子大小 / 2))
                         ' Density 1 to 50 maps to opacity 0.02 to 1.0, e.g. 25 gives 0.5.
                         Dim 影子浓度放大 As Double
                         Try
                             影子浓度放大 = 影子浓度 / 50
                         Catch ex As Exception
                         End Try
-                        临时图片.应用透明度(CSng(影子浓度放大))
+                        CT图形图像.ApplyBrightness(临时图片, CSng(影子浓度放大))
                         ' Ownership of this bitmap passes to the caller through the ByRef
                         ' argument. The caller's previous bitmap is not disposed here.
                         Dim 图片 As New Bitmap(要应用投影特效的图像.Width, 要应用投影特效的图像.Height)
@@ -61,15 +61,15 @@ Namespace ZENRILIN
                 Using 结果 As New Bitmap(要应用挖空投影特效的图像)
                     If (影子浓度 > 50) Then 影子浓度 = 50
                     If (影子浓度 < 1) Then 影子浓度 = 1
-                    要应用挖空投影特效的图像.应用背景色()
-                    要应用挖空投影特效的图像.应用虚化(影子大小 / 2)
+                    ClampAlphaChannel(要应用挖空投影特效的图像)
+                    CT图形图像.CompressBitmap(要应用挖空投影特效的图像, CInt(影子大小 / 2))
                     Dim 影子浓度放大 As Double
                     Try
                         影子浓度放大 = 影子浓度 / 50
                     Catch ex As Exception
                     End Try
-                    要应用挖空投影特效的图像.应用透明度(CSng(影子浓度放大))
-                    亮度调节(要应用挖空投影特效的图像, 结果)
+                    CT图形图像.ApplyBrightness(要应用挖空投影特效的图像, CSng(影子浓度放大))
+                    CT图形图像.CopyBitmapPixels(要应用挖空投影特效的图像, 结果)
                     Using 图形处理器 As Graphics = Graphics.FromImage(要应用挖空投影特效的图像)
                         图形处理器.DrawImage(结果, New Rectangle(0, 0, 要应用挖空投影特效的图像.Width, 要应用挖空投影特效的图像.Height), New Rectangle(0, 0, 要应用挖空投影特效的图像.Width, 要应用挖空投影特效的图像.Height), GraphicsUnit.Pixel)
                     End Using
