@@ -121,5 +121,23 @@ Namespace My.Resources
                 Return CType(ResourceManager.GetObject("龙卷风", resourceCulture), System.Drawing.Bitmap)
             End Get
         End Property
+
+        Friend ReadOnly Property 窗体阴影() As System.Drawing.Bitmap
+            Get
+                Return CType(ResourceManager.GetObject("窗体阴影", resourceCulture), System.Drawing.Bitmap)
+            End Get
+        End Property
+
+        Friend ReadOnly Property TV节点拖动阴影() As System.Drawing.Bitmap
+            Get
+                Return CType(ResourceManager.GetObject("TV节点拖动阴影", resourceCulture), System.Drawing.Bitmap)
+            End Get
+        End Property
+
+        Friend ReadOnly Property 图标() As System.Drawing.Bitmap
+            Get
+                Return CType(ResourceManager.GetObject("图标", resourceCulture), System.Drawing.Bitmap)
+            End Get
+        End Property
     End Module
 End Namespace
