@@ -35,7 +35,7 @@ Partial Public Module DORVAZO
         End Sub
 #Region "字典对象转换Json函数"
         Public Overrides Function ToString() As String
-            Return 合并成字符串(_entries, Function(x) x.ToString, vbCrLf)
+            Return 神扩展.合并成字符串(_entries, Function(x) x.ToString, vbCrLf)
         End Function
         ''' <summary>
         ''' 将当前集合所有的键输出为一个可识别的字符串
@@ -44,7 +44,7 @@ Partial Public Module DORVAZO
         Public Function 输出字符串() As String
             ' Interpolation writes a Nothing value as empty text, unlike ToString. For example,
             ' name "a" with values 1 and 2 gives "a=1,2", and rows are joined with vbCrLf.
-            Return 合并成字符串(_entries, Function(x) $"{x.键名称}={x.值},{x.值2}", vbCrLf)
+            Return 神扩展.合并成字符串(_entries, Function(x) $"{x.键名称}={x.值},{x.值2}", vbCrLf)
         End Function
         ''' <summary>
         ''' 将当前集合所有的键输出为一个可识别的字符串
@@ -55,9 +55,9 @@ Partial Public Module DORVAZO
         Public Function 输出字符串(分割符 As String, Optional 包含键名称 As Boolean = True) As String
             If 包含键名称 Then
                 ' For example, 分割符 "|" gives "a|1|2" for name "a" with values 1 and 2.
-                Return 合并成字符串(_entries, Function(x) $"{x.键名称}{分割符}{x.值}{分割符}{x.值2}", vbCrLf)
+                Return 神扩展.合并成字符串(_entries, Function(x) $"{x.键名称}{分割符}{x.值}{分割符}{x.值2}", vbCrLf)
             End If
-            Return 合并成字符串(_entries, Function(x) $"{x.值}{分割符}{x.值2}", vbCrLf)
+            Return 神扩展.合并成字符串(_entries, Function(x) $"{x.值}{分割符}{x.值2}", vbCrLf)
         End Function
 #End Region
 #Region "依据键名称获取函数"

@@ -69,7 +69,7 @@ Partial Public Module DORVAZO
 		End Sub
 
 		Public Function 生成树结构(Optional 限制到级别 As Integer = -1) As List(Of 神扩展.字典项节点)
-			Return Me.To节点列表(限制到级别)
+			Return 神扩展.生成树结构(Me, 限制到级别)
 		End Function
 
 

@@ -50,14 +50,14 @@ Namespace ZENRILIN.神扩展
             Public Overrides Function ToString() As String
                 ' Each entry is formatted as "name:v1=>v2=>v3=>v4". For example, name "k" with
                 ' values 1, 2, 3, 4 gives "k:1=>2=>3=>4".
-                Return _entries.合并成字符串(Of 键值IV(Of 值类型1, 值类型2, 值类型3, 值类型4))(Function(ff) String.Format("{0}:{1}=>{2}=>{3}=>{4}", ff.键名称, ff.值, ff.值2, ff.值3, ff.值4))
+                Return _entries.合并成字符串(Function(ff) String.Format("{0}:{1}=>{2}=>{3}=>{4}", ff.键名称, ff.值, ff.值2, ff.值3, ff.值4))
             End Function
 
             ''' <summary>
             ''' 转换为字符串
             ''' </summary>
             Public Function 输出字符串() As String
-                Return _entries.合并成字符串(Of 键值IV(Of 值类型1, 值类型2, 值类型3, 值类型4))(Function(ff) ff.ToString)
+                Return _entries.合并成字符串(Function(ff) ff.ToString)
             End Function
             ''' <summary>
             ''' 转换为字符串
@@ -67,9 +67,9 @@ Namespace ZENRILIN.神扩展
                 If 包含键名称 Then
                     ' With separator "," an entry named "a" holding 1, 2, 3, 4 gives "a,1,2,3,4".
                     ' Without the name it gives "1,2,3,4".
-                    txt = _entries.合并成字符串(Of 键值IV(Of 值类型1, 值类型2, 值类型3, 值类型4))(Function(ff) String.Format("{0}{1}{2}{3}{4}{5}{6}{7}{8}", ff.键名称, 分割符, ff.值, 分割符, ff.值2, 分割符, ff.值3, 分割符, ff.值4))
+                    txt = _entries.合并成字符串(Function(ff) String.Format("{0}{1}{2}{3}{4}{5}{6}{7}{8}", ff.键名称, 分割符, ff.值, 分割符, ff.值2, 分割符, ff.值3, 分割符, ff.值4))
                 Else
-                    txt = _entries.合并成字符串(Of 键值IV(Of 值类型1, 值类型2, 值类型3, 值类型4))(Function(ff) String.Format("{0}{1}{2}{3}{4}{5}{6}", ff.值, 分割符, ff.值2, 分割符, ff.值3, 分割符, ff.值4))
+                    txt = _entries.合并成字符串(Function(ff) String.Format("{0}{1}{2}{3}{4}{5}{6}", ff.值, 分割符, ff.值2, 分割符, ff.值3, 分割符, ff.值4))
                 End If
                 Return txt
             End Function

@@ -30,7 +30,7 @@ Partial Public Module DORVAZO
         End Sub
 
         Public Function 生成树结构(Optional 限制到级别 As Integer = -1) As List(Of 字典项节点)
-            Return 生成树结构扩展(Me, 限制到级别)
+            Return 神扩展.生成树结构(Me, 限制到级别)
         End Function
         Public Sub AddRange(Obj As FiveValueTable(Of 值类型1, 值类型2, 值类型3, 值类型4, 值类型5))
             ' ToArray takes a snapshot first, so passing this same table appends each record once.
@@ -38,10 +38,10 @@ Partial Public Module DORVAZO
             _items.AddRange(Obj.ToArray)
         End Sub
         Public Overrides Function ToString() As String
-            Return 合并成字符串(_items, Function(x) x.ToString)
+            Return 神扩展.合并成字符串(_items, Function(x) x.ToString)
         End Function
         Public Function 输出字符串() As String
-            Return 合并成字符串(_items, Function(x) x.ToString)
+            Return 神扩展.合并成字符串(_items, Function(x) x.ToString)
         End Function
 
         ''' <summary>
@@ -53,9 +53,9 @@ Partial Public Module DORVAZO
             Dim 结果 As String
 
             If 包含键名称 Then
-                结果 = 合并成字符串(_items, Function(x) String.Concat(x.键名称, 分割符, x.值, 分割符, x.值2, 分割符, x.值3, 分割符, x.值4))
+                结果 = 神扩展.合并成字符串(_items, Function(x) String.Concat(x.键名称, 分割符, x.值, 分割符, x.值2, 分割符, x.值3, 分割符, x.值4))
             Else
-                结果 = 合并成字符串(_items, Function(x) String.Concat(x.值, 分割符, x.值2, 分割符, x.值3, 分割符, x.值4))
+                结果 = 神扩展.合并成字符串(_items, Function(x) String.Concat(x.值, 分割符, x.值2, 分割符, x.值3, 分割符, x.值4))
             End If
 
             Return 结果

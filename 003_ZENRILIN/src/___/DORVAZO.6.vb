@@ -10,7 +10,7 @@ Partial Public Module DORVAZO
                 ' Each line goes through 添加或设置, so a repeated name overwrites the earlier line and
                 ' the last one wins.
                 For x = 0 To A.Length - 1
-                    返回值.添加或设置(A(x).取文本左边("="), CType(Convert.ChangeType(A(x).取文本左边("="), GetType(值类型1)), 值类型1), CType(Convert.ChangeType(A(x).取文本左边("="), GetType(值类型2)), 值类型2), CType(Convert.ChangeType(A(x).取文本左边("="), GetType(值类型3)), 值类型3), CType(Convert.ChangeType(A(x).取文本左边("="), GetType(值类型4)), 值类型4), CType(Convert.ChangeType(A(x).取文本左边("="), GetType(值类型5)), 值类型5))
+                    返回值.添加或设置(A(x).提取指定字符串之前("="), CType(Convert.ChangeType(A(x).提取指定字符串之前("="), GetType(值类型1)), 值类型1), CType(Convert.ChangeType(A(x).提取指定字符串之前("="), GetType(值类型2)), 值类型2), CType(Convert.ChangeType(A(x).提取指定字符串之前("="), GetType(值类型3)), 值类型3), CType(Convert.ChangeType(A(x).提取指定字符串之前("="), GetType(值类型4)), 值类型4), CType(Convert.ChangeType(A(x).提取指定字符串之前("="), GetType(值类型5)), 值类型5))
                 Next
                 Return 返回值
             Catch ex As Exception

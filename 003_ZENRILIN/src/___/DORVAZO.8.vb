@@ -24,7 +24,7 @@ Partial Public Module DORVAZO
         End Function
 
         Public Sub 删除(键名称 As String)
-            For Each 项 In _entries
+            For Each 项 As 键值VII(Of 值类型1, 值类型2, 值类型3, 值类型4, 值类型5, 值类型6, 值类型7) In _entries
                 ' With VB string "=", Nothing and "" compare equal, so either one matches an entry
                 ' whose key is Nothing or "".
                 If 项.键名称 = 键名称 Then
@@ -73,7 +73,7 @@ Partial Public Module DORVAZO
         ''' Linear scan that stops at the first key match.
         ''' </summary>
         Public Function 包含(键名称 As String) As Boolean
-            For Each 项 In _entries
+            For Each 项 As 键值VII(Of 值类型1, 值类型2, 值类型3, 值类型4, 值类型5, 值类型6, 值类型7) In _entries
                 If 项.键名称 = 键名称 Then
                     Return True
                 End If
@@ -82,7 +82,7 @@ Partial Public Module DORVAZO
         End Function
 
         Public Function 包含(满足条件 As Func(Of 键值VII(Of 值类型1, 值类型2, 值类型3, 值类型4, 值类型5, 值类型6, 值类型7), Boolean)) As Boolean
-            For Each 项 In _entries
+            For Each 项 As 键值VII(Of 值类型1, 值类型2, 值类型3, 值类型4, 值类型5, 值类型6, 值类型7) In _entries
                 If 满足条件(项) Then
                     Return True
                 End If
@@ -95,7 +95,7 @@ Partial Public Module DORVAZO
         ''' </summary>
         Public Function 提取键值(满足条件 As Func(Of 键值VII(Of 值类型1, 值类型2, 值类型3, 值类型4, 值类型5, 值类型6, 值类型7), Boolean)) As List(Of 键值VII(Of 值类型1, 值类型2, 值类型3, 值类型4, 值类型5, 值类型6, 值类型7))
             Dim 结果 As New List(Of 键值VII(Of 值类型1, 值类型2, 值类型3, 值类型4, 值类型5, 值类型6, 值类型7))
-            For Each 项 In _entries
+            For Each 项 As 键值VII(Of 值类型1, 值类型2, 值类型3, 值类型4, 值类型5, 值类型6, 值类型7) In _entries
                 If 满足条件(项) Then
                     结果.Add(项)
                 End If
@@ -105,7 +105,7 @@ Partial Public Module DORVAZO
 
         Public Function 提取键名称(满足条件 As Func(Of 键值VII(Of 值类型1, 值类型2, 值类型3, 值类型4, 值类型5, 值类型6, 值类型7), Boolean)) As List(Of String)
             Dim 结果 As New List(Of String)
-            For Each 项 In _entries
+            For Each 项 As 键值VII(Of 值类型1, 值类型2, 值类型3, 值类型4, 值类型5, 值类型6, 值类型7) In _entries
                 If 满足条件(项) Then
                     结果.Add(项.键名称)
                 End If
@@ -190,7 +190,7 @@ Partial Public Module DORVAZO
 
         Public Function 生成树结构(Optional 限制到级别 As Integer = -1) As List(Of 神扩展.字典项节点)
 
-            Return DS字典树结构生成器(Of 键值VIII(Of 值类型1, 值类型2, 值类型3, 值类型4, 值类型5, 值类型6, 值类型7, 值类型8)).生成树结构(Me, 限制到级别)
+            Return 神扩展.生成树结构(Me, 限制到级别)
 
         End Function
 
@@ -212,7 +212,7 @@ Partial Public Module DORVAZO
         Public Overrides Function ToString() As String
             ' One line per entry in the same format as 键值VIII.ToString, with vbCrLf passed as the
             ' separator.
-            Return 合并成字符串(_entries, Function(x) $"{x.键名称},{x.值.ToString},{x.值2.ToString},{x.值3.ToString},{x.值4.ToString},{x.值5.ToString},{x.值6.ToString},{x.值7.ToString},{x.值8.ToString}", vbCrLf)
+            Return 神扩展.合并成字符串(_entries, Function(x) $"{x.键名称},{x.值.ToString},{x.值2.ToString},{x.值3.ToString},{x.值4.ToString},{x.值5.ToString},{x.值6.ToString},{x.值7.ToString},{x.值8.ToString}", vbCrLf)
         End Function
         ''' <summary>
         ''' 将现将集合中的所有元素合并为一个字符串，通过获取子项中的多个不同的属性键值，并按指定格式和分隔符连接它们。
@@ -220,7 +220,7 @@ Partial Public Module DORVAZO
         ''' <returns>一个字符串，包含集合中所有元素的属性键值按指定格式和分隔符连接在一起。</returns>
         Public Function 输出字符串() As String
             ' Builds the same text as ToString. Keep the two formats in step.
-            Return 合并成字符串(_entries, Function(x) $"{x.键名称},{x.值.ToString},{x.值2.ToString},{x.值3.ToString},{x.值4.ToString},{x.值5.ToString},{x.值6.ToString},{x.值7.ToString},{x.值8.ToString}", vbCrLf)
+            Return 神扩展.合并成字符串(_entries, Function(x) $"{x.键名称},{x.值.ToString},{x.值2.ToString},{x.值3.ToString},{x.值4.ToString},{x.值5.ToString},{x.值6.ToString},{x.值7.ToString},{x.值8.ToString}", vbCrLf)
         End Function
 
     End Class

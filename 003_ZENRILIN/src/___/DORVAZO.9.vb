@@ -15,7 +15,7 @@ Partial Public Module DORVAZO
         End Sub
 
         Public Function 生成树结构(Optional 限制到级别 As Integer = -1) As List(Of 字典项节点)
-            Return DS字典扩展.字典转树节点(Me, 限制到级别)
+            Return 神扩展.生成树结构(Me, 限制到级别)
         End Function
 
         Public Sub AddRange(Obj As KeyValueCollection(Of 值类型1, 值类型2, 值类型3, 值类型4, 值类型5, 值类型6, 值类型7, 值类型8, 值类型9))

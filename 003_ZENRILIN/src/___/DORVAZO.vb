@@ -108,7 +108,7 @@ Partial Public Module DORVAZO
             Arr = INI字符串.分割成数组(True, True)
             Arr.遍历(
                 Sub(Item)
-                    添加或设置(Item.截取(1, "=", False), Item.截取(2, "=", False))
+                    添加或设置(Item.提取指定字符串之前("="), Item.提取指定字符串之后("="))
                 End Sub
             )
         End Sub
@@ -309,7 +309,7 @@ Partial Public Module DORVAZO
 
         Public Overloads Function 提取(ByVal ParamArray 值参数() As Object) As List(Of 键值(Of 值类型))
             ' An empty argument array gives Nothing, not an empty list.
-            If 值参数.是空值数组() Then Return Nothing
+            If 值参数.是空对象或零长度() Then Return Nothing
 
             Dim ReturnValue As List(Of 键值(Of 值类型)) = New List(Of 键值(Of 值类型))()
 

@@ -77,7 +77,7 @@ Partial Public Module 神扩展
 
     <System.Runtime.CompilerServices.Extension>
     Public Sub 替换字段值(Dt As DataTable, 要替换的字段名 As String, 替换字典 As DORVAZO.DualValueEntryCollection(Of Object, Object))
-        遍历(Dt.行集合, Sub(X As DataRow)
+        遍历(Dt.Rows, Sub(X As DataRow)
                      X(要替换的字段名) = 替换字典.取(X(要替换的字段名))
                  End Sub)
     End Sub

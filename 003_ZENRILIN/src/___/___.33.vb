@@ -153,12 +153,12 @@ Partial Public Module 神扩展
                         ' Each item goes before the first stored key that is greater or equal. For
                         ' keys 3, 1, 3 the second 3 lands before the first, giving positions 1, 2,
                         ' 0. Equal keys therefore come out in reverse input order.
-                        If 当前数据数值 <= 排序队列(j).数据时 Then
+                        If 当前数据数值 <= 排序队列(j).数值 Then
                             排序队列.Insert(j, New 排序因子(i, 当前数据数值)) : b = True : Exit For
                         End If
                     Case 排序顺序.降序
                         ' Same placement mirrored, so equal keys are also reversed here.
-                        If 当前数据数值 >= 排序队列(j).数据时 Then
+                        If 当前数据数值 >= 排序队列(j).数值 Then
                             排序队列.Insert(j, New 排序因子(i, 当前数据数值)) : b = True : Exit For
                         End If
                 End Select
@@ -171,7 +171,7 @@ Partial Public Module 神扩展
         For i = 0 To 排序队列.Count - 1
             ' 位置 is the item's index in the input. Elements are read back by position, so the
             ' collection must keep the same order and content for the whole call.
-            R.Add(排序对象(排序队列(i).位置))
+            R.Add(排序对象(排序队列(i).序号))
         Next
         Return R
     End Function
@@ -206,11 +206,11 @@ Partial Public Module 神扩展
                     Case 排序顺序.升序
                         ' Equal keys go before earlier ones here too, so their input order is
                         ' reversed.
-                        If 当前数据数值 <= 排序队列(j).数据时 Then
+                        If 当前数据数值 <= 排序队列(j).数值 Then
                             排序队列.Insert(j, New 排序因子(i, 当前数据数值)) : b = True : Exit For
                         End If
                     Case 排序顺序.降序
-                        If 当前数据数值 >= 排序队列(j).数据时 Then
+                        If 当前数据数值 >= 排序队列(j).数值 Then
                             排序队列.Insert(j, New 排序因子(i, 当前数据数值)) : b = True : Exit For
                         End If
                 End Select
@@ -221,7 +221,7 @@ Partial Public Module 神扩展
         For i = 0 To 排序队列.Count - 1
             ' Uses the same enumeration and position as above, so the collection must not change
             ' during the call.
-            R.Add(DirectCast(排序对象, IEnumerable).Cast(Of Object)()(排序队列(i).位置))
+            R.Add(DirectCast(排序对象, IEnumerable).Cast(Of Object)()(排序队列(i).序号))
         Next
         Return R
     End Function

@@ -50,13 +50,13 @@ Partial Module 神扩展
             For j As Integer = 0 To 排序因子集合.Count - 1
                 Select Case 排序方式
                     Case 排序顺序.升序
-                        If 当前值 <= 排序因子集合(j).实数值 Then
+                        If 当前值 <= 排序因子集合(j).数值 Then
                             排序因子集合.Insert(j, New 排序因子(i, 当前值))
                             已经插入 = True
                             Exit For
                         End If
                     Case 排序顺序.降序
-                        If 当前值 >= 排序因子集合(j).实数值 Then
+                        If 当前值 >= 排序因子集合(j).数值 Then
                             排序因子集合.Insert(j, New 排序因子(i, 当前值))
                             已经插入 = True
                             Exit For
@@ -71,7 +71,7 @@ Partial Module 神扩展
         Next
         '排序完毕开始整理返回值
         For i As Integer = 0 To 排序因子集合.Count - 1
-            返回值.Add(排序对象(排序因子集合(i).原序号))
+            返回值.Add(排序对象(排序因子集合(i).序号))
         Next
 
         ' The list holds the same row objects as the collection, in sorted order.
@@ -119,13 +119,13 @@ Partial Module 神扩展
             For j As Integer = 0 To 排序因子集合.Count - 1
                 Select Case 排序方式
                     Case 排序顺序.升序
-                        If 当前值 <= 排序因子集合(j).实数值 Then
+                        If 当前值 <= 排序因子集合(j).数值 Then
                             排序因子集合.Insert(j, New 排序因子(i, 当前值))
                             已经插入 = True
                             Exit For
                         End If
                     Case 排序顺序.降序
-                        If 当前值 >= 排序因子集合(j).实数值 Then
+                        If 当前值 >= 排序因子集合(j).数值 Then
                             排序因子集合.Insert(j, New 排序因子(i, 当前值))
                             已经插入 = True
                             Exit For
@@ -138,7 +138,7 @@ Partial Module 神扩展
         Next
         '排序完毕开始整理返回值
         For i As Integer = 0 To 排序因子集合.Count - 1
-            返回值.Add(排序对象(排序因子集合(i).原序号))
+            返回值.Add(排序对象(排序因子集合(i).序号))
         Next
 
         Return 返回值
@@ -217,7 +217,7 @@ Partial Module 神扩展
     ''' <param name="对象数组">待显示的数据</param>
     ''' <param name="菜单项点击事件委托">菜单点击后触发的事件</param>
     Public Sub 创建快捷菜单(对象数组 As ICollection, 菜单项点击事件委托 As Action(Of String))
-        创建快捷菜单(对象数组, 菜单项点击事件委托, 鼠标位置)
+        创建快捷菜单(对象数组, 菜单项点击事件委托, Control.MousePosition)
     End Sub
 
     ''' <summary>
@@ -290,7 +290,7 @@ Partial Module 神扩展
     <System.ComponentModel.Description("为了美观起见，建议箭头朝向的像素宽度为其垂直方向的一半,推荐系统默认大小4/8组合")> _
     <System.Runtime.CompilerServices.Extension()> _
     Public Sub 绘制三角箭头(G As Graphics, 绘制位置和大小 As Rectangle, ByVal 颜色 As Color, ByVal 方向 As 图形图像.三角箭头方向)
-        图形图像.绘制三角箭头(G, 绘制位置和大小, 颜色, 方向)
+        CT图形图像.DrawTriangleArrow(G, 绘制位置和大小, 颜色, CType(方向, CT图形图像.三角箭头方向))
     End Sub
 
     ''' <summary>

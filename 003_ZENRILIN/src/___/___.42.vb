@@ -118,7 +118,7 @@ Partial Public Module 神扩展
                         For i = 0 To Ps.Length - 1
                             L2.Add(String.Format(9106.文本(), Ps(i).Name, Ps(i).ParameterType.Name))
                         Next
-                        P = L2.ToArray.拼接(2764.文本())
+                        P = L2.ToArray.合并成字符串(2764.文本())
                     End If
                     ' Return types whose name matches 9130 use the shorter format, which has no
                     ' return type slot.

@@ -144,7 +144,7 @@ Partial Public Module 神扩展
         Public ReadOnly Property 选项列表 As List(Of String)
             Get
                 ' Returned as the inner selector hands it out; nothing is copied here.
-                Return _innerSelector.ℹ选项列表
+                Return _innerSelector.GetAvailableItems()
             End Get
         End Property
 
@@ -153,7 +153,7 @@ Partial Public Module 神扩展
         ''' </summary>
         Public ReadOnly Property 已选择项列表 As List(Of String)
             Get
-                Return _innerSelector.ℹ已选择项列表
+                Return _innerSelector.GetSelectedItems()
             End Get
         End Property
 
@@ -162,11 +162,11 @@ Partial Public Module 神扩展
         ''' </summary>
         Public Property 单选模式 As Boolean
             Get
-                Return _innerSelector.ℹ单选模式
+                Return _innerSelector.GetMultiSelectEnabled()
             End Get
             Set(ByVal value As Boolean)
                 ' No copy is kept here; reads and writes go straight to the inner selector.
-                _innerSelector.ℹ单选模式 = value
+                _innerSelector.SetMultiSelectEnabled(value)
             End Set
         End Property
 
@@ -192,7 +192,7 @@ Partial Public Module 神扩展
             ' 使用自定义搜索 is an auto-property that does not reach the inner selector by itself, so it
             ' is copied here just before showing. A change made while no dialog is shown takes
             ' effect on the next call.
-            _innerSelector.使用自定义搜索 = 使用自定义搜索
+            _innerSelector.SetSuppressEvents(使用自定义搜索)
             ' Modal call: it returns only once the dialog is closed.
             Return _innerSelector.ShowDialog()
         End Function
@@ -204,7 +204,7 @@ Partial Public Module 神扩展
         ''' <returns>返回一个<see cref="DialogResult"/>，指示对话框返回的结果</returns>
         Public Function ShowDialog(Owner As IWin32Window) As DialogResult
             ' Same copy as in the parameterless overload, so both ways of showing honour 使用自定义搜索.
-            _innerSelector.使用自定义搜索 = 使用自定义搜索
+            _innerSelector.SetSuppressEvents(使用自定义搜索)
             Return _innerSelector.ShowDialog(Owner)
         End Function
     End Class

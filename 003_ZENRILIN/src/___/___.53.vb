@@ -17,11 +17,11 @@ Namespace ZENRILIN.神扩展
                 End If
                 Dim k As 数值编辑Frm
                 k = New 数值编辑Frm
-                k.Text = Me.名称
-                k.输入框.Minimum = CDec(Me.最小值)
-                k.输入框.Maximum = CDec(Me.最大值)
+                k.Text = Me.说明
+                k.NumericUpDown1.Minimum = CDec(Me.最小值)
+                k.NumericUpDown1.Maximum = CDec(Me.最大值)
                 Dim g As Decimal
-                g = Me.数值
+                g = Me.默认输入值
                 ' The value is clamped before it is assigned because NumericUpDown.Value throws
                 ' ArgumentOutOfRangeException outside Minimum..Maximum.
                 If g < Me.最小值 Then
@@ -32,8 +32,8 @@ Namespace ZENRILIN.神扩展
                 End If
                 ' Assigned only after both bounds are set, so the clamped value is always within
                 ' range.
-                k.输入框.Value = g
-                k.标记.Text = String.Format("{1}：{2}{0}{3}：{4}", If(Me.名称 Is Nothing, "数值", Me.名称), vbCrLf, Me.最大值, vbCrLf, Me.最小值)
+                k.NumericUpDown1.Value = g
+                k.Label1.Text = String.Format("{1}：{2}{0}{3}：{4}", If(Me.说明 Is Nothing, "数值", Me.说明), vbCrLf, Me.最大值, vbCrLf, Me.最小值)
                 Dim r As DialogResult
                 ' With a host, the dialog is owned by that window and shown modal to it.
                 If 宿主 IsNot Nothing Then
@@ -43,7 +43,7 @@ Namespace ZENRILIN.神扩展
                 End If
                 ' Only OK writes back. Cancel or closing the window leaves 数值 unchanged.
                 If r = DialogResult.OK Then
-                    数值 = k.输入框.Value
+                    编辑后的数值 = k.NumericUpDown1.Value
                 End If
                 Return r
             End Function
@@ -93,7 +93,7 @@ Namespace ZENRILIN.神扩展
                 If Me._Name Is Nothing Then
                     ls字符串值 = Me._Value.ToString
                 Else
-                    ls字符串值 = String.Format("{0}={1}", Me._Name.GetUrlValue, Me._Value.GetUrlValue)
+                    ls字符串值 = String.Format("{0}={1}", Me._Name.Url编码, Me._Value.Url编码)
                 End If
                 Return ls字符串值
             End Function
@@ -118,8 +118,8 @@ Namespace ZENRILIN.神扩展
                 Else
                     ' Splits at the first "=" only, so "a=b=c" gives name "a" and value "b=c", and
                     ' "=x" gives an empty name.
-                    ls名称 = Source.Substring(0, Source.IndexOf("=")).GetUrlValue
-                    ls值 = Source.Substring(Source.IndexOf("=") + 1).GetUrlValue
+                    ls名称 = Source.Substring(0, Source.IndexOf("=")).Url解码
+                    ls值 = Source.Substring(Source.IndexOf("=") + 1).Url解码
                     Return New 请求参数(ls名称, ls值)
                 End If
             End Operator

@@ -38,10 +38,10 @@ Partial Public Module 神扩展
         Dim 新表 As New DataTable
         ' Only name and DataType are copied. Keys, constraints and expressions of TB do not reach
         ' 新表.
-        TB.Columns.ForEach(Sub(c) 新表.Columns.Add(c.ColumnName, c.DataType))
+        TB.Columns.遍历(Sub(c) 新表.Columns.Add(c.ColumnName, c.DataType))
         ' ItemArray puts values in by column position, which matches because 新表's columns were
         ' added in TB's order.
-        TB.Rows.ForEach(Sub(R)
+        TB.Rows.遍历(Sub(R)
                             If 查找条件(R) Then
                                 新表.Rows.Add(R.ItemArray)
                             End If
@@ -51,7 +51,7 @@ Partial Public Module 神扩展
 
     <Extension> Public Function 提取新表_高速无序(TB As DataTable, 查找条件 As Func(Of DataRow, Boolean)) As DataTable
         Dim 新表 As New DataTable
-        TB.Columns.ForEach(Sub(c) 新表.Columns.Add(c.ColumnName, c.DataType))
+        TB.Columns.遍历(Sub(c) 新表.Columns.Add(c.ColumnName, c.DataType))
         遍历_高速无序(Of DataRow)(TB.Rows, Sub(R)
                                              If 查找条件(R) Then
                                                  新表.Rows.Add(R.ItemArray)
@@ -70,7 +70,7 @@ Partial Public Module 神扩展
     <Extension> Public Function 提取新表(TB As DataTable, 起始行号 As Integer, 结束行号 As Integer) As DataTable
         Dim 新表 As New DataTable
 
-        TB.Columns.ForEach(Sub(c) 新表.Columns.Add(c.ColumnName, c.DataType))
+        TB.Columns.遍历(Sub(c) 新表.Columns.Add(c.ColumnName, c.DataType))
         ' ImportRow keeps each source row's RowState and original values, unlike Rows.Add. An
         ' index outside TB.Rows throws from TB.Rows(i).
         循环(起始行号, 结束行号, Sub(i) 新表.ImportRow(TB.Rows(i)))
@@ -140,7 +140,7 @@ Partial Public Module 神扩展
         遍历(Of String)(列名组, Sub(p) 结果表.Columns.Add(p))
         ' 结果表 has no primary key, so LoadDataRow with Upsert always adds a new row. Each name must
         ' exist in TB, or R(n) throws.
-        TB.Rows.ForEach(Sub(R) 结果表.LoadDataRow(索引组.Select(Function(n) R(n)).ToArray, LoadOption.Upsert))
+        TB.Rows.遍历(Sub(R) 结果表.LoadDataRow(索引组.Select(Function(n) R(n)).ToArray, LoadOption.Upsert))
         Return 结果表
     End Function
 
@@ -153,7 +153,7 @@ Partial Public Module 神扩展
         ' because the same column name is added twice.
         Dim 结果表 As New DataTable
         遍历(Of Integer)(列号, Sub(i) 结果表.Columns.Add(TB.Columns(i).ColumnName, TB.Columns(i).DataType))
-        TB.Rows.ForEach(Sub(R) 结果表.LoadDataRow(列号.Select(Function(i) R(i)).ToArray, LoadOption.Upsert))
+        TB.Rows.遍历(Sub(R) 结果表.LoadDataRow(列号.Select(Function(i) R(i)).ToArray, LoadOption.Upsert))
         Return 结果表
     End Function
 
@@ -170,7 +170,7 @@ Partial Public Module 神扩展
                               End Sub)
 
         遍历(Of String)(列名组, Sub(p) 结果表.Columns.Add(p))
-        TB.Rows.ForEach(Sub(R)
+        TB.Rows.遍历(Sub(R)
                             If 筛选条件(R) Then 结果表.LoadDataRow(索引组.Select(Function(n) R(n)).ToArray, LoadOption.Upsert)
                         End Sub)
         Return 结果表
@@ -187,7 +187,7 @@ Partial Public Module 神扩展
 
         遍历(Of String, String)(列名和别名, Sub(K) 目标表.Columns.Add(K.Value))
 
-        TB.Rows.ForEach(Sub(R)
+        TB.Rows.遍历(Sub(R)
                             If 筛选条件(R) Then
                                 目标表.Rows.Add(列名和别名.Keys.Select(Function(n) R(n)).ToArray)
                             End If
@@ -204,7 +204,7 @@ Partial Public Module 神扩展
         Dim 目标表 As New DataTable
 
         遍历(Of String, String)(列名和别名, Sub(K) 目标表.Columns.Add(K.Value))
-        TB.Rows.ForEach(Sub(R)
+        TB.Rows.遍历(Sub(R)
                             目标表.Rows.Add(列名和别名.Keys.Select(Function(n) R(n)).ToArray)
                         End Sub)
         Return 目标表
@@ -222,7 +222,7 @@ Partial Public Module 神扩展
                 ' NameValueCollection.Add appends, so a repeated 参数 name keeps every value, and
                 ' they are read back comma-joined.
                 For i = 0 To 参数.Length - 1
-                    结果.Add(参数(i).参数, 参数(i).取值)
+                    结果.Add(参数(i).名称, 参数(i).值)
                 Next
                 Return 结果
             End If
@@ -237,11 +237,11 @@ Partial Public Module 神扩展
         ' K.Key names the source column and K.Value the header. Both follow the enumeration order
         ' of 列名和别名.
         Dim 目标表 As New DataTable
-        遍历(Of DORVAZO.键值(Of String))(列名和别名, Sub(K) 目标表.Columns.Add(K.Value))
+        遍历(Of DORVAZO.键值(Of String))(列名和别名, Sub(K) 目标表.Columns.Add(K.值))
 
-        TB.Rows.ForEach(Sub(R)
+        TB.Rows.遍历(Sub(R)
                             If 筛选条件(R) Then
-                                目标表.Rows.Add(列名和别名.Select(Function(K) R(K.Key)).ToArray)
+                                目标表.Rows.Add(列名和别名.Select(Function(K) R(K.键名称)).ToArray)
                             End If
                         End Sub)
         Return 目标表
@@ -253,9 +253,9 @@ Partial Public Module 神扩展
     ''' </summary>
     <Extension> Public Function 提取新表(TB As DataTable, 列名和别名 As DORVAZO.IniDictionary(Of String)) As DataTable
         Dim 目标表 As New DataTable
-        遍历(Of DORVAZO.键值(Of String))(列名和别名, Sub(K) 目标表.Columns.Add(K.Value))
-        TB.Rows.ForEach(Sub(R)
-                            目标表.Rows.Add(列名和别名.Select(Function(K) R(K.Key)).ToArray)
+        遍历(Of DORVAZO.键值(Of String))(列名和别名, Sub(K) 目标表.Columns.Add(K.值))
+        TB.Rows.遍历(Sub(R)
+                            目标表.Rows.Add(列名和别名.Select(Function(K) R(K.键名称)).ToArray)
                         End Sub)
         Return 目标表
     End Function
@@ -283,7 +283,7 @@ Partial Public Module 神扩展
         遍历(Of String)(列名组, Sub(p) 结果表.Columns.Add(p))
 
         ' Rows failing 筛选条件 are skipped. Each matching row is added as a new row.
-        TB.Rows.ForEach(Sub(R)
+        TB.Rows.遍历(Sub(R)
                             If 筛选条件(R) Then 结果表.LoadDataRow(索引组.Select(Function(n) R(n)).ToArray, LoadOption.Upsert)
                         End Sub)
 
@@ -298,7 +298,7 @@ Partial Public Module 神扩展
     <Extension> Public Function 提取新表(TB As DataTable, 列号() As Integer, 筛选条件 As Func(Of DataRow, Boolean)) As DataTable
         With New With {.原始表 = TB, .列号 = 列号, .筛选条件 = 筛选条件, .结果表 = New DataTable}
             遍历(Of Integer)(.列号, Sub(i) .结果表.Columns.Add(.原始表.Columns(i).ColumnName, .原始表.Columns(i).DataType))
-            .原始表.Rows.ForEach(Sub(R)
+            .原始表.Rows.遍历(Sub(R)
                                      If .筛选条件(R) Then .结果表.LoadDataRow(.列号.Select(Of Object)(Function(i) R(i)).ToArray, LoadOption.Upsert)
                                  End Sub)
             Return .结果表

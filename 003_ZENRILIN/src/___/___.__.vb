@@ -46,7 +46,7 @@ Partial Public Module 神扩展
         Return AscW(C)
     End Function
     <Extension> Public Function 追加(ByVal S As String, ByVal 追加内容 As String, Optional 追加到下一行 As Boolean = False) As String
-        Return Vsc & S & If(追加到下一行, vbNewLine, "") & 追加内容
+        Return vbNullString & S & If(追加到下一行, vbNewLine, "") & 追加内容
     End Function
     <Extension> Public Function 所有行(ByVal S As String, Optional 去除空行 As Boolean = True, Optional 去除首尾空格 As Boolean = True) As String()
         If S IsNot Nothing Then
@@ -72,13 +72,13 @@ Partial Public Module 神扩展
         End If
     End Function
     <Extension> Public Function 前面插入(ByVal S As String, ByVal 插入内容 As String, Optional 追加换行符 As Boolean = False) As String
-        Return Vsc & 插入内容 & If(追加换行符, vbNewLine, "") & S
+        Return vbNullString & 插入内容 & If(追加换行符, vbNewLine, "") & S
     End Function
     <Extension> Public Function 追加(ByVal S As String, ByVal 当此条件符合时才追加 As Boolean, ByVal 追加内容 As String, Optional 追加到下一行 As Boolean = False) As String
-        If 当此条件符合时才追加 Then Return Vsc & S & If(追加到下一行, vbNewLine, "") & 追加内容 Else Return S
+        If 当此条件符合时才追加 Then Return vbNullString & S & If(追加到下一行, vbNewLine, "") & 追加内容 Else Return S
     End Function
     <Extension> Public Function 前面插入(ByVal S As String, ByVal 当此条件符合时才插入 As Boolean, ByVal 插入内容 As String, Optional 追加换行符 As Boolean = False) As String
-        If 当此条件符合时才插入 Then Return Vsc & 插入内容 & If(追加换行符, vbNewLine, "") & S Else Return S
+        If 当此条件符合时才插入 Then Return vbNullString & 插入内容 & If(追加换行符, vbNewLine, "") & S Else Return S
     End Function
     <Extension> Public Function 转为半角标点符号(ByVal S As String) As String
         Return StrConv(S, VbStrConv.Narrow)

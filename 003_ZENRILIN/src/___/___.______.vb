@@ -26,7 +26,7 @@ Partial Module 神扩展
             ' A null element becomes an empty string, so its position still gets a delimiter.
             k.Add(If(S(i) Is Nothing, "", S(i).ToString))
         Next
-        Return JoinS(k.ToArray, 分割符)
+        Return Join(k.ToArray, 分割符)
     End Function
     ''' <summary>
     ''' 将集合内的所有元素用分隔符组合成字符串
@@ -45,7 +45,7 @@ Partial Module 神扩展
             ' dropped.
             k.Add(If(m Is Nothing, "", m))
         Next
-        Return JoinS(k.ToArray, 分割符)
+        Return Join(k.ToArray, 分割符)
     End Function
     ''' <summary>
     ''' 将集合内的所有元素用分隔符组合成字符串
@@ -63,7 +63,7 @@ Partial Module 神扩展
         For i As Integer = 0 To S.Count - 1
             k.Add(If(S(i) Is Nothing, "", S(i).ToString))
         Next
-        Return JoinS(k.ToArray, 分割符)
+        Return Join(k.ToArray, 分割符)
     End Function
     ''' <summary>
     ''' 将集合内的所有元素用分隔符组合成字符串
@@ -80,12 +80,12 @@ Partial Module 神扩展
             Dim m = 元素的值.Invoke(S(i))
             k.Add(If(m Is Nothing, "", m))
         Next
-        Return JoinS(k.ToArray, 分割符)
+        Return Join(k.ToArray, 分割符)
     End Function
     <Extension()>
     Public Function 分割提取(SS As String, 分割符 As String, 到第几个 As Integer,
                         Optional 从前向后提取 As Boolean = True, Optional 结尾保留分割符 As Boolean = True) As String
-        Dim S = SS.Split(分割符, StringSplitOptions.None, New Char)
+        Dim S = SS.Split(New String() {分割符}, StringSplitOptions.None)
         ' Zero or negative counts throw. The split above has already run by then.
         If 到第几个 <= 0 Then
             Throw New Exception("只接受大于0的单位，分割提取失败！！")
@@ -100,7 +100,7 @@ Partial Module 神扩展
                     k.Add(S(i))
                 End If
             Next
-            Dim Back = JoinS(k.ToArray, 分割符)
+            Dim Back = Join(k.ToArray, 分割符)
             If 结尾保留分割符 = True Then
                 ' The delimiter is added on both ends, so a joined "a,b" with "," becomes ",a,b,".
                 Back = "" & 分割符 & Back & 分割符 & ""
@@ -114,7 +114,7 @@ Partial Module 神扩展
                     k.Add(S(i))
                 End If
             Next
-            Dim Back = JoinS(k.ToArray, 分割符)
+            Dim Back = Join(k.ToArray, 分割符)
             If 结尾保留分割符 = True Then
                 Back = "" & 分割符 & Back & 分割符 & ""
             End If
@@ -161,7 +161,7 @@ Partial Module 神扩展
     ''' </summary>
     ''' <param name="程序退出标识">正常情况下不需要填！</param>
     Public Sub 退出并结束程序(Optional 程序退出标识 As Integer = 0)
-        Windows.退出并结束程序(程序退出标识)
+        Environment.Exit(程序退出标识)
     End Sub
 
     <Extension>
@@ -268,7 +268,7 @@ Partial Module 神扩展
             ' The wait comes after each call, including the last one, so the loop returns only
             ' after a final delay.
             If 循环间隔延时 = 0 Then Continue For
-            等待(循环间隔延时, False)
+            延时(循环间隔延时, False)
         Next i
     End Sub
     <Extension()>
@@ -280,7 +280,7 @@ Partial Module 神扩展
         For i As Single = 循环起始点 To 循环结束点 Step 步进
             每次循环调用.Invoke(i)
             If 循环间隔延时 = 0 Then Continue For
-            等待(CInt(循环间隔延时), False)
+            延时(CInt(循环间隔延时), False)
         Next i
     End Sub
 
@@ -295,7 +295,7 @@ Partial Module 神扩展
         For i As Integer = 循环起始点 To 循环结束点 Step 小步进
             每次循环调用.Invoke(i)
             If 循环间隔延时 = 0 Then Continue For
-            等待(循环间隔延时, False)
+            延时(循环间隔延时, False)
         Next i
     End Sub
     <Extension()>
@@ -307,7 +307,7 @@ Partial Module 神扩展
         For i As Single = 循环起始点 To 循环结束点 Step 小步进
             每次循环调用.Invoke(i)
             If 循环间隔延时 = 0 Then Continue For
-            等待(CInt(循环间隔延时), False)
+            延时(CInt(循环间隔延时), False)
         Next i
     End Sub
 
@@ -332,7 +332,7 @@ Partial Module 神扩展
                 Exit Sub
             End If
             If 循环间隔延时 = 0 Then Continue For
-            等待(循环间隔延时, False)
+            延时(循环间隔延时, False)
         Next i
     End Sub
     <Extension()>
@@ -347,7 +347,7 @@ Partial Module 神扩展
                 Exit Sub
             End If
             If 循环间隔延时 = 0 Then Continue For
-            等待(CInt(循环间隔延时), False)
+            延时(CInt(循环间隔延时), False)
         Next i
     End Sub
 
@@ -362,7 +362,7 @@ Partial Module 神扩展
                 Exit Sub
             End If
             If 循环间隔延时 = 0 Then Continue For
-            等待(循环间隔延时, False)
+            延时(循环间隔延时, False)
         Next i
     End Sub
     <Extension()>
@@ -376,7 +376,7 @@ Partial Module 神扩展
                 Exit Sub
             End If
             If 循环间隔延时 = 0 Then Continue For
-            等待(CInt(循环间隔延时), False)
+            延时(CInt(循环间隔延时), False)
         Next i
     End Sub
     ''' <summary>

@@ -122,11 +122,11 @@ Partial Public Module 神扩展
         LV.Clear()
         Dim 列表 = LV
 
-        在每一个列(Dt.Columns, Sub(每一列 As DataColumn)
+        遍历(Dt.Columns, Sub(每一列 As DataColumn)
                                   列表.Columns.Add(每一列.ColumnName)
                               End Sub)
 
-        在每一行(Dt, Sub(每一行 As DataRow)
+        遍历(Dt.Rows, Sub(每一行 As DataRow)
                          ' Column 0 becomes the item text and the rest become subitems. Tag keeps
                          ' the source DataRow for later lookup.
                          Dim li As ListViewItem = 列表.Items.Add(每一行(0))
@@ -150,7 +150,7 @@ Partial Public Module 神扩展
 
         Dim L分组 = LV
 
-        在每一个列(n1.Columns, Sub(每一列 As DataColumn)
+        遍历(n1.Columns, Sub(每一列 As DataColumn)
                                   LV.Columns.Add(每一列.ColumnName)
                               End Sub)
 
@@ -188,7 +188,7 @@ Partial Public Module 神扩展
                               列表.Columns.Add(Dt.Columns(列号).ColumnName)
                           End Sub)
 
-        在每一行(Dt, Sub(DR As DataRow)
+        遍历(Dt.Rows, Sub(DR As DataRow)
                          ' Unlike the other overloads, this one does not set Tag.
                          Dim Li As ListViewItem = 列表.Items.Add(DR(要显示的列号(0)))
                          For i = 1 To 要显示的列号.Length - 1

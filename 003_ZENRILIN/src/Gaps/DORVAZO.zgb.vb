@@ -1,0 +1,36 @@
+Namespace ZENRILIN.神扩展
+Partial Public Module DORVAZO
+
+    ''' <summary>
+    ''' 键名称 generator of the 键值 collections (DORVAZO.5.vb): each ToString gives a new decimal
+    ''' tick count, later than any handed out before, so keys made in one tick stay unique.
+    ''' </summary>
+    Friend Class Tick
+        Private Shared _last As Long
+        Public Overrides Function ToString() As String
+            Dim 新值 As Long, 旧值 As Long
+            Do
+                旧值 = Threading.Interlocked.Read(_last)
+                新值 = Math.Max(Date.Now.Ticks, 旧值 + 1)
+            Loop Until Threading.Interlocked.CompareExchange(_last, 新值, 旧值) = 旧值
+            Return 新值.ToString()
+        End Function
+    End Class
+
+    ''' <summary>
+    ''' 取键名称 (DORVAZO.9.vb): a new key, made the way DORVAZO.5.vb makes it.
+    ''' </summary>
+    Friend ReadOnly Property 取键名称 As Tick
+        Get
+            Return New Tick
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Separator between the entries KeyValueCollection (DORVAZO.9.vb) writes, one per line like
+    ''' the other collections' 输出字符串.
+    ''' </summary>
+    Friend Const 分割符更替 As String = vbCrLf
+
+End Module
+End Namespace
