@@ -220,7 +220,7 @@ Partial Public Module 神扩展
         创建文件路径(保存路径, True)
         ' The steps run as serialize, GZip, then encrypt. Readers must undo them in reverse order,
         ' as the load functions do.
-        Return AES_加密_Byte数组(AES_加密_Byte数组(GZip压缩_Byte数组(序列化成Bytes数组_DS格式(Of T)(对象))), 保存路径)
+        Return 保存到文件(AES_加密_Byte数组(GZip压缩_Byte数组(序列化成Bytes数组_DS格式(Of T)(对象))), 保存路径)
     End Function
 
     ''' <summary>

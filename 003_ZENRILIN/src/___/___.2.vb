@@ -22,10 +22,10 @@ Partial Public Module 神扩展
             Dim Ss() As String = S
             For i = 0 To Ss.Length - 1
                 Dim A = Ss(i)
-                If A.开始是($"{Key}=", True) Then
+                If A.以此开头($"{Key}=", True) Then
                     ' Only the first line that starts with "Key=" is used, so later duplicates of
                     ' the same key are ignored.
-                    Return (A & $"=").取中间文本($"{Key}=") 'Key=得放开头
+                    Return (A & $"=").提取中间文本($"{Key}=", "=") 'Key=得放开头
                 End If
             Next
         Catch ex As Exception
@@ -45,8 +45,8 @@ Partial Public Module 神扩展
             ' Same rules as the array version: the first match wins, and failures are swallowed.
             If 不存在(S) Then Return Nothing
             For Each A In S
-                If A.开始是($"{Key}=", True) Then
-                    Return (A & $"=").取中间文本($"{Key}=")
+                If A.以此开头($"{Key}=", True) Then
+                    Return (A & $"=").提取中间文本($"{Key}=", "=")
                 End If
             Next
         Catch ex As Exception
@@ -64,9 +64,9 @@ Partial Public Module 神扩展
         If 字符串数组.不存在 Then Exit Sub
         ' A single argument is converted as is, without going through the join.
         If 字符串数组.Length = 1 Then
-            cb.调试输出(字符串数组(0).到文本)
+            D调试输出(字符串数组(0).到文本)
         Else
-            cb.调试输出(合并成字符串(字符串数组))
+            D调试输出(合并成字符串(字符串数组))
         End If
     End Sub
 
@@ -231,7 +231,7 @@ Partial Public Module 神扩展
     Public Function XML节点值(S As String, 节点名称 As String) As String
         ' Both "<name" and "</" must be present, otherwise the result is "".
         If S.不包含($"<{节点名称}", True) = False AndAlso S.不包含($"</", True) = False Then
-            Return S.取中间文本($"<{节点名称}", $"</", "", False)
+            Return S.提取中间文本($"<{节点名称}", $"</", "", False)
         End If
         Return ""
     End Function
@@ -247,7 +247,7 @@ Partial Public Module 神扩展
         ' When either marker is absent this returns Nothing, not an empty array, unlike the
         ' single-value version which returns "".
         If S.不包含($"<{节点名称}", True) = False AndAlso S.不包含($"</", True) = False Then
-            Return S.取所有中间文本($"<{节点名称}", $"</", "", False)
+            Return S.提取所有中间文本($"<{节点名称}", $"</", "", False)
         End If
         Return Nothing
     End Function
@@ -300,7 +300,7 @@ Partial Public Module 神扩展
     Public Function 转Base64字符串(原图 As Bitmap) As String
         ' A null image gives Nothing instead of throwing.
         If 原图 Is Nothing Then Return Nothing
-        Return 原图.到字节数组.到Base64字符串
+        Return 原图.转存为字节数组.到Base64字符串
     End Function
 
     ''' <summary>
@@ -311,7 +311,7 @@ Partial Public Module 神扩展
     <Extension>
     Public Function 转Base64字符串(原图 As Image) As String
         If 原图 Is Nothing Then Return Nothing
-        Return 原图.到字节数组.到Base64字符串
+        Return 转存为字节数组(原图).到Base64字符串
     End Function
 
     ''' <summary>

@@ -194,9 +194,9 @@ Partial Public Module 神扩展
         ' 6-character S, 2 + 3 = 5 takes the length branch, while 2 + 4 = 6 returns everything
         ' from 起始位 onward.
         If 长度 + 起始位 <= S.Count - 1 Then
-            Return S.取文本(CInt(起始位), CInt(长度))
+            Return Mid(S, CInt(起始位), CInt(长度))
         Else
-            Return S.取文本(CInt(起始位))
+            Return Mid(S, CInt(起始位))
         End If
     End Function
 

@@ -67,7 +67,7 @@ Partial Public Module 神扩展
             L.Add(T(要取的行号(I)))
         Next
 
-        Return L.ToArray.合并(vbCrLf)
+        Return Join(L.ToArray, vbCrLf)
     End Function
 
     ''' <summary>
@@ -90,7 +90,7 @@ Partial Public Module 神扩展
             L.Add(T(J))
         Next
 
-        Return L.ToArray.合并(vbCrLf)
+        Return Join(L.ToArray, vbCrLf)
     End Function
 
     ''' <summary>
@@ -113,7 +113,7 @@ Partial Public Module 神扩展
             L.Add(T(J))
         Next
 
-        Return L.ToArray.合并(vbCrLf)
+        Return Join(L.ToArray, vbCrLf)
     End Function
 
     ''' <summary>
@@ -138,7 +138,7 @@ Partial Public Module 神扩展
     Public Function DS密法解密(S As String, Key As String) As String
         Dim T As String
         T = _cipher.解密(S, Key)
-        If T.搜索("#DS2015#") Then T = T.A从左边移除(6)
+        If T.StartsWith("#DS15#") Then T = T.Substring(6)
         Return T
     End Function
 

@@ -234,7 +234,7 @@ Partial Public Module 神扩展
             ' A ParamArray left out by the caller arrives as an empty array, not Nothing, so this
             ' branch runs unless Nothing is passed explicitly.
             If 参数 IsNot Nothing Then  '如果存在参数，
-                Ur = String.Format("{0}{1}{2}", Url, 参数.Join)
+                Ur = String.Format("{0}?{1}", Url, 参数.拼接为字符串)
             End If
             str = http.下载文本(Ur)
             Return str
@@ -258,7 +258,7 @@ Partial Public Module 神扩展
             ' caller passes Nothing.
             If 参数 Is Nothing Then
             Else
-                Ur = String.Format("{0}{1}{2}", Url, 参数.Join)
+                Ur = String.Format("{0}?{1}", Url, 参数.拼接为字符串)
             End If
             str = http.下载文本(Ur)
             Return str
@@ -278,7 +278,7 @@ Partial Public Module 神扩展
             Dim Ur As String = Url
             If 参数 Is Nothing Then
             Else
-                Ur = String.Format("{0}{1}{2}", Url, 参数.Join)
+                Ur = String.Format("{0}?{1}", Url, 参数.拼接为字符串)
             End If
             str = http.下载文本(Ur)
             Return str
@@ -326,7 +326,7 @@ Partial Public Module 神扩展
             Dim Ur As String = Url
             If 参数 Is Nothing Then
             Else
-                Ur = String.Format("{0}{1}{2}", Url, 参数.Join)
+                Ur = String.Format("{0}?{1}", Url, 参数.拼接为字符串)
             End If
             str = http.下载数据(Ur)
             Return str
@@ -346,7 +346,7 @@ Partial Public Module 神扩展
             Dim Ur As String = Url
             If 参数 Is Nothing Then
             Else
-                Ur = String.Format("{0}{1}{2}", Url, 参数.Join)
+                Ur = String.Format("{0}?{1}", Url, 参数.拼接为字符串)
             End If
             str = http.下载数据(Ur)
             Return str

@@ -236,7 +236,7 @@ Partial Public Module 神扩展
     ''' <para>如果当前文本是Unicode的,请设为System.Text.Encoding.Unicode</para></param>
     Public Function 读取文本文件(文件路径 As String, 编码 As System.Text.Encoding) As String
 
-        Return IO.文件.ReadToEnd(文件路径, 编码)
+        Return 文件.ReadToEnd(文件路径, 编码)
 
     End Function
 
@@ -250,7 +250,7 @@ Partial Public Module 神扩展
 
         ' On .NET Framework, Encoding.Default is the system's active ANSI code page, so the same
         ' file can decode differently on machines with different regional settings.
-        Return IO.文件.ReadToEnd(文件路径, System.Text.Encoding.Default)
+        Return 文件.ReadToEnd(文件路径, System.Text.Encoding.Default)
 
     End Function
 
@@ -276,10 +276,11 @@ Partial Public Module 神扩展
     ''' <param name="S">被查找的字符串</param>
     ''' <param name="要查找的字符串">要在主字符串中查找的字符串</param>
     ''' <param name="忽略大小写">是否忽略大小写</param>
+    <Runtime.CompilerServices.Extension>
     Public Function 包含(S As String, 要查找的字符串 As String, Optional 忽略大小写 As Boolean = True) As Boolean
 
         ' Case is ignored unless 忽略大小写 is passed as False.
-        Return 是否包含(S, 要查找的字符串, 忽略大小写)
+        Return S.带(要查找的字符串, 忽略大小写)
 
     End Function
 

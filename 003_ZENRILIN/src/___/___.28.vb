@@ -146,7 +146,7 @@ Partial Module 神扩展
             End If
 
         Next
-        Return Ls.ToArray.Join(vbCrLf)
+        Return Join(Ls.ToArray, vbCrLf)
     End Function
 
     <Extension>
@@ -155,7 +155,7 @@ Partial Module 神扩展
         For I As Integer = 0 To Lst.Count - 1
             Ls.Add(Lst(I).ToHexStrings(分割符))
         Next
-        Return Ls.ToArray.Join(vbCrLf)
+        Return Join(Ls.ToArray, vbCrLf)
     End Function
 
 

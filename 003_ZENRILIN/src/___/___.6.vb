@@ -188,8 +188,8 @@ Partial Public Module 神扩展
 		Return 输出字符串(CInt(N), 取值索引集)
 	End Function
 	Private Function 按格式输出字符串(ByVal N As Integer, ByVal ParamArray 取值索引集() As String) As String
-		Dim Nme = 其中一个(Of String)(取值索引集, Function(L) L.StartsWith(N & "%"))
-		Dim N1 = 其中一个(Of String)(取值索引集, Function(L) L.StartsWith("%"))
+		Dim Nme = 其中一个(Of String)(CType(取值索引集, ICollection(Of String)), Function(L) L.StartsWith(N & "%"))
+		Dim N1 = 其中一个(Of String)(CType(取值索引集, ICollection(Of String)), Function(L) L.StartsWith("%"))
 		If Nme Is Nothing Then
 			If N1 Is Nothing Then
 				Return Nothing

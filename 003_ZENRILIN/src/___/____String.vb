@@ -22,7 +22,7 @@ Partial Public Module 神扩展
             If Tres IsNot Nothing AndAlso (Len(Trim(Tres)) <> 0) AndAlso (Tres.Contains("""code"":200")) Then
                 ' Takes the text after result"," up to the next ",", then strips the surrounding
                 ' brackets.
-                Return Tres.取出两个字符串中间的文本("result"",""", """,""").取出两个字符串中间的文本("[", "]")
+                Return Tres.提取中间文本("result"",""", """,""").提取中间文本("[", "]")
             Else
                 Return S
             End If
@@ -102,7 +102,7 @@ Partial Public Module 神扩展
 
     <Extension()>
     Public Function 转16进制数组(S As String) As Byte()
-        Return S.转字节数组
+        Return 打印机.字符串转字节(S)
     End Function
 
     <Extension()>
