@@ -18,7 +18,7 @@ Partial Public Class 解析转换
 				Dim Item As Bytes解析器 = Nothing
 				Dim item2 As Bytes解析器 = Nothing
 
-				item2 = _parsers.其中一个(Function(y) y.解析器名称 = 解析器名称)
+				item2 = _parsers.其中一个(Function(y) y.名称 = 解析器名称)
 				Item = item2
 				Return Item
 			End Get
@@ -39,7 +39,7 @@ Partial Public Class 解析转换
 		''' </summary>
 		''' <param name="解析器名称">解析器名称</param>
 		Public Sub 删除解析器(解析器名称 As String)
-			Dim item As Bytes解析器 = _parsers.其中一个(Function(y) y.解析器名称 = 解析器名称)
+			Dim item As Bytes解析器 = _parsers.其中一个(Function(y) y.名称 = 解析器名称)
 			If item Is Nothing Then Return
 			' Removes one parser only; others with the same name stay.
 			_parsers.Remove(item)

@@ -169,7 +169,7 @@ Namespace ZENRILIN
                 Dim i As Integer
                 Try
                     ' Matches by reference, not by value equality.
-                    s = ZENRILIN.神扩展.神扩展.第一个(_inst, Function(de As Object()) de(0) Is vns)
+                    s = ZENRILIN.神扩展.神扩展.第一个(CType(_inst, ICollection(Of Object())), Function(de As Object()) de(0) Is vns)
                     If s Is Nothing Then Return
 
                     m = CType(s(1), Dictionary(Of String, Object))
@@ -196,7 +196,7 @@ Namespace ZENRILIN
             Private Function HasChanges() As Boolean
                 Try
                     Dim found As Boolean = False
-                    ZENRILIN.神扩展.神扩展.遍历(_inst,
+                    ZENRILIN.神扩展.神扩展.遍历(CType(_inst, ICollection(Of Object())),
                         Sub(ib As Object())
                             Dim cur As Object() = CType(CollectMembers(ib(0)), Object())
                             ' An object whose members cannot all be read is never reported.

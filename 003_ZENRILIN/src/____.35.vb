@@ -7,7 +7,7 @@ Partial Public Class 解析转换
     ''' </summary>
     Partial Public Class 金额转换
 
-        Private Shared Function FormatAmount(b As Object) As String
+        Private Shared Function 转换大写数字(b As Object) As String
             Dim i As String = ""
             ' Throws if b is not a String. Any unmatched text returns an empty string.
             Select Case DirectCast(b, String)

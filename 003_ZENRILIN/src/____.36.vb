@@ -57,7 +57,7 @@ Namespace ZENRILIN
                     End If
                     ' Takes the entry whose name matches the character; a character missing from
                     ' the table returns Nothing.
-                    Dim 查找结果 = PinyinTable.其中一个(Function(a) a.名称 = 字符)
+                    Dim 查找结果 = PinyinTable.其中一个(Function(a) a.键名称 = 字符)
                     If ZENRILIN.神扩展.神扩展.不存在(查找结果) Then Return Nothing
                     Return 查找结果.值
                 Catch ex As Exception

@@ -18,7 +18,7 @@ Partial Public Class 解析转换
 				Dim 结果 As List(Of String)
 				If 拼音 Is Nothing Then Return Nothing
 				' The pinyin table loads lazily on first use by either method.
-				If IsLoaded = False Then EnsurePinyinIsLoaded()
+				If IsLoaded = False Then LoadPinyinTable()
 				拼音文本 = 拼音.简化半角().ToLower()
 				If 拼音文本.Length = 0 Then Return Nothing
 				结果 = New List(Of String)
@@ -55,7 +55,7 @@ Partial Public Class 解析转换
 		Public Shared Function 获取指定数量的随机汉字(ByVal 数量 As UInt32) As String
 			Try
 				If 数量 = 0 Then Return Nothing
-				If IsLoaded = False Then EnsurePinyinIsLoaded()
+				If IsLoaded = False Then LoadPinyinTable()
 				Dim 列表 As New List(Of String)
 				Dim 提取结果 = PinyinTable.键值列表.随机提取(数量, False)
 				If 提取结果 Is Nothing Then
@@ -208,7 +208,7 @@ Partial Public Class 解析转换
 				' The delegates stay bound to Im, so the parser keeps Im alive. Original bytes and
 				' the result keep their defaults, and any failure, including Im being Nothing,
 				' gives Nothing.
-				Return New Bytes解析器 With {._名称 = Im.名称, ._字节起始位 = Im.字节起始位, ._字节长度 = Im.字节长度, ._解析方法 = AddressOf Im.解析, ._触发条件 = AddressOf Im.触发条件, ._返回类型 = Im.返回类型, ._字典 = Im.获取字典(), ._顺序号 = Im.顺序号, ._附加数据 = Im.获取附加数据()}
+				Return New Bytes解析器 With {._名称 = Im.名称, ._字节起始位 = Im.字节起始位, ._字节长度 = Im.字节长度, ._解析方法 = AddressOf Im.解析, ._触发条件 = AddressOf Im.触发条件, ._返回类型 = Im.返回类型, ._字典 = Im.字典, ._顺序号 = Im.顺序号, ._附加数据 = Im.附加数据}
 			Catch ex As Exception
 				Return Nothing
 			End Try

@@ -14,9 +14,8 @@ Partial Public Class 解析转换
             Try
                 ' Parsers run in ascending 顺序号. One exception ends the whole pass, and the parsers
                 ' after it keep Nothing.
-                _parsers.排序(Function(X) X._顺序号, 神扩展.神扩展.排序顺序.升序).遍历(Sub(X)
-                                                                                X.Bytes = Bts
-                                                                                X.解析数据()
+                神扩展.神扩展.排序(Of Bytes解析器)(_parsers, Function(X) X._顺序号, 神扩展.神扩展.排序顺序.升序).遍历(Sub(X)
+                                                                                Me.解析数据(X, Bts)
                                                                             End Sub)
             Catch ex As Exception
             End Try
@@ -44,7 +43,7 @@ Partial Public Class 解析转换
                 Else
                     ' With a conversion, the result is stored as text. Without one, it is the raw
                     ' byte slice.
-                    Item._解析结果 = Item._解析方法(Item._原始字节).到文本
+                    Item._解析结果 = Item._解析方法(Item._原始字节).ToString
                 End If
             Catch ex As Exception
             End Try
@@ -55,7 +54,7 @@ Partial Public Class 解析转换
         ''' its earlier result.
         ''' </summary>
         Public Function 解析数据(解析器名称 As String, Bts As Byte()) As Bytes解析器
-            Dim Item = Me.其中一个(解析器名称)
+            Dim Item = Me.获取解析器(解析器名称)
             Try
                 If Item.不存在 Then Return Nothing
                 If Item._触发条件.存在 Then
@@ -74,7 +73,7 @@ Partial Public Class 解析转换
                 If Item._解析方法.不存在 Then
                     Item._解析结果 = Item._原始字节
                 Else
-                    Item._解析结果 = Item._解析方法(Item._原始字节).到文本
+                    Item._解析结果 = Item._解析方法(Item._原始字节).ToString
                 End If
             Catch ex As Exception
             End Try
@@ -114,7 +113,7 @@ Partial Public Class 解析转换
                     Try
                         ' A type that fails to instantiate is skipped. Loaded parsers are added
                         ' without the duplicate-name check.
-                        Me._parsers.添加(Me.创建实例(Item.创建实例(Of IBytes解析器)()))
+                        Me._parsers.添加(Me.从接口创建解析器(神扩展.神扩展.创建实例(Of IBytes解析器)(Item)))
                     Catch ex As Exception
                     End Try
                 Next
@@ -130,7 +129,7 @@ Partial Public Class 解析转换
                     Dim Item = Lst(X)
                     If Item.GetInterface(T.Name).不存在 Then Continue For
                     Try
-                        Me._parsers.添加(Me.创建实例(Item.创建实例(Of IBytes解析器)()))
+                        Me._parsers.添加(Me.从接口创建解析器(神扩展.神扩展.创建实例(Of IBytes解析器)(Item)))
                     Catch ex As Exception
                     End Try
                 Next

@@ -7,13 +7,17 @@ Partial Public Class [反射]
         Implements IEnumerable(Of Object)
 
         '数组属性支持位于[0]号位，其他属性依次递加
-        Private ReadOnly DrawContent As List(Of Object())
+        Private ReadOnly Property DrawContent As List(Of Object())
+            Get
+                Return _inst
+            End Get
+        End Property
 
         Public Sub Add(item As Object)
             ' A duplicate is matched by slot [0] of each record. An item already present adds
             ' nothing and raises no event.
             If Me.DrawContent.Count = 0 OrElse Not Me.DrawContent.包含(Function(x) x(0).Equals(item)) Then
-                Me.DrawContent.Add(Me.创建记录(item))
+                Me.DrawContent.Add(Me.CollectMembers(item))
                 RaiseEvent 字段或属性值已更改()
             End If
         End Sub
@@ -26,14 +30,14 @@ Partial Public Class [反射]
 
         Public Sub 添加(item As Object)
             ' Unlike Add, there is no duplicate check here.
-            Me.DrawContent.Add(Me.创建记录(item))
+            Me.DrawContent.Add(Me.CollectMembers(item))
             RaiseEvent 字段或属性值已更改()
         End Sub
 
         Public Sub 批量添加(ByVal item() As Object)
             For Each o As Object In item
-                Dim 实例 As Object = 反射.创建实例(o.GetType())
-                Me.添加到列表(item)
+                Dim 实例 As Object = 创建实例(o.GetType())
+                Me.DrawContent.Add(Me.CollectMembers(o))
             Next
 
             ' One notification for the whole batch, not one per element.

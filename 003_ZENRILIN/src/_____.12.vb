@@ -69,24 +69,24 @@ Partial Class 语言和版本
         Private _说明 As String
         Public ReadOnly Property 标识 As String
             Get
-                Return _标识
+                Return _标识1
             End Get
         End Property
         Public Overrides Function ToString() As String
             ' Len treats Nothing as 0, so 未指定 and the default value give Nothing instead of "()".
             If Len(_标识1) <> 0 Then
-                Return String.Format("{0}({1})", 标识1, 名称1)
+                Return String.Format("{0}({1})", 标识, 名称)
             End If
             Return vbNullString
         End Function
         Public ReadOnly Property 名称 As String
             Get
-                Return _名称
+                Return _名称1
             End Get
         End Property
         Public ReadOnly Property 说明 As String
             Get
-                Return _说明
+                Return _说明1
             End Get
         End Property
         ''' <summary>
@@ -98,7 +98,7 @@ Partial Class 语言和版本
         End Operator
         Public Shared Function 从标识或名称获取(标识或名称 As String) As 次版本
             Try
-                Dim m版本 As New 主版本
+                Dim m版本 As New 次版本
                 Dim tx = m版本.GetType.GetProperties
                 Dim temp As 次版本
                 ' Full-width parentheses are turned into ASCII ones and everything from the last
@@ -125,7 +125,7 @@ Partial Class 语言和版本
                         End If
                         ' Matching is exact and case-sensitive against either the code or the
                         ' display name. "Free" matches neither "free" nor "Free/自由版/免费版".
-                        If rv.标识1.Trim = tm OrElse rv.名称1.Trim = tm Then
+                        If rv.标识.Trim = tm OrElse rv.名称.Trim = tm Then
                             Return rv
                         End If
                     End If
