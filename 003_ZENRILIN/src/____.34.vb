@@ -134,11 +134,11 @@ Partial Public Class 解析转换
                         If 转换大写数字(strGrp) <> "零" Then
                             要转换的字符串 = 要转换的字符串 & 转换大写数字(strGrp)
                         End If
-                        If r = InStr(CStr(i), ".") + 2 Then
+                        If r = InStr(CStr(i), ".") + 1 Then
                             If 转换大写数字(strGrp) <> "零" Then
                                 要转换的字符串 = 要转换的字符串 & "角"
                             End If
-                        ElseIf r = InStr(CStr(i), ".") + 3 Then
+                        ElseIf r = InStr(CStr(i), ".") + 2 Then
                             If Left(要转换的字符串, 1) = "零" Then
                                 要转换的字符串 = Mid(要转换的字符串, 2, Len(要转换的字符串)) & "分"
                             Else

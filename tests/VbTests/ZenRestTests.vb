@@ -1,0 +1,23 @@
+Imports ZENRILIN
+
+''' <summary>ZENRILIN jobs of the remaining files: amount in words, dynamic compilation, object monitor.</summary>
+Public Class ZenRestTests
+    ''' <summary>J3: 角 and 分 follow the first and second decimal digit; a zero 角 digit is left out.</summary>
+    <Fact>
+    Public Sub AmountInWordsPutsJiaoAndFenOnTheirDigits()
+        Assert.Equal("壹仟贰佰叁拾肆圆伍角陆分", 解析转换.金额转换.数字金额转人民币大写(1234.56D))
+        Assert.Equal("壹佰零伍圆柒分", 解析转换.金额转换.数字金额转人民币大写(105.07D))
+    End Sub
+
+    ''' <summary>J8: C# source compiles to the given file through CodeDom; bad source gives False and one error entry.</summary>
+    <Fact>
+    Public Sub DynamicCompileWritesAssemblyAndReportsErrors()
+        Dim c As New 反射.动态编译 With {.当前代码语言 = 反射.动态编译.代码语言.CSharp}
+        Dim p = IO.Path.Combine(IO.Path.GetTempPath(), "zen_rest_" & Guid.NewGuid().ToString("N") & ".dll")
+        c.编译到文件("public class A{}", p)
+        Assert.True(IO.File.Exists(p))
+        Assert.Empty(c.错误信息)
+        Assert.False(c.编译到文件("public class A{", p))
+        Assert.NotEmpty(c.错误信息)
+    End Sub
+End Class
