@@ -32,5 +32,18 @@ Partial Public Module DORVAZO
     ''' </summary>
     Friend Const 分割符更替 As String = vbCrLf
 
+    Partial Public NotInheritable Class DualValueEntryCollection(Of 值类型1, 值类型2)
+        ''' <summary>
+        ''' 取: the second value of the first entry whose first value equals 值1 (a replacement table:
+        ''' old value to new value, 替换字段值 in Ds___.vb), or the default when none does.
+        ''' </summary>
+        Public Function 取(值1 As 值类型1) As 值类型2
+            For Each 项 As 键值II(Of 值类型1, 值类型2) In _entries
+                If Equals(项.值, 值1) Then Return 项.值2
+            Next
+            Return Nothing
+        End Function
+    End Class
+
 End Module
 End Namespace

@@ -54,5 +54,21 @@ Partial Public Module 神扩展
         Debug.WriteLine(S)
     End Sub
 
+    ''' <summary>
+    ''' StringToUnicode: every character as a \uXXXX escape ("中" gives "\u4e2d").
+    ''' </summary>
+    <Extension>
+    Public Function StringToUnicode(S As String) As String
+        Return String.Concat(S.Select(Function(C) "\u" & AscW(C).ToString("x4")))
+    End Function
+
+    ''' <summary>
+    ''' UnicodeToString: turns the \uXXXX escapes of a text back into characters.
+    ''' </summary>
+    <Extension>
+    Public Function UnicodeToString(S As String) As String
+        Return System.Text.RegularExpressions.Regex.Replace(S, "\\u([0-9a-fA-F]{4})", Function(M) ChrW(Convert.ToInt32(M.Groups(1).Value, 16)))
+    End Function
+
 End Module
 End Namespace

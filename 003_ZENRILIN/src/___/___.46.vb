@@ -400,12 +400,12 @@ Partial Public Module 神扩展
     <Extension()>
     Public Function 导出数据到字符串(DGV As DataGridView) As String
         Dim 标题 As New List(Of String)
-        遍历_低速Relese(DGV, Sub(I As DataGridViewColumn) 标题.Add(I.HeaderText))
+        遍历(DGV.Columns, Sub(I As DataGridViewColumn) 标题.Add(I.HeaderText))
         Dim Strs As New List(Of String)
         添加(Strs, 合并成字符串(标题, vbTab), False)
-        遍历_低速Relese(DGV, Sub(I1 As DataGridViewRow)
+        遍历(DGV.Rows, Sub(I1 As DataGridViewRow)
                                  Dim 合并内容 As New List(Of String)
-                                 遍历_低速Relese(I1.Cells, Sub(I2, D2, J2) 合并内容.Add(I2.Value))
+                                 遍历(Of DataGridViewCell)(I1.Cells, Sub(I2) 合并内容.Add(I2.Value))
                                  添加(Strs, 合并成字符串(合并内容, vbTab))
                              End Sub)
         Return 合并成字符串(Strs, vbNewLine)
@@ -413,10 +413,10 @@ Partial Public Module 神扩展
     <Extension()>
     Public Function 导出数据到字符串(DT As DataTable) As String
         Dim 标题 As New List(Of String)
-        遍历_低速Relese(DT, Sub(I As DataColumn) 标题.Add(I.ColumnName))
+        遍历(DT.Columns, Sub(I As DataColumn) 标题.Add(I.ColumnName))
         Dim Strs As New List(Of String)
         添加(Strs, 合并成字符串(标题, vbTab), False)
-        遍历_低速Relese(DT, Sub(I As DataRow) 添加(Strs, 合并成字符串(I.ItemArray, vbTab)))
+        遍历(DT.Rows, Sub(I As DataRow) 添加(Strs, 合并成字符串(I.ItemArray, vbTab)))
         Return 合并成字符串(Strs, vbNewLine)
     End Function
     <Extension()>

@@ -84,7 +84,7 @@ Namespace ZENRILIN.神扩展
                 g.Row = 行
                 g.Counter = 0
                 ' Columns(0) throws when the table has no columns. Missing values come back as "".
-                Dim text As String = CStr(g.Row.值(Table.Columns(0).ColumnName, ""))
+                Dim text As String = CStr(取值(g.Row, Table.Columns(0).ColumnName, ""))
                 g.Item = New ListViewItem(text)
                 Table.Columns.遍历(AddressOf g.AppendCell)
                 If RowAction IsNot Nothing Then RowAction.Invoke(g.Item)
@@ -103,7 +103,7 @@ Namespace ZENRILIN.神扩展
                 ' A, B and C, A becomes the item text and B and C become sub-items 1 and 2. This
                 ' relies on Counter starting at 0 for each row.
                 If Counter = 1 Then Return
-                Item.SubItems.Add(Row.值(x.ColumnName, ""))
+                Item.SubItems.Add(取值(Row, x.ColumnName, ""))
             End Sub
         End Class
 
@@ -146,7 +146,7 @@ Namespace ZENRILIN.神扩展
                 Dim b As New ColumnItemBinder()
                 b.BoundRow = 行
                 b.ChangeCount = 0
-                Dim text As String = CStr(b.BoundRow.值(Owner.Table.Columns(0).ColumnName, ""))
+                Dim text As String = CStr(取值(b.BoundRow, Owner.Table.Columns(0).ColumnName, ""))
                 b.Item = New ListViewItem(text)
                 ' Tag holds the whole ItemTable, not the row.
                 b.Item.Tag = Owner.ItemTable

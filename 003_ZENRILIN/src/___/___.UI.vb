@@ -49,9 +49,9 @@ Namespace ZENRILIN.神扩展
                 End If
                 编辑窗口.文本框.Font = Me.字体
                 编辑窗口.IsReadOnly = Me.只读
-                If Me.候选项 IsNot Nothing Then
-                    If Me.候选项.Count <> 0 Then
-                        编辑窗口.候选项.AddRange(Me.候选项.ToArray())
+                If Me.自动完成列表 IsNot Nothing Then
+                    If Me.自动完成列表.Count <> 0 Then
+                        编辑窗口.候选项.AddRange(Me.自动完成列表.ToArray())
                     End If
                 End If
                 If Me.允许切换 Then
@@ -73,7 +73,7 @@ Namespace ZENRILIN.神扩展
                     ' to the text box.
                     If Me.手动输入 Then
                         Me.编辑后的文本 = 编辑窗口.文本框.Text
-                    ElseIf Me.候选项 IsNot Nothing AndAlso Me.候选项.Count <> 0 Then
+                    ElseIf Me.自动完成列表 IsNot Nothing AndAlso Me.自动完成列表.Count <> 0 Then
                         Me.编辑后的文本 = 编辑窗口.下拉框.Text
                     Else
                         Me.编辑后的文本 = 编辑窗口.文本框.Text

@@ -106,11 +106,11 @@ Partial Module 神扩展
             ' whatever 非值类型加上单引号 says.
             Return If(日期类型表示为 IsNot Nothing, 日期类型表示为(CType(V, DateTime)), "'" & CType(V, DateTime).ToYyyyMMddHHmmssString(True, False, "-"c, ":"c))
         ElseIf T.[值].FieldType = GetType(Bitmap) Then
-            Return If(图像类型表示为 IsNot Nothing, 图像类型表示为(CType(V, Bitmap)), "'" & CType(V, Bitmap).ToStreamString)
+            Return If(图像类型表示为 IsNot Nothing, 图像类型表示为(CType(V, Bitmap)), "'" & CType(V, Bitmap).转Base64字符串)
         ElseIf T.[值].FieldType = GetType(Image) Then
             ' A field declared as Image must hold a Bitmap, or this cast throws.
             Dim O As Bitmap = CType(V, Bitmap)
-            Return If(图像类型表示为 IsNot Nothing, 图像类型表示为(O), "'" & CType(V, Bitmap).ToStreamString)
+            Return If(图像类型表示为 IsNot Nothing, 图像类型表示为(O), "'" & CType(V, Bitmap).转Base64字符串)
         ElseIf T.[值].FieldType = GetType([Boolean]) Then
             Return If(CType(V, [Boolean]), True类型值表示为, False类型值表示为)
         ElseIf Not T.[值].FieldType.IsValueType Then
@@ -126,11 +126,11 @@ Partial Module 神扩展
         If T.[值].PropertyType = GetType(DateTime) Then
             Return If(日期类型表示为 IsNot Nothing, 日期类型表示为(CType(V, DateTime)), "'" & CType(V, DateTime).ToYyyyMMddHHmmssString(True, False, "-"c, ":"c))
         ElseIf T.[值].PropertyType = GetType(Bitmap) Then
-            Return If(图像类型表示为 IsNot Nothing, 图像类型表示为(CType(V, Bitmap)), "'" & CType(V, Bitmap).ToStreamString)
+            Return If(图像类型表示为 IsNot Nothing, 图像类型表示为(CType(V, Bitmap)), "'" & CType(V, Bitmap).转Base64字符串)
         ElseIf T.[值].PropertyType = GetType(Image) Then
             ' A property declared as Image must hold a Bitmap, or this cast throws.
             Dim O As Bitmap = CType(V, Bitmap)
-            Return If(图像类型表示为 IsNot Nothing, 图像类型表示为(O), "'" & CType(V, Bitmap).ToStreamString)
+            Return If(图像类型表示为 IsNot Nothing, 图像类型表示为(O), "'" & CType(V, Bitmap).转Base64字符串)
         ElseIf T.[值].PropertyType = GetType([Boolean]) Then
             Return If(CType(V, [Boolean]), True类型值表示为, False类型值表示为)
         ElseIf Not T.[值].PropertyType.IsValueType Then
