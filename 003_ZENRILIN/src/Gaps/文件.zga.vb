@@ -12,5 +12,18 @@ Namespace ZENRILIN
             End Try
         End Function
 
+        ''' <summary>the folder picker of 打开文件夹对话框: 文件夹 is the chosen folder</summary>
+        Public Class 文件夹选择对话框
+            Public 文件夹 As String
+
+            Public Function ShowDialog(Optional 宿主 As IWin32Window = Nothing) As DialogResult
+                Using 对话框 As New FolderBrowserDialog With {.SelectedPath = 文件夹}
+                    Dim r = 对话框.ShowDialog(宿主)
+                    If r = DialogResult.OK Then 文件夹 = 对话框.SelectedPath
+                    Return r
+                End Using
+            End Function
+        End Class
+
     End Class
 End Namespace

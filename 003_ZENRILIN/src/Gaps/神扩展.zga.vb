@@ -7,6 +7,8 @@ Imports System.Runtime.CompilerServices
 Imports System.Runtime.InteropServices
 Imports System.Security.Cryptography
 Imports Microsoft.Win32
+Imports System.Drawing
+Imports System.Windows.Forms
 
 Namespace ZENRILIN.神扩展
 Partial Public Module 神扩展
@@ -89,7 +91,7 @@ Partial Public Module 神扩展
         Using 算法 = Aes.Create()
             算法.Mode = CipherMode.ECB
             算法.Padding = PaddingMode.None
-            算法.Key = Global.System.Security.Cryptography.MD5.Create().ComputeHash(Text.Encoding.UTF8.GetBytes(GetType(神扩展).FullName))
+            算法.Key = Global.System.Security.Cryptography.MD5.Create().ComputeHash(Global.System.Text.Encoding.UTF8.GetBytes(GetType(神扩展).FullName))
             Dim 计数 = New Byte(15) {}, 流 = New Byte(15) {}, r(数据.Length - 1) As Byte
             Using 加密器 = 算法.CreateEncryptor()
                 For i = 0 To 数据.Length - 1
@@ -137,6 +139,82 @@ Partial Public Module 神扩展
             键.SetValue(键名称, 要写入的值)
         End Using
     End Sub
+
+    ''' <summary>default title of the message boxes (弹出消息, 弹出错误)</summary>
+    Friend Const 信息Ⅰ As String = "信息"
+    ''' <summary>filter of the file dialogs when no extension is given</summary>
+    Friend Const 所有文件 As String = "所有文件|*.*"
+
+    ''' <summary>titles of the file dialogs</summary>
+    Friend NotInheritable Class 信息
+        Friend Const 保存文件 As String = "保存文件"
+    End Class
+
+    ''' <summary>a screenshot of a control (截图)</summary>
+    Friend NotInheritable Class Helper
+        Friend Shared Function BuildScreenshot(Ct As Control) As Bitmap
+            Dim B As New Bitmap(Math.Max(1, Ct.Width), Math.Max(1, Ct.Height))
+            Ct.DrawToBitmap(B, New Rectangle(0, 0, B.Width, B.Height))
+            Return B
+        End Function
+    End Class
+
+    ''' <summary>the image format for the extension of 路径 (jpg/jpeg, gif, bmp, tif/tiff, ico, emf, wmf); png otherwise</summary>
+    Public Function 获取图像格式(路径 As String) As Imaging.ImageFormat
+        Select Case Path.GetExtension(路径).TrimStart("."c).ToLowerInvariant()
+            Case "jpg", "jpeg" : Return Imaging.ImageFormat.Jpeg
+            Case "gif" : Return Imaging.ImageFormat.Gif
+            Case "bmp" : Return Imaging.ImageFormat.Bmp
+            Case "tif", "tiff" : Return Imaging.ImageFormat.Tiff
+            Case "ico", "icon" : Return Imaging.ImageFormat.Icon
+            Case "emf" : Return Imaging.ImageFormat.Emf
+            Case "wmf" : Return Imaging.ImageFormat.Wmf
+            Case Else : Return Imaging.ImageFormat.Png
+        End Select
+    End Function
+
+    ''' <summary>a process (not started) for the program and its arguments (启动程序)</summary>
+    Public Function 新进程信息(可执行文件路径 As String, Optional 参数 As String = "") As Process
+        Return New Process With {.StartInfo = New ProcessStartInfo(可执行文件路径, 参数)}
+    End Function
+
+    ''' <summary>
+    ''' The enum member equal to Value if one exists, otherwise the member just above it; anything
+    ''' at or above the largest member gives the largest (与此最接近的值, descending order).
+    ''' </summary>
+    Private Function FindNearestEnumValueDescending(ByVal EmType As [Enum], ByVal Value As Integer) As [Enum]
+        Dim 值 = [Enum].GetValues(EmType.GetType).Cast(Of Object)().Select(Function(E) Convert.ToInt32(E)).OrderByDescending(Function(V) V).ToList()
+        Dim 目标 = 值.First()
+        For Each V In 值
+            If V >= Value Then 目标 = V Else Exit For
+        Next
+        Return CType([Enum].Parse(EmType.GetType, 目标.ToString), [Enum])
+    End Function
+
+    ' Collection accessors the list-view and text-box code calls through.
+    Private Function GetItems(Lv As ListView) As ListView.ListViewItemCollection
+        Return Lv.Items
+    End Function
+
+    Private Function GetSubItems(Item As ListViewItem) As ListViewItem.ListViewSubItemCollection
+        Return Item.SubItems
+    End Function
+
+    Private Function GetSubItemAt(SubItems As ListViewItem.ListViewSubItemCollection, Index As Integer) As ListViewItem.ListViewSubItem
+        Return SubItems(Index)
+    End Function
+
+    Private Sub AddSubItemText(SubItems As ListViewItem.ListViewSubItemCollection, Text As String)
+        SubItems.Add(Text)
+    End Sub
+
+    Private Sub ClearStrings(L As List(Of String))
+        L.Clear()
+    End Sub
+
+    Private Function GetStringCount(L As List(Of String)) As Integer
+        Return L.Count
+    End Function
 
     Friend Structure RECT
         Public Left, Top, Right, Bottom As Integer

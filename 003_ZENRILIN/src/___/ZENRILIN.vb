@@ -111,7 +111,7 @@ Partial Public Module 神扩展
     ''' <typeparam name="T"></typeparam>
     ''' <param name="集合对象">要操作的集合对象</param>
     ''' <param name="移除条件">同Linq语句，返回True表示找到的该项会被移除</param>
-    Public Sub 移除(Of T)(ByRef 集合对象 As ICollection(Of T), ByVal 移除条件 As Func(Of T, Boolean))
+    Public Sub 移除(Of T)(集合对象 As ICollection(Of T), ByVal 移除条件 As Func(Of T, Boolean))
         Try
             ' Matches are collected first because removing from a List while a For Each walks it
             ' throws InvalidOperationException. Each matching copy of a duplicate is listed, so

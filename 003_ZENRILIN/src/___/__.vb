@@ -151,55 +151,55 @@ Namespace ZENRILIN.神扩展
         ''' </summary>
         Public Function 转文件容量单位(ByVal 当前值 As Short, Optional ByVal 小写 As Boolean = False) As String
             Dim 临时处理 As String
-            临时处理 = 获取文件容量(CULng(当前值), False)
+            临时处理 = 转换容量单位(CULng(当前值), False)
             If 小写 Then Return 临时处理.ToLower(CultureInfo.CurrentCulture) '全部小写
             Return 临时处理
         End Function
         Public Function 转文件容量单位(ByVal 当前值 As UShort, Optional ByVal 小写 As Boolean = False) As String
             Dim 临时处理 As String
-            临时处理 = 获取文件容量(当前值, False)
+            临时处理 = 转换容量单位(当前值, False)
             If 小写 Then Return 临时处理.ToLower(CultureInfo.CurrentCulture) '全部小写
             Return 临时处理
         End Function
         Public Function 转文件容量单位(ByVal 当前值 As Integer, Optional ByVal 小写 As Boolean = False) As String
             Dim 临时处理 As String
-            临时处理 = 获取文件容量(CULng(当前值), False)
+            临时处理 = 转换容量单位(CULng(当前值), False)
             If 小写 Then Return 临时处理.ToLower(CultureInfo.CurrentCulture) '全部小写
             Return 临时处理
         End Function
         Public Function 转文件容量单位(ByVal 当前值 As UInteger, Optional ByVal 小写 As Boolean = False) As String
             Dim 临时处理 As String
-            临时处理 = 获取文件容量(当前值, False)
+            临时处理 = 转换容量单位(当前值, False)
             If 小写 Then Return 临时处理.ToLower(CultureInfo.CurrentCulture) '全部小写
             Return 临时处理
         End Function
         Public Function 转文件容量单位(ByVal 当前值 As Long, Optional ByVal 小写 As Boolean = False) As String
             Dim 临时处理 As String
-            临时处理 = 获取文件容量(CULng(当前值), False)
+            临时处理 = 转换容量单位(CULng(当前值), False)
             If 小写 Then Return 临时处理.ToLower(CultureInfo.CurrentCulture) '全部小写
             Return 临时处理
         End Function
         Public Function 转文件容量单位(ByVal 当前值 As ULong, Optional ByVal 小写 As Boolean = False) As String
             Dim 临时处理 As String
-            临时处理 = 获取文件容量(当前值, False)
+            临时处理 = 转换容量单位(当前值, False)
             If 小写 Then Return 临时处理.ToLower(CultureInfo.CurrentCulture) '全部小写
             Return 临时处理
         End Function
         Public Function 转文件容量单位(ByVal 当前值 As Decimal, Optional ByVal 小写 As Boolean = False) As String
             Dim 临时处理 As String
-            临时处理 = 获取文件容量(CULng(当前值), False)
+            临时处理 = 转换容量单位(CULng(当前值), False)
             If 小写 Then Return 临时处理.ToLower(CultureInfo.CurrentCulture) '全部小写
             Return 临时处理
         End Function
         Public Function 转文件容量单位(ByVal 当前值 As Double, Optional ByVal 小写 As Boolean = False) As String
             Dim 临时处理 As String
-            临时处理 = 获取文件容量(CULng(当前值), False)
+            临时处理 = 转换容量单位(CULng(当前值), False)
             If 小写 Then Return 临时处理.ToLower(CultureInfo.CurrentCulture) '全部小写
             Return 临时处理
         End Function
         Public Function 转文件容量单位(ByVal 当前值 As Single, Optional ByVal 小写 As Boolean = False) As String
             Dim 临时处理 As String
-            临时处理 = 获取文件容量(CULng(当前值), False)
+            临时处理 = 转换容量单位(CULng(当前值), False)
             If 小写 Then Return 临时处理.ToLower(CultureInfo.CurrentCulture) '全部小写
             Return 临时处理
         End Function

@@ -56,7 +56,7 @@ Namespace ZENRILIN.神扩展
                 Dim v找到控件 As TextBox() = 找到控件(Of TextBox)(文本框, False)
                 ' A container with no text boxes to style ends the paint here.
                 If v找到控件 Is Nothing Then Exit Sub
-                遍历(Of TextBox)(v找到控件, AddressOf v绘制.StyleTextBox)
+                遍历(Of TextBox)(CType(v找到控件, ICollection(Of TextBox)), AddressOf v绘制.StyleTextBox)
             Catch ex As Exception
             End Try
         End Sub

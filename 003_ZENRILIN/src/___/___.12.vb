@@ -106,10 +106,10 @@ Partial Public Module 神扩展
     Public Sub 允许拖放节点(Tv As TreeView, 绑定拖放事件 As TV节点拖放.节点拖放完毕EventHandler)
         ' Each tree is registered once, so a later call for the same tree does not attach its
         ' handler.
-        If Not 包含(_dragDropNodes, Function(P) P.Tree Is Tv) Then
+        If Not 包含(_dragDropNodes, Function(P) P.绑定的TV Is Tv) Then
             Dim 节点拖放 As New TV节点拖放()
             AddHandler 节点拖放.节点拖放完毕, 绑定拖放事件
-            节点拖放.Enable(Tv)
+            节点拖放.绑定TV(Tv)
             添加(_dragDropNodes, 节点拖放, False)
         End If
     End Sub
@@ -160,7 +160,7 @@ Partial Public Module 神扩展
 
     Private Function 提取字段值(S As String, 字段名 As String, 移除字符() As String, Optional 去除值头尾空格 As Boolean = True, Optional 当值不存在时返回 As String = Nothing) As String
         Dim 字段 As String = 字段名.ToLower().Trim()
-        Dim 所有行() As String = 分割为行(S, True, True)
+        Dim 所有行() As String = S.分割成数组(True, True)
         For I As Integer = 0 To 所有行.Length - 1
             Dim 行 As String = 所有行(I)
             ' Lines without a colon cannot hold a field and are skipped.
@@ -169,20 +169,20 @@ Partial Public Module 神扩展
             End If
             ' The field name is trimmed and compared case-insensitively, and the first matching
             ' line wins.
-            If 取前面(行, ":").Trim().ToLower() = 字段 Then
+            If 行.取前(":").Trim().ToLower() = 字段 Then
                 '提取值
-                Dim 值 As String = 取后面(行, ":")
+                Dim 值 As String = 行.取后(":")
                 If 去除值头尾空格 Then
                     ' Characters are removed before trimming, so removal can expose new edge
                     ' spaces that the trim then drops.
                     If 移除字符 IsNot Nothing AndAlso 移除字符.Length <> 0 Then
-                        Return 值.去除(移除字符).Trim()
+                        Return 值.删除(移除字符).Trim()
                     Else
                         Return 值.Trim()
                     End If
                 Else
                     If 移除字符 IsNot Nothing AndAlso 移除字符.Length <> 0 Then
-                        Return 值.去除(移除字符)
+                        Return 值.删除(移除字符)
                     Else
                         Return 值
                     End If
@@ -235,7 +235,7 @@ Partial Public Module 神扩展
             ' Flashing happens only when the window lacks focus, and the loop stops as soon as the
             ' window is no longer minimized.
             If Not 宿主窗口.ContainsFocus Then
-                Call 调用线程并委托(
+                Call 异步执行(
                 Sub()
                     For 次 As Integer = 1 To 闪烁次数
                         If 宿主窗口.WindowState <> FormWindowState.Minimized Then Exit For

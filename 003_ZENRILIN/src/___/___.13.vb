@@ -23,9 +23,9 @@ Partial Public Module 神扩展
 
         Dim 配置 = New TV节点拖放()
         With 配置
-            .绑定的tv = Tv
-            .允许拖放到的节点级别 = 允许拖放到的节点级别
-            .允许被拖放的节点级别 = 允许被拖放的节点级别
+            .绑定TV(Tv)
+            .允许拖放到节点级别 = 允许拖放到的节点级别
+            .允许被拖放节点级别 = 允许被拖放的节点级别
 
             AddHandler .节点拖放完毕, 绑定拖放事件
         End With
@@ -236,7 +236,7 @@ Partial Public Module 神扩展
             ' Zero skips the wait entirely. CInt throws OverflowException for intervals above
             ' Integer.MaxValue, 2147483647 ms, about 24.8 days.
             If 循环间隔时间 = 0 Then Continue Do
-            等待(CInt(循环间隔时间), False)
+            延时(CInt(循环间隔时间), False)
         Loop
     End Sub
     ''' <summary>
@@ -261,7 +261,7 @@ Partial Public Module 神扩展
             执行的方法.Invoke()
 
             If 循环间隔时间 = 0 Then Continue Do
-            等待(CInt(循环间隔时间), False)
+            延时(CInt(循环间隔时间), False)
         Loop
     End Sub
 
@@ -272,7 +272,7 @@ Partial Public Module 神扩展
     ''' <param name="执行的方法">需要执行的方法</param>
     <Extension()>
     Public Sub 异步循环执行(循环中止条件 As Func(Of Boolean), 执行的方法 As Action) '异步执行 循环执行方法 循环中止条件为True停止
-        线程池启动(Sub()
+        异步执行(Sub()
                        循环执行(循环中止条件, 执行的方法)
                    End Sub)
     End Sub
@@ -282,7 +282,7 @@ Partial Public Module 神扩展
     ''' <param name="执行的方法">需要执行的方法</param>
     <Extension()>
     Public Sub 异步循环执行(执行的方法 As Action)
-        线程池启动(Sub()
+        异步执行(Sub()
                        循环执行(执行的方法)
                    End Sub)
     End Sub
@@ -293,7 +293,7 @@ Partial Public Module 神扩展
     ''' <param name="循环间隔时间">默认为 0 不延迟</param>
     <Extension()>
     Public Sub 异步循环执行(循环中止条件 As Func(Of Boolean), 执行的方法 As Action, Optional 循环间隔时间 As Long = 0) '异步执行 循环执行方法 循环中止条件为True停止
-        线程池启动(Sub()
+        异步执行(Sub()
                        循环执行(循环中止条件, 执行的方法, 循环间隔时间)
                    End Sub)
     End Sub
@@ -304,7 +304,7 @@ Partial Public Module 神扩展
     ''' <param name="循环间隔时间">默认为 0 不延迟</param>
     <Extension()>
     Public Sub 异步循环执行(执行的方法 As Action, Optional 循环间隔时间 As Long = 0)
-        线程池启动(Sub()
+        异步执行(Sub()
                        循环执行(执行的方法, 循环间隔时间)
                    End Sub)
     End Sub

@@ -106,7 +106,7 @@ Namespace ZENRILIN.神扩展
                 If B.Height > B.Width Then
                     尺寸 = B.Height
                 End If
-                转换为图标(B, 尺寸).Save(mm)
+                生成ICO图标(B, 尺寸).Save(mm)
                 IO.File.WriteAllBytes(保存路径, mm.ToArray)
                 mm.Dispose()
             Else
@@ -121,7 +121,7 @@ Namespace ZENRILIN.神扩展
                 ' The bitmap is encoded into memory and decoded again, so the result is a new
                 ' bitmap in the chosen format. A null input returns Nothing.
                 B.Save(mm, 格式)
-                Return 字节转图像(mm.ToArray)
+                Return 转图像(mm.ToArray)
             Else
                 Return Nothing
             End If
@@ -131,7 +131,7 @@ Namespace ZENRILIN.神扩展
             If B IsNot Nothing Then
                 Dim mm As New IO.MemoryStream
                 B.Save(mm, 格式)
-                Return 字节转图像(mm.ToArray)
+                Return 转图像(mm.ToArray)
             Else
                 Return Nothing
             End If

@@ -28,7 +28,7 @@ Namespace ZENRILIN.神扩展
             Dim 计数器 As Integer
 
             第一个被限制的框体 = 其中一个(Of DORVAZO.键值II(Of TextBox, TextBox输入方式))(_restrictedTextBoxes, Function(条件)
-                                                                                                      Return 条件.键名 Is b
+                                                                                                      Return 条件.值 Is b
                                                                                                   End Function)
             ' Boxes that are not registered are left unfiltered.
             If 不存在(第一个被限制的框体) Then Return

@@ -13,7 +13,7 @@ Partial Public Module 神扩展
     ''' were never registered are ignored.
     ''' </summary>
     Private Sub OnRestrictedTextBoxDisposed(sender As Object, e As Object)
-        If 不存在(其中一个(_restrictedTextBoxes, Function(T) T.当前值 Is sender)) Then Return
+        If 不存在(其中一个(_restrictedTextBoxes, Function(T) T.值 Is sender)) Then Return
         限制输入为(CType(sender, TextBox), TextBox输入方式.不限制)
     End Sub
 
@@ -54,7 +54,7 @@ Partial Public Module 神扩展
     ''' <remarks></remarks>
     <Extension()>
     Public Sub 限制输入为(Tb As TextBox, 限制方式 As TextBox输入方式)
-        Dim 已经限制了当前控件的 = 其中一个(_restrictedTextBoxes, Function(T) T.当前值 Is Tb)
+        Dim 已经限制了当前控件的 = 其中一个(_restrictedTextBoxes, Function(T) T.值 Is Tb)
         ' A box that is already registered only reacts to 不限制. Asking for a different mode leaves
         ' the stored mode and the handlers unchanged.
         If 存在(已经限制了当前控件的) Then

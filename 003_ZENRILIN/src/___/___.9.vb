@@ -295,7 +295,7 @@ Partial Public Module 神扩展
 		For i = 0 To 源字符串.Length - 2 '排除了最后一个字符
 			Dim c As String = 源字符串.Substring(i, 1)
 			If (结果.包含(c) = False) Then
-				Dim num_c As Int32 = 源字符串.IndexOfOccurrences(c, True)
+				Dim num_c As Int32 = c.统计出现次数(源字符串, True)
 
 				If (num_c > 1) Then
 					结果.添加或设置(c, num_c)
@@ -308,7 +308,7 @@ Partial Public Module 神扩展
 			For j = 0 To 源字符串.Length - i '从当前字符开始, 逐位加长组合, 直到字符串末尾
 				Dim s As String = 源字符串.Substring(i, j)
 
-				Dim num_s As Int32 = 源字符串.IndexOfOccurrences(s, True)
+				Dim num_s As Int32 = s.统计出现次数(源字符串, True)
 				If (num_s > 1) Then
 					结果.添加或设置(s, num_s)
 				End If
@@ -329,7 +329,7 @@ Partial Public Module 神扩展
 			Dim c As String = 源字符串.Substring(i, 1)
 
 			If (结果.包含(c) = False) Then
-				Dim num_c As Int32 = 源字符串.IndexOfOccurrences(c, True)
+				Dim num_c As Int32 = c.统计出现次数(源字符串, True)
 
 
 				If (num_c = 1) Then
@@ -339,7 +339,7 @@ Partial Public Module 神扩展
 
 			For j = 0 To 源字符串.Length - i '从当前字符开始, 逐位加长组合, 直到字符串末尾
 				Dim s As String = 源字符串.Substring(i, j)
-				Dim num_s As Int32 = 源字符串.IndexOfOccurrences(s, True)
+				Dim num_s As Int32 = s.统计出现次数(源字符串, True)
 
 				If (num_s = 1) Then
 					结果.添加或设置(s, num_s)
@@ -373,7 +373,7 @@ Partial Public Module 神扩展
 		AddHandler 控件.Disposed, AddressOf OnControlDestroyed
 
 		' Each control keeps one pen, and a repeat call replaces it.
-		Dim 已有 As DORVAZO.键值II(Of Control, Pen) = 其中一个(Of DORVAZO.键值II(Of Control, Pen))(_controlPens, Function(x) x.值1 Is 控件)
+		Dim 已有 As DORVAZO.键值II(Of Control, Pen) = 其中一个(Of DORVAZO.键值II(Of Control, Pen))(_controlPens, Function(x) x.值 Is 控件)
 		If (存在(Of DORVAZO.键值II(Of Control, Pen))(已有)) Then
 			已有.值2 = 下划线
 		Else
@@ -389,7 +389,7 @@ Partial Public Module 神扩展
 
 		控件.Refresh()
 		If (包括所有子容器 = True) Then
-			子控件显示为下划线(控件, 下划线)
+			AttachPenPaint(控件, 下划线)
 		End If
 	End Sub
 
