@@ -30,7 +30,7 @@ Partial Public Class CalteVia
                 Return Nothing
             End If
 
-            Dim parts As String() = 分割文本(读取请求文本(DefaultEncoding, client), "", True)
+            Dim parts As String() = 分割(读取请求文本(DefaultEncoding, client), "", True)
             If IsNothing(parts) Then
 
                 Return Nothing

@@ -122,22 +122,22 @@ Partial Public Class 反射
             状态.DecodeBase64 = Base64单元格解码
             状态.Table = New DataTable
             状态.Quote = """"c
-            状态.Table.TableName = S.取中间("""T"":", """,", "", False).Trim(状态.Quote).ToString
+            状态.Table.TableName = S.提取中间文本("""T"":", """,", "", False).Trim(状态.Quote).ToString
 
             ' Columns.Add(name) creates String columns, so the rebuilt table keeps names but not
             ' types, and every cell comes back as text.
-            Dim _Split1() As String = S.取中间(""",""C"":", "]}", "", False).批量移除({""",", "["}).Trim(状态.Quote).ToString.分割(",", True)
+            Dim _Split1() As String = S.提取中间文本(""",""C"":", "]}", "", False).移除({""",", "["}).Trim(状态.Quote).ToString.分割(",", True)
             Dim _cclei As Integer = _Split1.Length - 1
 
             For _计数器 As Integer = 0 To _cclei
                 If 状态.DecodeBase64 Then
-                    状态.Table.Columns.Add(_Split1(_计数器).替换("-", "+", True).替换("_", "/", True).Base64还原(Encoding.UTF8))
+                    状态.Table.Columns.Add(_Split1(_计数器).替换("-", "+", True).替换("_", "/", True).Base64解码(Encoding.UTF8))
                 Else
                     状态.Table.Columns.Add(_Split1(_计数器))
                 End If
             Next
 
-            ZENRILIN.神扩展.神扩展.遍历(Of String)(CType(S.取中间(",""D"":[", "]", "", False).批量移除({""",", "["}).Trim(状态.Quote).Trim({"{"c, "}"c}).分割("},{", True), ICollection(Of String)), AddressOf 状态.OnCell)
+            ZENRILIN.神扩展.神扩展.遍历(Of String)(CType(S.提取中间文本(",""D"":[", "]", "", False).移除({""",", "["}).Trim(状态.Quote).Trim({"{"c, "}"c}).分割("},{", True), ICollection(Of String)), AddressOf 状态.OnCell)
             Return 状态.Table
         End Function
 
