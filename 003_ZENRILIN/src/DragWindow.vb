@@ -26,7 +26,7 @@ Partial Class DragWindow
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
 
         ' naechste position berechnen
-        Dim newPos As Point = SSPreload.APIPureMouse()
+        Dim newPos As Point = Control.MousePosition
         ' DragOffset (-1,-1) means centre the image on the pointer, so a 40x20 image sits at
         ' pointer minus (20,10); any other value is subtracted from the pointer as given.
         If DragOffset = New Point(-1, -1) Then
@@ -46,7 +46,7 @@ Partial Class DragWindow
 
     Private Sub Timer3_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
-        Dim newPos As Point = SSPreload.APIPureMouse()
+        Dim newPos As Point = Control.MousePosition
         If DragOffset = New Point(-1, -1) Then
             newPos.Offset(CInt(-Me.BackgroundImage.Width / 2), CInt(-Me.BackgroundImage.Height / 2))
         Else
@@ -55,7 +55,7 @@ Partial Class DragWindow
 
         Me.Location = newPos
         ' Opacity must lie in 0 to 1: 0.5 gives alpha 128, and values above 1 overflow CByte.
-        TransparentPanel.setTransparentImage(Me, CType(Me.BackgroundImage, Bitmap), CByte(&HFFS * Opacity))
+        神扩展.神扩展.透明窗体样式显示图像(Me, CType(Me.BackgroundImage, Bitmap), CByte(&HFFS * Opacity))
         Me.Size = Me.BackgroundImage.Size
         Me.Timer1.Enabled = True
 

@@ -41,7 +41,7 @@ Namespace ZENRILIN
         Public Sub UpdateDropIndicator(获取当前获取高亮范围的TV节点 As TreeNode)
 
             If 获取当前获取高亮范围的TV节点 Is Nothing Then
-                m_FilterControlForm.clearAll()
+                m_FilterControlForm.Hide()
                 Return
             End If
 
@@ -49,19 +49,19 @@ Namespace ZENRILIN
             ' Targets are matched by node Level (depth); an empty list, the default, never shows
             ' the indicator.
             If Not Me.GetDropTargetIds().Contains(CUInt(获取当前获取高亮范围的TV节点.Level)) Then
-                m_FilterControlForm.clearAll()
+                m_FilterControlForm.Hide()
                 Return
             End If
 
 
             ' The node being dragged is never marked as its own drop target.
             If 获取当前获取高亮范围的TV节点.Equals(CheckAutoCompleteCache) Then
-                m_FilterControlForm.clearAll()
+                m_FilterControlForm.Hide()
                 Return
             End If
 
             m_FilterControlForm.Show()
-            m_FilterControlForm.setData(获取当前获取高亮范围的TV节点)
+            m_FilterControlForm.DrawDropLine(获取当前获取高亮范围的TV节点)
 
         End Sub
 
@@ -94,7 +94,7 @@ Namespace ZENRILIN
                 G_CameraApi.CopyFromScreen(正在鼠标拖动中鼠标在窗体上的位置, New Point(0, 0), New Size(宽度Programmatically, 拖动的TV节点.Bounds.Height))
 
                 Dim 合成选中值背景图 As Bitmap = Combination_highlight(tv节点截图.Size, 8, Color.Empty, Color.FromArgb(100, 0, 0, 0))
-                DrawImage(合成选中值背景图, G_CameraApi, True, 1.0F, False)
+                神扩展.神扩展.绘制图像(G_CameraApi, 合成选中值背景图, True, 1.0F, False)
             End Using
 
             拖动图标 = New Bitmap(My.Resources.TV节点拖动阴影)
@@ -103,7 +103,7 @@ Namespace ZENRILIN
             拖动图标.Dispose()
 
             Me.Show()
-            Me.SetBitmap(tv节点截图, 255)
+            神扩展.神扩展.透明窗体样式显示图像(Me, tv节点截图, 255)
             Me.Size = tv节点截图.Size
             Me.Location = 正在鼠标拖动中鼠标在窗体上的位置
             Me.TopMost = True
@@ -115,7 +115,7 @@ Namespace ZENRILIN
                          ' Runs on a worker thread until the left button is released or the form
                          ' is disposed; each UI change goes through Invoke.
                          Do Until isClaps
-                             延时(10, False)
+                             神扩展.神扩展.延时(10, False)
                              '鼠标窗体拖动中
                              Me.Invoke(New Action(Sub() Me.Location = Point.Subtract(MousePosition, New Size(New Point(CInt(Me.Width / 2), CInt(Me.Height / 2))))))
                              If Control.MouseButtons <> Windows.Forms.MouseButtons.Left Then

@@ -38,13 +38,13 @@ Friend Class TV节点拖动线条窗体
 
         Me.Size = New Size(_linebmp.Width, _linebmp.Height)
         Application.DoEvents()
-        Me.S(_linebmp)
+        神扩展.神扩展.透明窗体样式显示图像(Me, _linebmp, 255)
         Me.Location = node.TreeView.PointToScreen(p)
     End Sub
 
 
     Private Sub TV节点拖动线条窗体_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
-        Me.S(_linebmp)
+        神扩展.神扩展.透明窗体样式显示图像(Me, _linebmp, 255)
         TopMost = True
         _关闭中 = True
     End Sub

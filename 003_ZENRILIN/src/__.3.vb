@@ -90,7 +90,7 @@ Partial Public Class 反射
                 ' This shortens each line to its depth and last name part. For example, "A.B.C"
                 ' splits into three parts and becomes "1" plus the separator plus "C". A single
                 ' part "A" gives -1, which is clamped to 0.
-                If _pathMode = 分级路径方式.无 Then
+                If _pathMode = 分级路径方式.使用TAB字符保留最后一级 Then
                     For 施放_属性添加子1 = 0 To 集合列表.Count - 1
                         施放_属性添加子1分割 = 集合列表(施放_属性添加子1).Split(New Char() {"."c})
                         施放_属性添加子1取下标 = 施放_属性添加子1分割.Length - 2

@@ -137,13 +137,13 @@ Namespace ZENRILIN
                     For i = 0 To ms.Length - 1
                         ms1 = ms(i)
                         m.Add(ms1.Name, ms1.GetValue(vns))
-                        Sleep(50, False)
+                        神扩展.神扩展.延时(50, False)
                     Next
                     bv = vns.GetType.GetProperties((BindingFlags.Static Or BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.IgnoreCase))
                     For i = 0 To bv.Length - 1
                         bv1 = bv(i)
                         m.Add(bv1.Name, bv1.GetValue(vns, Nothing))
-                        Sleep(50, False)
+                        神扩展.神扩展.延时(50, False)
                     Next
                     Return {
                             vns,
@@ -177,13 +177,13 @@ Namespace ZENRILIN
                     For i = 0 To ms.Length - 1
                         ms1 = ms(i)
                         m(ms1.Name) = ms1.GetValue(vns)
-                        Sleep(50, False)
+                        神扩展.神扩展.延时(50, False)
                     Next
                     bv = vns.GetType.GetProperties((BindingFlags.Static Or BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.IgnoreCase))
                     For i = 0 To bv.Length - 1
                         bv1 = bv(i)
                         m(bv1.Name) = bv1.GetValue(vns, Nothing)
-                        Sleep(50, False)
+                        神扩展.神扩展.延时(50, False)
                     Next
                 Catch ex As Exception
                 End Try

@@ -138,7 +138,7 @@ Partial Public Class 控件
                 ' Only the first character of PathSeparator splits the path. For example, with
                 ' "\", "A\B\C" ensures root A, child B and grandchild C, and returns C.
                 Dim 节点文本数组 As String() = 节点路径.Split(CChar(T.PathSeparator))
-                Dim 当前节点 As TreeNode = FindNode(T, 节点文本数组(0))
+                Dim 当前节点 As TreeNode = FindLastMatchingNode(T, 节点文本数组(0))
                 If 当前节点 Is Nothing Then  '根节点不存在
                     Dim 根节点 As New TreeNode(节点文本数组(0))
                     T.Nodes.Add(根节点)
@@ -147,7 +147,7 @@ Partial Public Class 控件
                 ' Existing nodes are reused, so adding the same path twice creates no duplicates.
                 For i As Integer = 1 To 节点文本数组.Length - 1
                     If 当前节点 IsNot Nothing Then
-                        Dim 已有节点 As TreeNode = FindNode(当前节点, 节点文本数组(i))
+                        Dim 已有节点 As TreeNode = FindMatchingNode(当前节点, 节点文本数组(i))
                         If 已有节点 Is Nothing Then
                             Dim 子节点 As New TreeNode(节点文本数组(i))
                             当前节点.Nodes.Add(子节点)

@@ -40,7 +40,7 @@ Partial Public Class 控件
                     宿主窗体.Activate()
                     ' Each call builds a fresh 遮罩层, and this function finishes only when that
                     ' instance's task finishes.
-                    Await New 遮罩层().显示窗体遮罩(宿主窗体, 显示控件, 鼠标穿透, 叠加图像, 叠加图像左上角坐标x, 叠加图像左上角坐标y, 遮罩暗度百分比, 淡入效果, 鼠标点击关闭遮罩, Act)
+                    Await New 遮罩层().ShowAsync(宿主窗体, 显示控件, 鼠标穿透, 叠加图像, 叠加图像左上角坐标x, 叠加图像左上角坐标y, 遮罩暗度百分比, 淡入效果, 鼠标点击关闭遮罩, Act)
                 End If
             Catch ex As Exception
             End Try
@@ -73,7 +73,7 @@ Partial Public Class 控件
                 If 宿主窗体.Visible AndAlso 宿主窗体.IsHandleCreated AndAlso 宿主窗体.TopLevelControl IsNot Nothing AndAlso 宿主窗体.TopLevelControl.Visible Then
                     宿主窗体.Activate()
                     ' Awaiting ties completion to the text mask's own task.
-                    Await New 遮罩层().显示窗体遮罩(宿主窗体, 显示文字, 文字颜色, 文字描边, 字体, 字体渲染, 遮罩暗度百分比, 淡入效果, 鼠标点击关闭遮罩, Act)
+                    Await New 遮罩层().SetTextAsync(宿主窗体, 显示文字, 文字颜色, 文字描边, 字体, 字体渲染, 遮罩暗度百分比, 淡入效果, 鼠标点击关闭遮罩, Act)
                 End If
             Catch ex As Exception
             End Try

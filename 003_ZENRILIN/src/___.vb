@@ -3,7 +3,7 @@ Imports ZENRILIN.图形图像
 Namespace ZENRILIN
 ''' <summary>
 ''' Borderless overlay sized to the owner's client area and painted as a per-pixel-alpha bitmap
-''' through SetLayeredBitmap. Call ShowAsync or SetTextAsync once per instance: each call adds
+''' through 神扩展.透明窗体样式显示图像. Call ShowAsync or SetTextAsync once per instance: each call adds
 ''' another set of owner handlers, and each RemoveHandler pass removes only one set.
 ''' </summary>
 Public Class 遮罩层
@@ -76,10 +76,10 @@ Public Class 遮罩层
             TxtFont = 字体 '文字字体 方便以后修改调用，不用再多加一个参数
             Herad = Render '加上文本填充模式，要不锯齿邪恶
             ' Invoke moves the redraw onto the mask's thread. It throws if the handle is not
-            ' created yet, and that error goes to ShowError.
+            ' created yet, and that error goes to 调试.信息框.
             Me.Invoke(New CompletionHandler(Sub() UpdateTextMask(文本内容, Txcolor, BxColor, TxtFont, Herad)))
         Catch ex As Exception
-            ShowError(ex.Message, "", "", Nothing)
+            调试.信息框(ex.Message, "", "", Nothing)
         End Try
     End Sub
 
@@ -148,13 +148,13 @@ Public Class 遮罩层
             If _fadeInEnabled AndAlso Not _fadedIn Then
                 Dim alpha As Integer = 0
                 Do
-                    SetLayeredBitmap(Me, ScreenBim, CByte(alpha))
+                    神扩展.神扩展.透明窗体样式显示图像(Me, ScreenBim, CByte(alpha))
                     Threading.Thread.Sleep(30)
                     alpha += 25
                 Loop While alpha <= 255
                 _fadedIn = True
             End If
-            SetLayeredBitmap(Me, ScreenBim, 255)
+            神扩展.神扩展.透明窗体样式显示图像(Me, ScreenBim, 255)
         Catch ex As Exception
         End Try
     End Sub
@@ -184,7 +184,7 @@ Public Class 遮罩层
                 If 文本内容 IsNot Nothing AndAlso Len(Trim(文本内容)) <> 0 Then
                     Dim TextAreact As New 彩色文字图像
                     '获取将要写入文本的实际大小
-                    Dim ShotWrite As Size = MeasureText(GezSSD, 文本内容, 字体, Integer.MaxValue, 2)
+                    Dim ShotWrite As Size = CT图形图像.MeasureTextWithGraphics(GezSSD, 文本内容, 字体, Integer.MaxValue)
                     ' Padding of one font height on each side leaves room for the outline. For
                     ' example, 100x20 text with a 20-pixel font gives 140x60, centred on a 400x300
                     ' mask at (130,120).
@@ -204,13 +204,13 @@ Public Class 遮罩层
             If _fadeInEnabled AndAlso Not _fadedIn Then
                 Dim alpha As Integer = 0
                 Do
-                    SetLayeredBitmap(Me, ScreenBim, CByte(alpha))
+                    神扩展.神扩展.透明窗体样式显示图像(Me, ScreenBim, CByte(alpha))
                     Threading.Thread.Sleep(30)
                     alpha += 25
                 Loop While alpha <= 255
                 _fadedIn = True
             End If
-            SetLayeredBitmap(Me, ScreenBim, 255)
+            神扩展.神扩展.透明窗体样式显示图像(Me, ScreenBim, 255)
         Catch ex As Exception
         End Try
     End Sub
@@ -238,7 +238,7 @@ Public Class 遮罩层
                 If 文本内容 IsNot Nothing AndAlso Len(Trim(文本内容)) <> 0 Then
                     Dim TextAreact As New 彩色文字图像
                     '获取将要写入文本的实际大小
-                    Dim ShotWrite As Size = MeasureText(GezSSD, 文本内容, 字体, Integer.MaxValue, 2)
+                    Dim ShotWrite As Size = CT图形图像.MeasureTextWithGraphics(GezSSD, 文本内容, 字体, Integer.MaxValue)
                     Using TextImage As New Bitmap(ShotWrite.Width + 字体.Height * 2, ShotWrite.Height + 字体.Height * 2)
                         '绘制文本
                         Using gez As Graphics = Graphics.FromImage(TextImage)
@@ -250,7 +250,7 @@ Public Class 遮罩层
                     End Using
                 End If
             End Using
-            Me.Invoke(New CompletionHandler(Sub() SetLayeredBitmap(Me, ScreenBim, 255)))
+            Me.Invoke(New CompletionHandler(Sub() 神扩展.神扩展.透明窗体样式显示图像(Me, ScreenBim, 255)))
         Catch ex As Exception
         End Try
     End Sub

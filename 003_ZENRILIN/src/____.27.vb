@@ -63,9 +63,9 @@ Partial Friend Class 窗体投影
                 Me.MImage2 = New Bitmap(Me.Width, Me.Height)
                 Using _gp = Graphics.FromImage(CType(MImage2, Image))
                     _gp.Clip = New Region(New Rectangle(0, 0, Me.Width, Me.Height))
-                    _gp.DrawImage(图形图像.图像处理.九宫格缩放(My.Resources.窗体阴影, Me.Size, CType(ImageCutRect, 图形图像.切割边距)), New Rectangle(0, 0, Me.Width, Me.Height), New Rectangle(0, 0, Me.Width, Me.Height), GraphicsUnit.Pixel)
+                    _gp.DrawImage(图形图像.九宫格拼图(My.Resources.窗体阴影, Me.Size, CType(ImageCutRect, 图形图像.切割边距)), New Rectangle(0, 0, Me.Width, Me.Height), New Rectangle(0, 0, Me.Width, Me.Height), GraphicsUnit.Pixel)
                 End Using
-                窗体.设置分层窗口(Me, CType(MImage2, Bitmap), CByte(255 * Me.OpacityValue))
+                神扩展.神扩展.透明窗体样式显示图像(Me, CType(MImage2, Bitmap), CByte(255 * Me.OpacityValue))
             End If
         Catch ex As Exception
         End Try

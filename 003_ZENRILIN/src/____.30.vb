@@ -14,10 +14,10 @@ Partial Public Class 系统信息
         ''' <param name="Item">需要添加的对象</param>
         Friend Sub 添加(ByVal Item As 程序路径) Implements ICollection(Of 程序路径).Add
             If _isLoaded = False Then
-                分析路径()
+                Load()
             End If
-            保存路径(Item)
-            ' Persisted before the in-memory add, so if 保存路径 throws, the list is unchanged.
+            Item.Save()
+            ' Persisted before the in-memory add, so if Save throws, the list is unchanged.
             _entries.Add(Item)
         End Sub
         ''' <summary>
@@ -25,9 +25,9 @@ Partial Public Class 系统信息
         ''' </summary>
         Public Sub Clear() Implements ICollection(Of 程序路径).Clear
             If _isLoaded = False Then
-                分析路径()
+                Load()
             End If
-            ' Unlike Remove, this empties only the in-memory list; 删除路径 is not called.
+            ' Unlike Remove, this empties only the in-memory list; 删除 is not called.
             _entries.Clear()
         End Sub
         ''' <summary>
@@ -37,7 +37,7 @@ Partial Public Class 系统信息
         ''' <param name="arrayIndex">起始索引</param>
         Public Sub CopyTo(array() As 程序路径, arrayIndex As Integer) Implements ICollection(Of 程序路径).CopyTo
             If _isLoaded = False Then
-                分析路径()
+                Load()
             End If
             _entries.CopyTo(array, arrayIndex)
         End Sub
@@ -48,7 +48,7 @@ Partial Public Class 系统信息
         ''' <returns>确定指示</returns>
         Public Function Contains(Item As 程序路径) As Boolean Implements ICollection(Of 程序路径).Contains
             If _isLoaded = False Then
-                分析路径()
+                Load()
             End If
             ' Uses the type's own equality, whereas Remove matches on 软件名称 alone.
             Return _entries.Contains(Item)
@@ -62,11 +62,11 @@ Partial Public Class 系统信息
             Dim Success As Boolean = False
             Dim Data As 程序路径
             If _isLoaded = False Then
-                分析路径()
+                Load()
             End If
             For Each Data In _entries
                 If Data.软件名称 = Item.软件名称 Then
-                    删除路径(Data)
+                    Data.删除()
                     ' Exit For must follow this removal, because changing the list invalidates the
                     ' enumerator. Only the first match is removed.
                     _entries.Remove(Data)
@@ -79,14 +79,14 @@ Partial Public Class 系统信息
 
         Public Function GetEnumerator() As IEnumerator(Of 程序路径) Implements IEnumerable(Of 程序路径).GetEnumerator
             If _isLoaded = False Then
-                分析路径()
+                Load()
             End If
             Return _entries.GetEnumerator()
         End Function
 
         Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
             If _isLoaded = False Then
-                分析路径()
+                Load()
             End If
             Return _entries.GetEnumerator()
         End Function

@@ -1,0 +1,14 @@
+Namespace ZENRILIN
+
+    Partial Public Class 遮罩层
+
+        ''' <summary>控件当前外观的图像 (遮罩上留给该控件的空洞里显示它)</summary>
+        Private Shared Function CaptureControl(控件 As Control) As Bitmap
+            Dim 图 As New Bitmap(Math.Max(1, 控件.Width), Math.Max(1, 控件.Height))
+            控件.DrawToBitmap(图, New Rectangle(0, 0, 图.Width, 图.Height))
+            Return 图
+        End Function
+
+    End Class
+
+End Namespace
