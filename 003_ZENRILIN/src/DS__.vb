@@ -11,7 +11,7 @@ Friend Class DS容器
 	Private WithEvents _边距 As New 图形图像.切割边距
 	Private _zoomFactor As Single = 1
 	Private WithEvents _PanelBounds As New 图形图像.切割边距
-	Private _textImage As New 图形图像.彩色文字图像
+	Private _textImage As New CT图形图像.彩色文字图像
 	Private _useTextImage As Boolean = False
 	Private _offset As New Point(0, 0)
 	Private _buffer As Bitmap = Nothing
@@ -221,7 +221,7 @@ Friend Class DS容器
 				Dim textWidth As Integer = 0
 				' The caption is measured first so that it can be aligned. The 4 extra pixels are
 				' padding around the measured width.
-				Dim sz1 As Size = H获取字符尺寸(_text, Font, Integer.MaxValue, 2, 0)
+				Dim sz1 As Size = CT图形图像.MeasureColoredText(_text, Font, Integer.MaxValue, 2, 0)
 				textWidth = sz1.Width
 				textWidth = textWidth + 4
 				' This is the fallback when the alignment does not match any case. CInt rounds
@@ -235,15 +235,15 @@ Friend Class DS容器
 					Case Text_Align.Right
 						textX = Width - 0 - textWidth
 				End Select
-				_textImage.Font = Font
+				_textImage.字体 = Font
 				Dim bounds As 图形图像.切割边距 = _PanelBounds
 				If _fitImage Then
 					' The caption box is as high as _PanelBounds.Top and as wide as the control
 					' minus that object's left and right values. The offset moves only its start
 					' point.
-					_textImage.DrawString(G, New Rectangle(textX + _offset.X, _offset.Y, Width - bounds.Left - bounds.Right, bounds.Top), _text, ForeColor, _textColor, True, False)
+					_textImage.绘制到Graphic(G, New Rectangle(textX + _offset.X, _offset.Y, Width - bounds.Left - bounds.Right, bounds.Top), _text, ForeColor, _textColor, True, False)
 				Else
-					_textImage.DrawString(G, New Rectangle(textX + _offset.X, _offset.Y, Width - bounds.Left - bounds.Right, bounds.Top), _text, ForeColor, Color.Transparent, True, False)
+					_textImage.绘制到Graphic(G, New Rectangle(textX + _offset.X, _offset.Y, Width - bounds.Left - bounds.Right, bounds.Top), _text, ForeColor, Color.Transparent, True, False)
 				End If
 				bounds = Nothing
 			End Using

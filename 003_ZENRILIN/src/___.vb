@@ -182,7 +182,7 @@ Public Class 遮罩层
                 GezSSD.FillRectangle(New SolidBrush(Color.FromArgb(CInt(255 * value), Color.Black)), New Rectangle(0, 0, Me.Width, Me.Height))
                 ' Null or blank text draws only the dark fill.
                 If 文本内容 IsNot Nothing AndAlso Len(Trim(文本内容)) <> 0 Then
-                    Dim TextAreact As New 彩色文字图像
+                    Dim TextAreact As New CT图形图像.彩色文字图像
                     '获取将要写入文本的实际大小
                     Dim ShotWrite As Size = CT图形图像.MeasureTextWithGraphics(GezSSD, 文本内容, 字体, Integer.MaxValue)
                     ' Padding of one font height on each side leaves room for the outline. For
@@ -191,9 +191,9 @@ Public Class 遮罩层
                     Using TextImage As New Bitmap(ShotWrite.Width + 字体.Height * 2, ShotWrite.Height + 字体.Height * 2)
                         '绘制文本
                         Using gez As Graphics = Graphics.FromImage(TextImage)
-                            TextAreact.Font = 字体
-                            TextAreact.TextRenderingHint = Render
-                            TextAreact.DrawString(gez, 字体, Render, New Rectangle(0, 0, TextImage.Width, TextImage.Height), 文本内容, 文字颜色, 文字描边, True, False)
+                            TextAreact.字体 = 字体
+                            TextAreact.文字清晰度 = Render
+                            TextAreact.绘制到Graphic(gez, New Rectangle(0, 0, TextImage.Width, TextImage.Height), 文本内容, 文字颜色, 文字描边, True, False)
                         End Using
                         GezSSD.DrawImage(TextImage, New Rectangle(CInt((Me.Width - TextImage.Width) / 2), CInt((Me.Height - TextImage.Height) / 2), TextImage.Width, TextImage.Height), New Rectangle(0, 0, TextImage.Width, TextImage.Height), GraphicsUnit.Pixel)
                     End Using
@@ -236,15 +236,15 @@ Public Class 遮罩层
                 '获得透明度与渐隐过度
                 GezSSD.FillRectangle(New SolidBrush(Color.FromArgb(CInt(255 * value), Color.Black)), New Rectangle(0, 0, Me.Width, Me.Height))
                 If 文本内容 IsNot Nothing AndAlso Len(Trim(文本内容)) <> 0 Then
-                    Dim TextAreact As New 彩色文字图像
+                    Dim TextAreact As New CT图形图像.彩色文字图像
                     '获取将要写入文本的实际大小
                     Dim ShotWrite As Size = CT图形图像.MeasureTextWithGraphics(GezSSD, 文本内容, 字体, Integer.MaxValue)
                     Using TextImage As New Bitmap(ShotWrite.Width + 字体.Height * 2, ShotWrite.Height + 字体.Height * 2)
                         '绘制文本
                         Using gez As Graphics = Graphics.FromImage(TextImage)
-                            TextAreact.Font = 字体
-                            TextAreact.TextRenderingHint = Render
-                            TextAreact.DrawString(gez, 字体, Render, New Rectangle(0, 0, TextImage.Width, TextImage.Height), 文本内容, 文字颜色, 文字描边, True, False)
+                            TextAreact.字体 = 字体
+                            TextAreact.文字清晰度 = Render
+                            TextAreact.绘制到Graphic(gez, New Rectangle(0, 0, TextImage.Width, TextImage.Height), 文本内容, 文字颜色, 文字描边, True, False)
                         End Using
                         GezSSD.DrawImage(TextImage, New Rectangle(CInt((Me.Width - TextImage.Width) / 2), CInt((Me.Height - TextImage.Height) / 2), TextImage.Width, TextImage.Height), New Rectangle(0, 0, TextImage.Width, TextImage.Height), GraphicsUnit.Pixel)
                     End Using

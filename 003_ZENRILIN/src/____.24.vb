@@ -54,14 +54,14 @@ Namespace ZENRILIN
         Friend Shared Function MeasureColoredText(b As Object, e As Object, Optional g As Integer = Integer.MaxValue, Optional i As Integer = 2, Optional k As Integer = 0) As Size
             Try
                 Dim l As New Size(0, 0)
-                Using m As New Bitmap(g, 10)
+                Using m As New Bitmap(1, 1)
                     Using n As Graphics = Graphics.FromImage(m)
                         Dim y As New 彩色文字图像
                         y.字体 = CType(e, Font)
                         y.字符行距 = i
                         y.字符间距 = k
                         ' The result is read from y.上次绘制总尺寸 after drawing, not from the bitmap size.
-                        y.绘制到Graphic(n, New Rectangle(0, 0, m.Width, m.Height), CType(b, String), Color.White, True, False)
+                        y.绘制到Graphic(n, New Rectangle(0, 0, g, 10), CType(b, String), Color.White, True, False)
                         l = y.上次绘制总尺寸
                     End Using
                 End Using
