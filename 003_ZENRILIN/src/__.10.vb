@@ -211,12 +211,11 @@ Friend Class 内部边距
         g下边 = 下
     End Sub
 
-    Public Property Top As Integer
-    Get
+    Public Function GetTop() As Integer
         Return CInt(c上边)
-    End Get
+    End Function
 
-    Set(ByVal value As Integer)
+    Public Sub SetTop(ByVal value As Integer)
         c上边 = value
         ' Copied to a local first so a removal between the null check and Invoke cannot leave it
         ' Nothing.
@@ -224,51 +223,44 @@ Friend Class 内部边距
         If handler IsNot Nothing Then
             handler.Invoke()
         End If
-    End Set
-    End Property
+    End Sub
 
-    Public Property Left As Integer
-    Get
+    Public Function GetLeft() As Integer
         Return CInt(i左边)
-    End Get
+    End Function
 
-    Set(ByVal value As Integer)
+    Public Sub SetLeft(ByVal value As Integer)
         i左边 = value
         Dim handler As UpdateEventHandler = _updateHandler
         If handler IsNot Nothing Then
             handler.Invoke()
         End If
-    End Set
-    End Property
+    End Sub
 
-    Public Property Bottom As Integer
-    Get
+    Public Function GetBottom() As Integer
         Return CInt(g下边)
-    End Get
+    End Function
 
-    Set(ByVal value As Integer)
+    Public Sub SetBottom(ByVal value As Integer)
         ' Every setter raises the update, even when the value is unchanged.
         g下边 = value
         Dim handler As UpdateEventHandler = _updateHandler
         If handler IsNot Nothing Then
             handler.Invoke()
         End If
-    End Set
-    End Property
+    End Sub
 
-    Public Property Right As Integer
-    Get
+    Public Function GetRight() As Integer
         Return CInt(h右边)
-    End Get
+    End Function
 
-    Set(ByVal value As Integer)
+    Public Sub SetRight(ByVal value As Integer)
         h右边 = value
         Dim handler As UpdateEventHandler = _updateHandler
         If handler IsNot Nothing Then
             handler.Invoke()
         End If
-    End Set
-    End Property
+    End Sub
 
 End Class
 
