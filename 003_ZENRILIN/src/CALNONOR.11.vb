@@ -11,7 +11,7 @@ Partial Friend Class CALNONOR
 
         Try
 
-            If Me.我是设计模式 Then
+            If Me.DesignMode Then
 
                 If _isAutoSize Then
 
@@ -23,21 +23,21 @@ Partial Friend Class CALNONOR
                         ' over.
                         _links.Clear()
 
-                        _image = New Bitmap(Me.原宽, Me.原高)
+                        _image = New Bitmap(Me.Width, Me.Height)
 
                         Using canvas As Graphics = Graphics.FromImage(DirectCast(_image, Image))
 
-                            canvas.Clip = New Region(New Rectangle(0, 0, Me.原宽, Me.原高))
+                            canvas.Clip = New Region(New Rectangle(0, 0, Me.Width, Me.Height))
 
                             canvas.TextRenderingHint = _textRenderingHint
 
-                            If Me.底图 IsNot Nothing Then
+                            If _hitTestCache IsNot Nothing Then
 
-                                Using baseImage As Bitmap = Me.获取底图()
+                                Using baseImage As Bitmap = Me.RenderTagBitmap()
 
                                     ' Source and destination rectangles match, so the base image
                                     ' is cropped to the top-left 原宽 × 原高 area, never scaled.
-                                    canvas.DrawImage(baseImage, New Rectangle(0, 0, Me.原宽, Me.原高), New Rectangle(0, 0, Me.原宽, Me.原高), GraphicsUnit.Pixel)
+                                    canvas.DrawImage(baseImage, New Rectangle(0, 0, Me.Width, Me.Height), New Rectangle(0, 0, Me.Width, Me.Height), GraphicsUnit.Pixel)
 
                                 End Using
 
@@ -45,19 +45,19 @@ Partial Friend Class CALNONOR
 
                             If _isActivated Then
 
-                                Dim ch As CT图形图像.彩色文字图像 = Me.彩色文字
+                                Dim ch As CT图形图像.彩色文字图像 = DSL
 
-                                ch.基线偏移 = _baseOffset
+                                ch.链接下划线偏移 = _baseOffset
 
-                                ch.悬停颜色 = _hoverColor
+                                ch.链接热点颜色 = _hoverColor
 
-                                ch.Font = Me.Font
+                                ch.字体 = Me.Font
 
-                                ch.对齐方式 = _alignment
+                                ch.行居中对齐 = _alignment
 
-                                ch.下划线 = _underlineStyle
+                                ch.链接下划线 = _underlineStyle
 
-                                ch.激活颜色 = _activeColor
+                                ch.链接颜色 = _activeColor
 
                                 Dim cx As CT图形图像.彩色文字图像 = ch
 
@@ -75,20 +75,20 @@ Partial Friend Class CALNONOR
 
                                 End If
 
-                                cx.下划线颜色 = CXY
+                                cx.链接下划线颜色 = CXY
 
-                                ch.TextRenderingHint = _textRenderingHint
+                                ch.文字清晰度 = _textRenderingHint
 
                                 If _hasCustomColor Then
 
                                     ' The text area is moved by the offset and reduced by the
                                     ' padding. For example, 原宽 200 with left and right padding of
                                     ' 5 gives a width of 190.
-                                    Me.彩色文字.绘制(canvas, New Rectangle(_textOffset.X + Me.Padding.Left, _textOffset.Y + Me.Padding.Top, Me.原宽 - Me.Padding.Left - Me.Padding.Right, Me.原高 - Me.Padding.Top - Me.Padding.Bottom), DirectCast(_accessibleText, String), Me.文字颜色, _linkColor, True, Not Me.禁用选中文本)
+                                    DSL.绘制到Graphic(canvas, New Rectangle(_textOffset.X + Me.Padding.Left, _textOffset.Y + Me.Padding.Top, Me.Width - Me.Padding.Left - Me.Padding.Right, Me.Height - Me.Padding.Top - Me.Padding.Bottom), DirectCast(_accessibleText, String), Me.ForeColor, _linkColor, True, Not Me.Enabled)
 
                                 Else
 
-                                    Me.彩色文字.绘制(canvas, New Rectangle(_textOffset.X + Me.Padding.Left, _textOffset.Y + Me.Padding.Top, Me.原宽 - Me.Padding.Left - Me.Padding.Right, Me.原高 - Me.Padding.Top - Me.Padding.Bottom), DirectCast(_accessibleText, String), Me.文字颜色, True, Not Me.禁用选中文本)
+                                    DSL.绘制到Graphic(canvas, New Rectangle(_textOffset.X + Me.Padding.Left, _textOffset.Y + Me.Padding.Top, Me.Width - Me.Padding.Left - Me.Padding.Right, Me.Height - Me.Padding.Top - Me.Padding.Bottom), DirectCast(_accessibleText, String), Me.ForeColor, True, Not Me.Enabled)
 
                                 End If
 
@@ -102,7 +102,7 @@ Partial Friend Class CALNONOR
 
                                     ' Plain text ignores the padding and the offset. The link
                                     ' colour is used only when a custom colour is set.
-                                    canvas.DrawString(DirectCast(_accessibleText, String), Me.Font, New Rectangle(0, 0, Me.原宽, Me.原高), Me.文字颜色, If(_hasCustomColor, _linkColor, Color.Empty), 格式)
+                                    canvas.DrawString(DirectCast(_accessibleText, String), Me.Font, New Rectangle(0, 0, Me.Width, Me.Height), Me.ForeColor, If(_hasCustomColor, _linkColor, Color.Empty), 格式)
 
                                 End Using
 

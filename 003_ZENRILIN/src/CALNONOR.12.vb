@@ -14,13 +14,13 @@ Partial Friend Class CALNONOR
         If _isAutoSize Then Exit Sub
         If _editTarget Is Nothing Then Exit Sub
         ' Links are cleared before every repaint, so _links holds nothing from an earlier paint.
-        ClearLinks(_links)
+        _links.Clear()
         Try
             Dim g As Graphics = b.Graphics
             g.Clip = New Region(New Rectangle(0, 0, Width, Height))
             g.TextRenderingHint = _textRenderingHint
-            If 背景图 IsNot Nothing Then
-                Using bmp As Bitmap = 取背景图()
+            If _hitTestCache IsNot Nothing Then
+                Using bmp As Bitmap = RenderTagBitmap()
                     ' Source and destination rectangles are equal, so the image is not scaled but
                     ' cropped: a 200x50 control shows the image's top-left 200x50 pixels.
                     g.DrawImage(bmp, New Rectangle(0, 0, Width, Height), New Rectangle(0, 0, Width, Height), GraphicsUnit.Pixel)
@@ -28,39 +28,39 @@ Partial Friend Class CALNONOR
             End If
             If _isActivated Then
                 If _hasPendingLinks Then
-                    文字图像.刷新链接()
+                    DSL.清理CHValue缓存()
                 End If
-                With 文字图像
-                    .底框透明 = _baseOffset
-                    .边色 = _hoverColor
+                With DSL
+                    .链接下划线偏移 = _baseOffset
+                    .链接热点颜色 = _hoverColor
                     .字体 = Font
-                    .字色 = _alignment
-                    .下划线 = _underlineStyle
-                    .填充色 = _activeColor
+                    .行居中对齐 = _alignment
+                    .链接下划线 = _underlineStyle
+                    .链接颜色 = _activeColor
                     ' With the always-hidden underline style the hover colour is made transparent.
-                    .悬停色 = If(_underlineStyle = CT图形图像.彩色文字图像._下划线.始终隐藏, Color.Transparent, _underlineColor)
-                    .文字呈现方式 = _textRenderingHint
+                    .链接下划线颜色 = If(_underlineStyle = CT图形图像.彩色文字图像._下划线.始终隐藏, Color.Transparent, _underlineColor)
+                    .文字清晰度 = _textRenderingHint
                 End With
                 If _hasCustomColor Then
-                    文字图像.DrawString(g,
+                    DSL.绘制到Graphic(g,
                         New Rectangle(_textOffset.X + Padding.Left,
                             _textOffset.Y + Padding.Top,
                             Width - Padding.Left - Padding.Right,
                             Height - Padding.Top - Padding.Bottom),
                         DirectCast(_accessibleText, String), ForeColor, _linkColor,
-                        True, Not AutoEllipsis)
+                        True, Not Enabled)
                 Else
-                    文字图像.DrawString(g,
+                    DSL.绘制到Graphic(g,
                         New Rectangle(_textOffset.X + Padding.Left,
                             _textOffset.Y + Padding.Top,
                             Width - Padding.Left - Padding.Right,
                             Height - Padding.Top - Padding.Bottom),
                         DirectCast(_accessibleText, String), ForeColor,
-                        True, Not AutoEllipsis)
+                        True, Not Enabled)
                 End If
                 ' The bottom Y is read back only after drawing, since it comes from that
                 ' DrawString call.
-                _bottomY = 文字图像._底部Y坐标
+                _bottomY = DSL._底部Y坐标
             Else
                 Using format As New StringFormat
                     format.Alignment = StringAlignment.Near
@@ -87,29 +87,29 @@ Partial Friend Class CALNONOR
 
     Protected Overrides Sub InitLayout()
         MyBase.InitLayout()
-        If 宿主 IsNot Nothing Then
-            文字图像.宿主 = 宿主
+        If Parent IsNot Nothing Then
+            DSL.宿主 = Parent
         End If
     End Sub
 
-    Private Sub HandleLinkClick(ByVal sender As Object, ByVal e As MouseEventArgs)
+    Private Sub HandleLinkClick(ByVal sender As Object, ByVal e As MouseEventArgs) Handles Me.MouseClick
         If e.Button <> Windows.Forms.MouseButtons.Left Then Exit Sub
 
         ' Edit links take precedence over text and image links, but only while focused with
         ' non-empty text.
-        Dim edit As 链接编辑 = 查找链接编辑(e.Location)
+        Dim edit As 链接编辑 = FindLinkEditorAt(e.Location)
         If edit IsNot Nothing AndAlso Focused AndAlso Text.Length <> 0 Then
-            编辑链接(edit)
+            BuildBindingControls(edit)
             Exit Sub
         End If
 
-        Dim link As 链接 = 查找链接(e.Location)
+        Dim link As 链接 = FindLinkAt(e.Location)
         If link IsNot Nothing Then
             RaiseEvent 点击链接(Me, link)
             Exit Sub
         End If
 
-        Dim imageLink As 图像链接 = 查找图像链接(e.Location)
+        Dim imageLink As 图像链接 = FindImageLinkAt(e.Location)
         If imageLink IsNot Nothing Then
             RaiseEvent 点击图像链接(Me, imageLink)
         End If

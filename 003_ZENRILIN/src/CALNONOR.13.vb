@@ -9,7 +9,7 @@ Partial Class CALNONOR
     ''' returns early, and any exception is swallowed so a failed lookup never escapes the mouse
     ''' handler.
     ''' </summary>
-    Private Sub HandleMouseClick(b As Object, e As MouseEventArgs)
+    Private Sub HandleMouseClick(b As Object, e As MouseEventArgs) Handles Me.MouseMove
         Dim 点击的图像链接 As CT图形图像.彩色文字图像.图像链接
         Dim 点击的链接 As CT图形图像.彩色文字图像.链接
         Dim 点击的编辑 As CT图形图像.彩色文字图像.链接编辑
@@ -17,7 +17,7 @@ Partial Class CALNONOR
             Return
         End If
         Try
-            置鼠标在位置样式(e.Location)
+            UpdateHoverState(e.Location)
             点击的图像链接 = FindImageLinkAt(e.Location)
             If 点击的图像链接 IsNot Nothing Then
                 If Cursor <> Cursors.Hand Then
@@ -28,10 +28,10 @@ Partial Class CALNONOR
             点击的链接 = FindLinkAt(e.Location)
             ' Cursor and redraw change only when the hovered link differs from the last one.
             ' Staying on the same link falls through to the editor check.
-            If CType(_activeLink, CT图形图像.彩色文字图像.链接) <> 点击的链接 Then
-                必须用拭法(e.Location)
+            If CType(_activeLink, CT图形图像.彩色文字图像.链接) IsNot 点击的链接 Then
+                HandleLinkClick(e.Location)
                 _activeLink = FindLinkAt(e.Location)
-                Select Case 不存在(CType(_activeLink, CT图形图像.彩色文字图像.链接))
+                Select Case 神扩展.神扩展.不存在(CType(_activeLink, CT图形图像.彩色文字图像.链接))
                     Case False
                         If Cursor <> Cursors.Hand Then
                             Cursor = Cursors.Hand
@@ -43,15 +43,15 @@ Partial Class CALNONOR
                 End Select
                 ' Returns only while the pointer is over an enabled link. Leaving a link
                 ' continues, so the editor and text checks can still set the cursor.
-                If 存在(点击的链接) Then
+                If 神扩展.神扩展.存在(点击的链接) Then
                     Return
                 End If
             End If
             点击的编辑 = FindLinkEditorAt(e.Location)
-            If CType(_cachedBounds, CT图形图像.彩色文字图像.链接编辑) <> 点击的编辑 Then
-                必须用拭法(e.Location)
+            If CType(_cachedBounds, CT图形图像.彩色文字图像.链接编辑) IsNot 点击的编辑 Then
+                HandleLinkClick(e.Location)
                 _cachedBounds = 点击的编辑
-                Select Case 不存在(CType(_cachedBounds, CT图形图像.彩色文字图像.链接编辑))
+                Select Case 神扩展.神扩展.不存在(CType(_cachedBounds, CT图形图像.彩色文字图像.链接编辑))
                     Case False
                         If Cursor <> Cursors.Hand Then
                             Cursor = Cursors.Hand
@@ -61,7 +61,7 @@ Partial Class CALNONOR
                             Cursor = Cursors.Default
                         End If
                 End Select
-                If 存在(点击的编辑) Then
+                If 神扩展.神扩展.存在(点击的编辑) Then
                     Return
                 End If
             End If
@@ -73,12 +73,12 @@ Partial Class CALNONOR
                         If Cursor <> Cursors.IBeam Then
                             Cursor = Cursors.IBeam
                         End If
-                        置选择方向(_cachedText, e.X > _lastMouseLocation.X)
+                        CType(_cachedText, CT图形图像.彩色文字图像.数值调整).AdjustValue(e.X > _lastMouseLocation.X)
                     Catch
                     End Try
                 End If
             End If
-            If 文字图像.按坐标取文本块(e.Location) IsNot Nothing Then
+            If New Rectangle(_textOffset, DSL.上次绘制总尺寸).Contains(e.Location) Then
                 If Cursor <> Cursors.IBeam Then
                     Cursor = Cursors.IBeam
                 End If
@@ -91,7 +91,7 @@ Partial Class CALNONOR
     Private Function FindImageLinkAt(b As Point) As CT图形图像.彩色文字图像.图像链接
         ' A lookup error counts as no image link.
         Try
-            Return 文字图像.按未滚动坐标取图片链接(b)
+            Return DSL.获取指定坐标的图像链接(b)
         Catch ex As Exception
             Return Nothing
         End Try
@@ -99,7 +99,7 @@ Partial Class CALNONOR
 
     Private Function FindLinkAt(b As Point) As CT图形图像.彩色文字图像.链接
         Dim lj As CT图形图像.彩色文字图像.链接
-        lj = 文字图像.按未滚动坐标取链接(b)
+        lj = DSL.获取指定坐标的链接(b)
         ' Disabled links count as no link, so they never get the hand cursor.
         If lj Is Nothing Then
             Return Nothing
@@ -111,10 +111,10 @@ Partial Class CALNONOR
     End Function
 
     Private Function FindLinkEditorAt(b As Point) As CT图形图像.彩色文字图像.链接编辑
-        Return 文字图像.按未滚动坐标取链接编辑(b)
+        Return DSL.获取指定坐标的链接编辑(b)
     End Function
 
-    Private Sub HandleLayout(b As Object, e As EventArgs)
+    Private Sub HandleLayout(b As Object, e As EventArgs) Handles Me.Layout
         Dim 尺寸 As Size
         Dim 客户区 As Size
         If Width = 0 Then
@@ -131,7 +131,7 @@ Partial Class CALNONOR
         End If
         ' The redraw uses (-1, -1), a point outside the client area.
         If Not _isLayoutPending Then
-            必须用拭法(New Point(-1, -1))
+            HandleLinkClick(New Point(-1, -1))
         End If
         If _isLayoutPending Then
             Return
@@ -140,14 +140,14 @@ Partial Class CALNONOR
             Return
         End If
         客户区 = ClientSize
-        尺寸 = CT图形图像.彩色文字图像.测量尺寸(DirectCast(_accessibleText, String), Font, 客户区.Width - _textOffset.X, _baseOffset, 0) + New Size(4, 2) + New Size(_textOffset.X, _textOffset.Y)
+        尺寸 = CT图形图像.MeasureTextSize(DirectCast(_accessibleText, String), Font, 客户区.Width - _textOffset.X) + New Size(4, 2) + New Size(_textOffset.X, _textOffset.Y)
         Height = 尺寸.Height
     End Sub
 
     Protected Overrides Sub OnFontChanged(b As EventArgs)
         Call MyBase.OnFontChanged(b)
         Invalidate()
-        必须用拭法(New Point(-1, -1))
+        HandleLinkClick(New Point(-1, -1))
     End Sub
 
     Private Sub AddLink(链接 As CT图形图像.彩色文字图像.链接)
@@ -161,9 +161,9 @@ Partial Class CALNONOR
         RaiseEvent 请求图像(Me, 地址, 图像)
     End Sub
 
-    Private Sub HandleLoad(b As Object, e As EventArgs)
-        初始化()
-        应用文本(替换字符(Text, 2534, 572))
+    Private Sub HandleLoad(b As Object, e As EventArgs) Handles Me.Load
+        InitializeControls()
+        Me.Text = Replace(Text, IntConstOps.KMPqk3wUM(2534, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(572, IntConstOps.CIGTaprou))
     End Sub
 
 End Class

@@ -4,9 +4,9 @@ Namespace ZENRILIN
 Partial Friend Class CALNONOR
     Inherits UserControl
 
-    Private Sub ClearLinkState(sender As Object, e As EventArgs)
-        义_CALNONOR.链接传入坐标 = New Point(-1, -1)
-        Me.处理鼠标位置(New Point(-1, -1))
+    Private Sub ClearLinkState(sender As Object, e As EventArgs) Handles Me.MouseLeave
+        DSL.链接传入坐标 = New Point(-1, -1)
+        Me.HandleLinkClick(New Point(-1, -1))
         ' The link position is reset before this check, so it is cleared even when nothing was
         ' hovered; the event and parent repaint happen only when a hover buffer existed.
         If _backBuffer Is Nothing Then Return
@@ -17,11 +17,11 @@ Partial Friend Class CALNONOR
         Me.Parent.Invalidate()
     End Sub
 
-    Private Sub BindHost(sender As Object, e As EventArgs)
-        义_CALNONOR.宿主 = Me.Parent
+    Private Sub BindHost(sender As Object, e As EventArgs) Handles Me.ParentChanged
+        DSL.宿主 = Me.Parent
     End Sub
 
-    Private Sub HandleMouseDown(sender As Object, e As MouseEventArgs)
+    Private Sub HandleMouseDown(sender As Object, e As MouseEventArgs) Handles Me.MouseDown
         If Me.DesignMode Then Return
         Dim 参数 As Object()
         ' Closes open inline editors, which are the child controls whose Tag is an Object() array
@@ -37,14 +37,14 @@ Partial Friend Class CALNONOR
         Next
         If e.Button <> MouseButtons.Left Then Return
         _lastMouseLocation = e.Location
-        Dim 调整 As CT图形图像.彩色文字图像.数值调整 = 义_CALNONOR.获取坐标事件(e.Location)
+        Dim 调整 As CT图形图像.彩色文字图像.数值调整 = DSL.获取指定坐标处的数值调整控件(e.Location)
         If 调整 Is Nothing Then Return
         _cachedText = 调整
         If Me.Cursor <> Cursors.Hand Then Me.Cursor = Cursors.Hand
         Me.Parent.Parent.Focus()
     End Sub
 
-    Private Sub HandleMouseUp(sender As Object, e As MouseEventArgs)
+    Private Sub HandleMouseUp(sender As Object, e As MouseEventArgs) Handles Me.MouseUp
         If Me.DesignMode Then Return
         Application.DoEvents()
         If _activeLink IsNot Nothing Then Return
@@ -61,11 +61,11 @@ Partial Friend Class CALNONOR
     End Sub
 
     Private Sub OnHostLoaded(sender As Object, e As EventArgs)
-        Me.检测鼠标位置(Me.PointToClient(MousePosition))
+        Me.HandleLinkClick(Me.PointToClient(MousePosition))
     End Sub
 
     Private Sub ResetLinkPosition()
-        Me.处理鼠标位置(New Point(-1, -1))
+        Me.HandleLinkClick(New Point(-1, -1))
     End Sub
 
     Public Sub PopulateFromTable(数据表 As DataTable, Optional 行号 As Integer = 0)
@@ -80,11 +80,11 @@ Partial Friend Class CALNONOR
             For 列 As Integer = 0 To 数据表.Columns.Count - 1
                 ' Each column has its own Try, so one failing column does not stop the rest.
                 Try
-                    If Me.变量是否存在(数据表.Columns(列).ColumnName) Then
+                    If Me.FindVariable(数据表.Columns(列).ColumnName) IsNot Nothing Then
                         Dim 值 As Object = 数据行(列)
                         ' DBNull is not Nothing, so null cells are still written through ToString.
                         If 值 IsNot Nothing Then
-                            Me.获取变量(数据表.Columns(列).ColumnName).值 = 值.ToString()
+                            Me.FindVariable(数据表.Columns(列).ColumnName).值 = 值.ToString()
                         End If
                     End If
                 Catch ex As Exception
@@ -92,7 +92,7 @@ Partial Friend Class CALNONOR
             Next
         Catch ex As Exception
         End Try
-        Me.处理鼠标位置(New Point(-1, -1))
+        Me.HandleLinkClick(New Point(-1, -1))
         Me.ResumeLayout()
     End Sub
 

@@ -26,10 +26,10 @@ Partial Friend Class CALNONOR
                                 Dim name As String = table.Rows(r)(nameColumn).ToString
                                 ' Names with no matching label are ignored. A DBNull value is not
                                 ' Nothing and is written as its ToString text.
-                                If Me.包含变量(name) Then
+                                If Me.FindVariable(name) IsNot Nothing Then
                                     Dim value As Object = table.Rows(r)(valueColumn)
                                     If value IsNot Nothing Then
-                                        Me.取变量(name).Text = value.ToString
+                                        Me.FindVariable(name).值 = value.ToString
                                     End If
                                 End If
                             Else
@@ -38,7 +38,7 @@ Partial Friend Class CALNONOR
                         Catch ex As Exception
                         End Try
                     Next
-                    Me.Location = New Point(-1, -1)
+                    HandleLinkClick(New Point(-1, -1))
                 Catch ex As Exception
                 End Try
                 ' This still runs after a failure inside the Try, so layout is not left suspended.
@@ -58,9 +58,9 @@ Partial Friend Class CALNONOR
         If template.Contains("[str12374]") Then
             Me.SuspendLayout()
             Try
-                For Each item As 变量 In Me.Kv标签
+                For Each item As 变量 In Me.变量集
                     Dim ss As String
-                    ss = 取中间文本(template, "[str6740]" & item.NameValue, "[str12380]" & item.NameValue, "", False)
+                    ss = ㄖ神__硬件.正则表达式.提取中间文本(template, "[str6740]" & item.NameValue, "[str12380]" & item.NameValue, "", False)
                     ' When no text is found, the label keeps its previous text.
                     If ss IsNot Nothing Then
                         If stripFirst Then
@@ -74,7 +74,7 @@ Partial Friend Class CALNONOR
                         If trimText Then
                             ss = ss.Trim
                         End If
-                        item.Text = ss
+                        item.值 = ss
                     End If
                 Next
             Catch ex As Exception
@@ -99,10 +99,10 @@ Partial Friend Class CALNONOR
             Do While normalized.Contains("[str12396]")
                 normalized = normalized.Replace("[str12396]", "[str1034]")
             Loop
-            For Each item As 变量 In Me.Kv标签
+            For Each item As 变量 In Me.变量集
                 Dim ss As String
-                ' trimText is passed here and applied again below, after markers are removed.
-                ss = 取区间文本(template, "[str6728]" & item.NameValue, "[str1034]", trimText)
+                ' trimText is applied below, after markers are removed.
+                ss = ㄖ神__硬件.正则表达式.提取中间文本(template, "[str6728]" & item.NameValue, "[str1034]")
                 If ss IsNot Nothing Then
                     If stripMarks Then
                         ss = ss.Replace("[str3670]", "").Replace("[str6086]", "")
@@ -110,7 +110,7 @@ Partial Friend Class CALNONOR
                     If trimText Then
                         ss = ss.Trim
                     End If
-                    item.Text = ss
+                    item.值 = ss
                 End If
             Next
         Catch ex As Exception

@@ -20,8 +20,8 @@ Namespace ZENRILIN
                     文本 = 文本.Replace("<-DS值]", "<-DS值]")
                 Loop
                 Dim 值 As String
-                For Each 项 As 变量 In Me.DS局部变量
-                    值 = 取中间文本(内容, "[引入DS值->" & 项.NameValue, "<-DS值]", 修剪空白)
+                For Each 项 As 变量 In Me.变量集
+                    值 = ㄖ神__硬件.正则表达式.提取中间文本(内容, "[引入DS值->" & 项.NameValue, "<-DS值]")
                     ' When no value is found, the variable keeps its current value.
                     If 值 IsNot Nothing Then
                         If 清理 Then
@@ -35,7 +35,7 @@ Namespace ZENRILIN
                                 值 = 值.Substring(0, 值.Length - 1)
                             End If
                         End If
-                        项.所含值 = 值
+                        项.值 = 值
                     End If
                 Next
             Catch ex As Exception
@@ -44,21 +44,21 @@ Namespace ZENRILIN
         End Sub
 
         Public Shadows Sub Refresh()
-            重绘控件(Me)
+            MyBase.Refresh()
         End Sub
 
-        Private Sub HandleLoad2(ByVal sender As Object, ByVal e As EventArgs)
+        Private Sub HandleLoad2(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
             ' This runs before the design-mode check, so 宿主 is set in the designer too.
             If Me.ParentForm IsNot Nothing Then
-                拥有.宿主 = Me.ParentForm
+                DSL.宿主 = Me.ParentForm
             End If
             If Me.DesignMode Then Exit Sub
             ' Only automatic mode invalidates; layout and refresh run in every mode.
             If _updateMode = 更新方式.自动 Then
-                内容区.Invalidate()
+                Me.Invalidate()
             End If
             Me.PerformLayout()
-            内容区.Refresh()
+            MyBase.Refresh()
         End Sub
 
         Friend Shared Function DeepEquals(ByVal 值1 As Object, ByVal 值2 As Object) As Boolean

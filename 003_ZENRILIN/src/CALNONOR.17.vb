@@ -17,23 +17,23 @@ Namespace ZENRILIN
                 If Me.Enabled Then
                     ' The editor is added to Parent.Controls, so without links or a parent there
                     ' is nothing to match or host it.
-                    If Me.连接编辑数组.Count = 0 Then Return
+                    If Me.DSL.LinkEditorList.Count = 0 Then Return
                     If Me.Parent Is Nothing Then Return
                     Dim g As FieldInfo = Nothing
-                    Dim i As 变量绑定类.Value = Me.爸爸.FirstOrDefault(New Func(Of 变量绑定类.Value, Boolean)(AddressOf matcher.Matches))
+                    Dim i As 变量绑定类.Value = Me.Bindings.FirstOrDefault(New Func(Of 变量绑定类.Value, Boolean)(AddressOf matcher.Matches))
                     If 神扩展.神扩展.不存在(i) Then Return
-                    ' An inactive binding behaves like an ordinary link.
+                    ' An inactive binding is a property: its editor is BindFieldValues'.
                     If Not i._isActive Then
-                        Me.引发点击链接(b)
+                        Me.BindFieldValues(b)
                         Return
                     End If
                     g = CType(i.Member, FieldInfo)
                     If g.FieldType.IsEnum Then
-                        Dim k As [Enum] = CType(Me.获取字段值(g, i.Target), [Enum])
-                        Dim menu As ContextMenuStrip = Me.创建枚举菜单(k, New EventHandler(AddressOf ApplyBinding), New Object() {i, b})
+                        Dim k As [Enum] = CType(Me.GetFieldValue(g, i.Target), [Enum])
+                        Dim menu As ContextMenuStrip = Me.CreateEnumContextMenu(k, New EventHandler(AddressOf ApplyBinding), New Object() {i, b})
                         ' Screen position is the first region of the link, 14 pixels down, so the
                         ' menu opens below the link text.
-                        menu.Show(Me.PointToScreen(b.区域(0).Location + CType(New Point(0, 14), Size)))
+                        menu.Show(Me.PointToScreen(b.位置(0).Location + CType(New Point(0, 14), Size)))
                         Return
                     End If
                     Try
@@ -58,8 +58,8 @@ Namespace ZENRILIN
                                         Dim z As DS数字输入框 = CType(n, DS数字输入框)
                                         Dim numbers As 数值() = CType(g.GetCustomAttributes(GetType(数值), False), 数值())
                                         If numbers IsNot Nothing AndAlso numbers.Length <> 0 Then
-                                            z.最大值 = CDec(numbers(0).最大值)
-                                            z.最小值 = CDec(numbers(0).最小值)
+                                            z.最大值 = CDec(numbers(0).Maximum)
+                                            z.最小值 = CDec(numbers(0).Minimum)
                                         End If
                                         z.Text = CStr(g.GetValue(i.Target))
                                     Catch ex As Exception
@@ -75,7 +75,7 @@ Namespace ZENRILIN
                                         Dim x As TextBox = CType(n, TextBox)
                                         Dim texts As 文本() = CType(g.GetCustomAttributes(GetType(文本), False), 文本())
                                         If texts IsNot Nothing AndAlso texts.Length <> 0 Then
-                                            x.MaxLength = CInt(texts(0).最大长度)
+                                            x.MaxLength = CInt(texts(0).Size)
                                         End If
                                         x.ImeMode = ImeMode.On
                                         x.Text = CStr(g.GetValue(i.Target))
@@ -90,7 +90,7 @@ Namespace ZENRILIN
                                         Dim formats As 日期格式() = CType(g.GetCustomAttributes(GetType(日期格式), False), 日期格式())
                                         If formats IsNot Nothing AndAlso formats.Length <> 0 Then
                                             picker.Format = DateTimePickerFormat.Custom
-                                            picker.CustomFormat = DirectCast(formats(0).格式, String)
+                                            picker.CustomFormat = DirectCast(formats(0).FormatText, String)
                                         End If
                                         picker.Value = CDate(g.GetValue(i.Target))
                                     Catch ex As Exception
@@ -100,14 +100,14 @@ Namespace ZENRILIN
                             ' This flag makes the handler state below include the attribute as a
                             ' third element.
                             m = True
-                            n = Activator.CreateInstance(linkEdits(0).控件类型)
+                            n = Activator.CreateInstance(linkEdits(0).LinkType)
                             Dim values As 字段和属性值() = CType(g.GetCustomAttributes(GetType(字段和属性值), False), 字段和属性值())
                             If values IsNot Nothing AndAlso values.Length <> 0 Then
                                 For Each value As 字段和属性值 In values
-                                    设置成员值(n, DirectCast(value.名称, String), value.值, value.是属性)
+                                    TrySetFieldOrProperty(n, DirectCast(value.MemberName, String), value.MemberValue, value.Enabled)
                                 Next
                             End If
-                            设置成员值(n, DirectCast(linkEdits(0).属性名, String), Me.获取字段值(g, i.Target), linkEdits(0).是属性)
+                            TrySetFieldOrProperty(n, DirectCast(linkEdits(0).LinkMember, String), Me.GetFieldValue(g, i.Target), linkEdits(0).Enabled)
                         End If
                         If n Is Nothing Then Return
                         ' From here on, an exception leaves the editor in the parent, only partly
@@ -117,20 +117,20 @@ Namespace ZENRILIN
                         CallByName(n, "成员3", CallType.Let, CObj(If(m, New Object() {i, b, linkEdits(0)}, New Object() {i, b})))
                         ' Label location plus link offset gives parent coordinates, matching the
                         ' container the editor was added to.
-                        CallByName(n, "成员4", CallType.Let, Me.Location + CType(b.区域(0).Location, Size))
+                        CallByName(n, "成员4", CallType.Let, Me.Location + CType(b.位置(0).Location, Size))
                         CallByName(n, "方法1", CallType.Method)
                         Try
                             Dim ch As 控件宽度() = CType(g.GetCustomAttributes(GetType(控件宽度), False), 控件宽度())
                             If ch IsNot Nothing AndAlso ch.Length <> 0 Then
-                                CallByName(n, "成员5", CallType.Let, ch(0).值)
+                                CallByName(n, "成员5", CallType.Let, ch(0).Width)
                             End If
                             ch = CType(g.GetCustomAttributes(GetType(控件高度), False), 控件宽度())
                             If ch IsNot Nothing AndAlso ch.Length <> 0 Then
-                                CallByName(n, "成员6", CallType.Let, ch(0).值)
+                                CallByName(n, "成员6", CallType.Let, ch(0).Width)
                             End If
                         Catch ex As Exception
                         End Try
-                        Me.刷新颜色(CType(n, Control))
+                        Me.HookControlEvents(CType(n, Control))
                         CallByName(n, "方法2", CallType.Method)
                         CallByName(n, "方法3", CallType.Method)
                         Console.WriteLine("消息")

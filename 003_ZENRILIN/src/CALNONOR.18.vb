@@ -5,7 +5,7 @@ Partial Friend Class CALNONOR
 
 #Region "透明"
     Private Sub ApplyInput(ByVal input As DS数字输入框)
-        Filltransparent(Me, input, vbBlack)
+        ApplyBindings(input)
     End Sub
 
 #End Region

@@ -32,22 +32,22 @@ Namespace ZENRILIN
             Dim 数字框 As DS数字输入框
             Try
                 ' Without bindings or a parent to host the editor, the click does nothing.
-                If Me.变量绑定.Count = 0 OrElse Me.Parent Is Nothing Then
+                If Me.Bindings.Count = 0 OrElse Me.Parent Is Nothing Then
                     Exit Sub
                 End If
                 属性 = Nothing
-                绑定 = Me.成分.FirstOrDefault(Function(成员项) 成员项.名称 = b.链接名称)
+                绑定 = Me.Bindings.FirstOrDefault(Function(成员项) 成员项.Name = b.Name)
                 If 神扩展.神扩展.不存在(绑定) Then
                     Exit Sub
                 End If
                 属性 = CType(绑定.Member, PropertyInfo)
                 If 属性.PropertyType.IsEnum Then
-                    枚举值 = CType(变量读写(属性, 绑定.Target), [Enum])
+                    枚举值 = CType(GetPropertyValue(属性, 绑定.Target), [Enum])
                     ' Enums need no editor control. The menu opens 14 pixels below the link's
                     ' top-left corner, in screen coordinates, and ApplyBinding receives the
                     ' binding and the link.
-                    Dim 菜单 As ContextMenuStrip = 创建枚举菜单(枚举值, AddressOf ApplyBinding, New Object() {绑定, b})
-                    菜单.Show(Me.PointToScreen(b.区域(0).Location + CType(New Point(0, 14), Size)))
+                    Dim 菜单 As ContextMenuStrip = CreateEnumContextMenu(枚举值, AddressOf ApplyBinding, New Object() {绑定, b})
+                    菜单.Show(Me.PointToScreen(b.位置(0).Location + CType(New Point(0, 14), Size)))
                 Else
                     Try
                         有链接编辑 = False
@@ -58,16 +58,16 @@ Namespace ZENRILIN
                         ' constructor.
                         If 链接编辑特性 IsNot Nothing AndAlso 链接编辑特性.Length <> 0 Then
                             有链接编辑 = True
-                            编辑控件 = Activator.CreateInstance(链接编辑特性(0).控件类型)
+                            编辑控件 = Activator.CreateInstance(链接编辑特性(0).LinkType)
                             设置值 = CType(属性.GetCustomAttributes(GetType(字段和属性值), False), 字段和属性值())
                             ' Preset members are applied before the current value is written, so
                             ' the value lands on an already configured control.
                             If 设置值 IsNot Nothing AndAlso 设置值.Length <> 0 Then
                                 For Each 设置项 As 字段和属性值 In 设置值
-                                    设置成员值(编辑控件, 设置项.名称, 设置项.值, 设置项.设置方式)
+                                    TrySetFieldOrProperty(编辑控件, 设置项.MemberName, 设置项.MemberValue, 设置项.Enabled)
                                 Next
                             End If
-                            设置成员值(编辑控件, 链接编辑特性(0).属性名, 变量读写(属性, 绑定.Target), 链接编辑特性(0).设置方式)
+                            TrySetFieldOrProperty(编辑控件, 链接编辑特性(0).LinkMember, GetPropertyValue(属性, 绑定.Target), 链接编辑特性(0).Enabled)
                         Else
                             类型名 = 属性.PropertyType.Name.ToLower()
                             ' The type name is lowercased before matching. A type with no matching
@@ -80,7 +80,7 @@ Namespace ZENRILIN
                                         文本框 = CType(编辑控件, TextBox)
                                         文本设置 = CType(属性.GetCustomAttributes(GetType(文本), False), 文本())
                                         If 文本设置 IsNot Nothing AndAlso 文本设置.Length <> 0 Then
-                                            文本框.MaxLength = CInt(文本设置(0).最大长度)
+                                            文本框.MaxLength = CInt(文本设置(0).Size)
                                         End If
                                         文本框.ImeMode = ImeMode.On
                                         文本框.Text = CStr(属性.GetValue(绑定.Target, Nothing))
@@ -100,8 +100,8 @@ Namespace ZENRILIN
                                         数字框 = CType(编辑控件, DS数字输入框)
                                         数值范围 = CType(属性.GetCustomAttributes(GetType(数值), False), 数值())
                                         If 数值范围 IsNot Nothing AndAlso 数值范围.Length <> 0 Then
-                                            数字框.Minimum = CDec(数值范围(0).最小值)
-                                            数字框.Maximum = CDec(数值范围(0).最大值)
+                                            数字框.最小值 = CDec(数值范围(0).Minimum)
+                                            数字框.最大值 = CDec(数值范围(0).Maximum)
                                         End If
                                         数字框.Text = CStr(属性.GetValue(绑定.Target, Nothing))
                                     Catch
@@ -114,7 +114,7 @@ Namespace ZENRILIN
                                     日期设置 = CType(属性.GetCustomAttributes(GetType(日期格式), False), 日期格式())
                                     If 日期设置 IsNot Nothing AndAlso 日期设置.Length <> 0 Then
                                         日期框.Format = DateTimePickerFormat.Custom
-                                        日期框.CustomFormat = 日期设置(0).格式
+                                        日期框.CustomFormat = 日期设置(0).FormatText
                                     End If
                                     ' A value that does not convert to Date leaves the picker at
                                     ' its default value.
@@ -134,22 +134,22 @@ Namespace ZENRILIN
                             ' The binding and the link, plus the attribute when one was used, are
                             ' handed to the editor so that its handlers can write the value back.
                             CallByName(当前控件, IntConstOps.GetString(8700), CallType.Let, CObj(If(有链接编辑, New Object() {绑定, b, 链接编辑特性(0)}, New Object() {绑定, b})))
-                            CallByName(当前控件, IntConstOps.GetString(12748), CallType.Let, Me.Location + CType(b.区域(0).Location, Size))
+                            CallByName(当前控件, IntConstOps.GetString(12748), CallType.Let, Me.Location + CType(b.位置(0).Location, Size))
                             CallByName(当前控件, IntConstOps.GetString(12768), CallType.Method)
                             ' Size attributes are optional. Errors here are ignored and the editor
                             ' keeps its default size.
                             Try
                                 尺寸设置 = CType(属性.GetCustomAttributes(GetType(控件宽度), False), 控件宽度())
                                 If 尺寸设置 IsNot Nothing AndAlso 尺寸设置.Length <> 0 Then
-                                    CallByName(当前控件, IntConstOps.GetString(12780), CallType.Let, 尺寸设置(0).值)
+                                    CallByName(当前控件, IntConstOps.GetString(12780), CallType.Let, 尺寸设置(0).Width)
                                 End If
                                 尺寸设置 = CType(属性.GetCustomAttributes(GetType(控件高度), False), 控件宽度())
                                 If 尺寸设置 IsNot Nothing AndAlso 尺寸设置.Length <> 0 Then
-                                    CallByName(当前控件, IntConstOps.GetString(12794), CallType.Let, 尺寸设置(0).值)
+                                    CallByName(当前控件, IntConstOps.GetString(12794), CallType.Let, 尺寸设置(0).Width)
                                 End If
                             Catch
                             End Try
-                            添加控件(CType(编辑控件, Control))
+                            HookControlEvents(CType(编辑控件, Control))
                             CallByName(当前控件, IntConstOps.GetString(12810), CallType.Method)
                             CallByName(当前控件, IntConstOps.GetString(12838), CallType.Method)
                             ' This is sent last, after the editor has been added and its setup

@@ -13,19 +13,13 @@ Namespace ZENRILIN
         Public Event 在对象上悬停 As 在对象上悬停EventHandler
         Public Event 已从对象上移出鼠标 As 已从对象上移出鼠标EventHandler
         Public Event 鼠标移入对象 As 鼠标移入对象EventHandler
-        '绘图单元
-        Private WithEvents _colorTextImage As CT图形图像.彩色文字图像
-        '边距子类字段
-        Private WithEvents _cropMargin As 图形图像.切割边距
-        '内部边距子类字段
-        Private WithEvents _innerMargin As 内部边距
 
         ''' <summary>
-        ''' Matches blocks of the 文本块 type only, comparing 类型 with value.
+        ''' Matches blocks of the 文本块 type only, comparing 名称 with value.
         ''' </summary>
         Public Function FindTextBlock(value As String) As CT图形图像.彩色文字图像.文本块
-            Return Me._colorTextImage.块列表.第一个(Of CT图形图像.彩色文字图像.文本块)(
-            Function(cx) cx.类型 = value)
+            Return DSL.块列表.第一个(Of CT图形图像.彩色文字图像.文本块)(
+            Function(cx) cx.名称 = value)
         End Function
 
         ''' <summary>

@@ -26,7 +26,7 @@ Partial Friend Class CALNONOR
                     f.SetValue(bind.Target, [Enum].Parse(f.FieldType, CStr(b.Text)))
                 End If
                 If _updateMode = 更新方式.手动 Then
-                    待更新绑定.Add(bind)
+                    Bindings.Register(bind)
                 End If
                 ' Skipped when parsing or setting throws, since the exception is swallowed.
                 RaiseEvent 完成变量编辑(CType(a(1), CT图形图像.彩色文字图像.链接编辑))

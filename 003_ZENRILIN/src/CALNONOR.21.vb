@@ -32,7 +32,7 @@ Partial Friend Class CALNONOR
                     ' A failed property lookup or conversion is swallowed here, so the edit still
                     ' completes and the event is raised with the target unchanged.
                     Try
-                        Dim n As Object = source.GetType().GetProperty(CStr(k.PropertyName)).GetValue(source, Nothing)
+                        Dim n As Object = source.GetType().GetProperty(CStr(k.LinkMember)).GetValue(source, Nothing)
                         CType(v.Member, FieldInfo).SetValue(v.Target, Convert.ChangeType(n, CType(v.Member, FieldInfo).FieldType))
                     Catch ex As Exception
                     End Try
@@ -47,7 +47,7 @@ Partial Friend Class CALNONOR
                     CType(v.Member, PropertyInfo).SetValue(v.Target, Convert.ChangeType(CallByName(source, "", CallType.Get), CType(v.Member, PropertyInfo).PropertyType), Nothing)
                 ElseIf k IsNot Nothing Then
                     Try
-                        Dim p As Object = source.GetType().GetProperty(CStr(k.PropertyName)).GetValue(source, Nothing)
+                        Dim p As Object = source.GetType().GetProperty(CStr(k.LinkMember)).GetValue(source, Nothing)
                         CType(v.Member, PropertyInfo).SetValue(v.Target, Convert.ChangeType(p, CType(v.Member, PropertyInfo).PropertyType), Nothing)
                     Catch ex As Exception
                     End Try
@@ -55,10 +55,10 @@ Partial Friend Class CALNONOR
             End If
 
             CallByName(sender, "", CallType.Method)
-            ' In manual mode the binding is queued on every completed edit, so repeated edits add
-            ' it again.
+            ' In manual mode every completed edit registers the binding, which raises the change
+            ' when the member's value differs from the cached one.
             If _updateMode = 更新方式.手动 Then
-                待更新列表.Add(v)
+                Bindings.Register(v)
             End If
             RaiseEvent 完成变量编辑(链接)
         Catch ex As Exception

@@ -220,7 +220,7 @@ EndCheck:           If getProperty.Name.ToLower() = ErrName.ToLower() Then Retur
 #End Region
 
     Private Sub ClearHoverTarget(ByVal b As CT图形图像.彩色文字图像.文本块)
-        Me.Location = New System.Drawing.Point(-1, -1)
+        HandleLinkClick(New System.Drawing.Point(-1, -1))
     End Sub
 
     Private Sub InitializeControls()
@@ -228,7 +228,7 @@ EndCheck:           If getProperty.Name.ToLower() = ErrName.ToLower() Then Retur
         _accessibleText = Me.Text
         ' Invoke runs on the UI thread and blocks the caller. It throws if the handle does not
         ' exist yet.
-        Me.Invoke(New Action(Sub() Me.Location = New System.Drawing.Point(-1, -1)))
+        Me.Invoke(New Action(Sub() HandleLinkClick(New System.Drawing.Point(-1, -1))))
     End Sub
 
 End Class

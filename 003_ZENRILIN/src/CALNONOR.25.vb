@@ -28,9 +28,9 @@ Namespace ZENRILIN
                         End If
                         parts.Add(text)
                     End If
-                    ' UserData wins over NameValue once it is set. It must be a String or Nothing,
-                    ' because any other type makes DirectCast throw InvalidCastException.
-                    Dim valueText As String = DirectCast(If(UserData IsNot Nothing, UserData, String.Format("", NameValue)), String)
+                    ' UserData wins over NameValue once it is set; a bound value of another type
+                    ' (a number, a date) shows as its text.
+                    Dim valueText As String = CStr(If(UserData IsNot Nothing, UserData, String.Format("", NameValue)))
                     parts.Add(valueText)
                     ' Closing parts are added in the reverse order of the opening ones (caption,
                     ' checked, visible, colour), so each pair nests around the value.
@@ -56,6 +56,10 @@ Namespace ZENRILIN
                     UserData = value
                 End Set
             End Property
+
+            Public Sub New(name As String)
+                NameValue = name
+            End Sub
 
             Public Sub New(name As String, data As String)
                 NameValue = name

@@ -42,10 +42,10 @@ Namespace ZENRILIN
                         If AlphaHolder.Run(Me, AlphaHolder.Tertiary) Then
                             If _stateHolder IsNot Nothing Then
                                 If AlphaHolder.Run(_stateHolder, AlphaHolder.Legacy) Then
-                                    ' The change event is passed through InvokeOnControl on
+                                    ' The change event is passed through Control.Invoke on
                                     ' _stateHolder instead of being raised from this background
                                     ' loop.
-                                    InvokeOnControl(_stateHolder, New CrossAppDomainDelegate(AddressOf RaiseValueChanged))
+                                    DirectCast(_stateHolder, Control).Invoke(New CrossAppDomainDelegate(AddressOf RaiseValueChanged))
                                 End If
                             End If
                         End If
@@ -73,7 +73,7 @@ Namespace ZENRILIN
             Friend Sub Register(单个变量 As Value)
                 ' Only a check that returns True makes the change event go out.
                 If AlphaHolder.Run(单个变量, AlphaHolder.Staged) Then
-                    InvokeOnControl(_stateHolder, New CrossAppDomainDelegate(AddressOf RaiseValueChanged))
+                    DirectCast(_stateHolder, Control).Invoke(New CrossAppDomainDelegate(AddressOf RaiseValueChanged))
                 End If
             End Sub
 
@@ -124,7 +124,7 @@ Namespace ZENRILIN
 
             Public Sub Apply()
                 FormValidator.Run(AmberHolder.Run(Me, AmberHolder.Default), FormValidator.Local)
-                ClearList(_items)
+                _items.Clear()
             End Sub
         End Class
     End Class

@@ -20,6 +20,16 @@ Partial Friend Class CALNONOR
             Friend _hasError As Boolean = False
             Friend _label As Object = ""
 
+            ''' <summary>
+            ''' A bound field (是字段) or property of 实例; the three flags say how BuildDisplayText
+            ''' writes its value: rounded number, trimmed text, date in the member's 日期格式.
+            ''' </summary>
+            Public Sub New(实例 As Object, 成员 As Reflection.MemberInfo, 当前值 As Object, 是字段 As Boolean, 是数值 As Boolean, 是文本 As Boolean, 是日期 As Boolean)
+                Target = 实例 : Member = 成员 : _currentValue = 当前值 : _isActive = 是字段
+                _isDirty = 是数值 : _isReadOnly = 是文本 : _hasError = 是日期
+                _name = 成员.Name
+            End Sub
+
             Public ReadOnly Property Name As String
                 Get
                     Return DirectCast(_name, String)
@@ -70,7 +80,7 @@ Partial Friend Class CALNONOR
             ' Items go into both _items and List. RaiseAllChanged rebuilds List from _items, so
             ' _items must receive every added item.
             _items.Add(holder._bindingValue)
-            AddToList(holder._bindingValue)
+            List.Add(holder._bindingValue)
             RaiseEvent ValueChanged()
         End Sub
         Private Sub Add1(ByVal item As Value) Implements ICollection(Of Value).Add
@@ -81,7 +91,7 @@ Partial Friend Class CALNONOR
             holder.Target = b
             If 神扩展.神扩展.包含(Of Object)(List, AddressOf holder.Matches) Then Exit Sub
             _items.Add(holder.Target)
-            AddToList(holder.Target)
+            List.Add(holder.Target)
             RaiseEvent ValueChanged()
         End Sub
         Public Overloads Sub Add(ByVal Item As Object)
@@ -89,7 +99,7 @@ Partial Friend Class CALNONOR
             holder.Item = Item
             If 神扩展.神扩展.包含(Of Object)(List, AddressOf holder.Matches) Then Exit Sub
             _items.Add(holder.Item)
-            AddToList(holder.Item)
+            List.Add(holder.Item)
             RaiseEvent ValueChanged()
         End Sub
         Public Sub AddRawObject(ByVal b As Object)
@@ -97,7 +107,7 @@ Partial Friend Class CALNONOR
             holder.Operand = b
             If 神扩展.神扩展.包含(Of Object)(List, AddressOf holder.Matches) Then Exit Sub
             _items.Add(holder.Operand)
-            AddToList(holder.Operand)
+            List.Add(holder.Operand)
             RaiseEvent ValueChanged()
         End Sub
         Public Function Contains(ByVal b As Value) As Boolean Implements ICollection(Of Value).Contains
@@ -152,8 +162,10 @@ Partial Friend Class CALNONOR
             Me.List.Clear()
         End Sub
 
-        Private Function GetEnumerator1() As IEnumerator(Of Value) Implements IEnumerable(Of Value).GetEnumerator
-            Return Me.List.GetEnumerator()
+        Private Iterator Function GetEnumerator1() As IEnumerator(Of Value) Implements IEnumerable(Of Value).GetEnumerator
+            For Each 项 As Value In Me.List
+                Yield 项
+            Next
         End Function
 
         Private ReadOnly Property Count1() As Integer Implements ICollection(Of Value).Count
@@ -176,7 +188,7 @@ Partial Friend Class CALNONOR
             List.Clear()
             Dim m As Object
             For Each m In _items
-                AddToList(m)
+                List.Add(m)
             Next
         End Sub
     End Class

@@ -12,11 +12,11 @@ Partial Friend Class CALNONOR
     <TypeConverter(GetType(DirectDesigner))> _
     Public Property CropMargin As 图形图像.切割边距
         Get
-            Return Me.图片放大设置
+            Return Me._边距
         End Get
         Set(value As 图形图像.切割边距)
-            Me.图片放大设置 = value
-            刷新(New Point(-1, -1))
+            Me._边距 = value
+            HandleLinkClick(New Point(-1, -1))
         End Set
     End Property
 
@@ -28,13 +28,13 @@ Partial Friend Class CALNONOR
     <TypeConverter(GetType(DirectDesigner))> _
     Public Property Padding As 内部边距
         Get
-            Return _innerMargin
+            Return _内部边距
         End Get
         Set(value As 内部边距)
             ' Text is laid out again before the repaint, so the repaint uses the new padding.
-            _innerMargin = value
-            重新布局文本()
-            刷新(New Point(-1, -1))
+            _内部边距 = value
+            ApplyLayout()
+            HandleLinkClick(New Point(-1, -1))
         End Set
     End Property
 
@@ -50,7 +50,7 @@ Partial Friend Class CALNONOR
     ''' </summary>
     Public Sub SetImage(ByVal b As Bitmap)
         _hitTestCache = b
-        刷新(New Point(-1, -1))
+        HandleLinkClick(New Point(-1, -1))
     End Sub
 
     <DefaultValue(1)> _
@@ -60,7 +60,7 @@ Partial Friend Class CALNONOR
         End Get
         Set(ByVal s As Single)
             Me._lineHeightScale = s
-            刷新(New Point(-1, -1))
+            HandleLinkClick(New Point(-1, -1))
         End Set
     End Property
 
@@ -73,7 +73,7 @@ Partial Friend Class CALNONOR
             Me._baseOffset2 = value
             ' Only relays the text when AutoSize is on; no repaint is requested here.
             If Me.AutoSize Then
-                重新布局文本()
+                ApplyLayout()
             End If
         End Set
     End Property
@@ -87,8 +87,8 @@ Partial Friend Class CALNONOR
             Me._autoWrap = s
             ' AccessibleName is captured before the relayout.
             _accessibleText = Me.AccessibleName
-            重新布局文本()
-            刷新(New Point(-1, -1))
+            ApplyLayout()
+            HandleLinkClick(New Point(-1, -1))
         End Set
     End Property
 
@@ -100,8 +100,8 @@ Partial Friend Class CALNONOR
         Set(ByVal value As Integer)
             Me._alignment = value
             ' The renderer gets the new alignment before the repaint.
-            _彩色文字图像.Alignment = _alignment
-            刷新(New Point(-1, -1))
+            DSL.行居中对齐 = _alignment
+            HandleLinkClick(New Point(-1, -1))
         End Set
     End Property
 
@@ -211,7 +211,7 @@ Partial Friend Class CALNONOR
     ''' </summary>
     ''' <param name="名称"></param>
     Public Function FindVariable(名称 As String) As 变量
-        Return 文本变量(名称)
+        Return 变量集(名称)
     End Function
 
     ''' <summary>
@@ -219,13 +219,13 @@ Partial Friend Class CALNONOR
     ''' </summary>
     Public Function GetLinkRegions(名称 As String) As Drawing.Rectangle()
         Try
-            With Me._彩色文字图像
-                For Each 链接 In .LinkEditorList
-                    ' The first link whose ChatObjects(0) equals the name wins. Nothing is
-                    ' returned both when no link matches and when any exception occurs, such as an
-                    ' empty ChatObjects, so callers cannot tell the two apart.
-                    If 链接.ChatObjects(0) = 名称 Then
-                        Return 链接.ChatRectangles
+            With Me.DSL
+                For Each 编辑 In .LinkEditorList
+                    ' The first link editor whose Name equals the name wins. Nothing is
+                    ' returned both when no link matches and when any exception occurs, so callers
+                    ' cannot tell the two apart.
+                    If 编辑.Name = 名称 Then
+                        Return 编辑.位置.ToArray()
                     End If
                 Next
             End With

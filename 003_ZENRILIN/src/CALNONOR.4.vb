@@ -64,11 +64,11 @@ Partial Class CALNONOR
             End Using
             ' Scaling is skipped only when the factor is exactly 1.
             If _lineHeightScale <> 1.0F Then
-                图像缩放(底图, _lineHeightScale)
+                底图 = New Bitmap(底图, CInt(底图.Width * _lineHeightScale), CInt(底图.Height * _lineHeightScale))
             End If
             ' Graying runs after scaling, so it applies to the final size.
             If Not Me.Enabled Then
-                图像灰度(底图)
+                底图 = 神扩展.神扩展.灰度(底图)
             End If
             Return 底图
         Catch ex As Exception

@@ -39,13 +39,13 @@ Partial Friend Class CALNONOR
                     With 组件信息
                         If TypeOf 信息 Is CT图形图像.彩色文字图像.链接 Then
                             ' Items with several areas report only their first one as bounds.
-                            ._bounds = CType(信息, CT图形图像.彩色文字图像.链接).Areas(0)
+                            ._bounds = CType(信息, CT图形图像.彩色文字图像.链接).Regions(0)
                             ._text = CType(信息, CT图形图像.彩色文字图像.链接).Caption
                         ElseIf TypeOf 信息 Is CT图形图像.彩色文字图像.链接编辑 Then
-                            ._bounds = CType(信息, CT图形图像.彩色文字图像.链接编辑).Areas(0)
+                            ._bounds = CType(信息, CT图形图像.彩色文字图像.链接编辑).位置(0)
                             ._text = ""
                         ElseIf TypeOf 信息 Is CT图形图像.彩色文字图像.图像信息 Then
-                            ._bounds = CType(信息, CT图形图像.彩色文字图像.图像信息).Area
+                            ._bounds = CType(信息, CT图形图像.彩色文字图像.图像信息).Region
                             ._text = CType(信息, CT图形图像.彩色文字图像.图像信息).Path
                         ElseIf TypeOf 信息 Is CT图形图像.彩色文字图像.图像链接 Then
                             ._bounds = CType(信息, CT图形图像.彩色文字图像.图像链接).Area
@@ -56,13 +56,13 @@ Partial Friend Class CALNONOR
                         End If
                         ._location = 坐标
                         ._tag = 信息
-                        .Displayed = False
+                        ._isVisible = False
                     End With
                     _activeHoverInfo = 组件信息
                     ' Reset before Start makes the delay count from zero for each new item.
                     _hoverTimer.Reset()
                     _hoverTimer.Start()
-                    OnHoverStarted(组件信息)
+                    RaiseEvent 鼠标移入对象(Me, 组件信息)
                 End If
             End If
         Catch ex As Exception
@@ -96,21 +96,21 @@ Partial Friend Class CALNONOR
             ' editable link, then image, image link and value adjuster, because the first hit
             ' returns.
             For Each i As CT图形图像.彩色文字图像.链接 In Links
-                For Each ii As Rectangle In i.Areas
+                For Each ii As Rectangle In i.Regions
                     If ii.Contains(坐标) Then
                         Return i
                     End If
                 Next
             Next
-            For Each i As CT图形图像.彩色文字图像.链接编辑 In LinkData.LinkEditorList
-                For Each ii As Rectangle In i.Areas
+            For Each i As CT图形图像.彩色文字图像.链接编辑 In DSL.LinkEditorList
+                For Each ii As Rectangle In i.位置
                     If ii.Contains(坐标) Then
                         Return i
                     End If
                 Next
             Next
-            For Each i As CT图形图像.彩色文字图像.图像信息 In LinkData.ImageInfos
-                If i.Area.Contains(坐标) Then
+            For Each i As CT图形图像.彩色文字图像.图像信息 In DSL.图像列表
+                If i.Region.Contains(坐标) Then
                     Return i
                 End If
             Next
@@ -119,7 +119,7 @@ Partial Friend Class CALNONOR
                     Return i
                 End If
             Next
-            For Each i As CT图形图像.彩色文字图像.数值调整 In LinkData.ChValueList
+            For Each i As CT图形图像.彩色文字图像.数值调整 In DSL.ChValueList
                 For Each ii As Rectangle In i.Bounds
                     If ii.Contains(坐标) Then
                         Return i

@@ -17,19 +17,19 @@ Partial Friend Class CALNONOR
     Public Property TextAlignment As Integer
         Get
             ' This value is stored in Buff, not in a field of this control.
-            Return Buff.行间距
+            Return DSL.字符行距
         End Get
         Set(value As Integer)
             ' Setting (-1,-1) resets the selection state after a change that affects display. Most
             ' setters here do this.
-            Buff.行间距 = value
-            选中状态 = New Point(-1, -1)
+            DSL.字符行距 = value
+            HandleLinkClick(New Point(-1, -1))
         End Set
     End Property
     <Browsable(False)>
     Public ReadOnly Property ImageLinks As List(Of CT图形图像.彩色文字图像.图像链接)
         Get
-            Return Buff.LinkImgList
+            Return DSL.LinkImgList
         End Get
     End Property
     <Browsable(False)>
@@ -41,8 +41,8 @@ Partial Friend Class CALNONOR
     Public Function GetRawText() As String
         ' Any failure returns "", so callers cannot tell an error from empty text.
         Try
-            Buff.计算选中文字(False, CStr(_accessibleText))
-            Return Buff.选中文字
+            Dim 选中文字 As String = DSL.提取显示文本(CStr(_accessibleText))
+            Return 选中文字
         Catch ex As Exception
             Return ""
         End Try
@@ -50,11 +50,11 @@ Partial Friend Class CALNONOR
     <DefaultValue(False)>
     Public Property [ReadOnly] As Boolean
         Get
-            Return Buff.只读
+            Return DSL.只读
         End Get
         Set(value As Boolean)
-            Buff.只读 = value
-            选中状态 = New Point(-1, -1)
+            DSL.只读 = value
+            HandleLinkClick(New Point(-1, -1))
         End Set
     End Property
     <DefaultValue(False)>
@@ -75,7 +75,7 @@ Partial Friend Class CALNONOR
         End Get
         Set(value As CT图形图像.彩色文字图像._下划线)
             _underlineStyle = value
-            选中状态 = New Point(-1, -1)
+            HandleLinkClick(New Point(-1, -1))
         End Set
     End Property
     Public Function GetMouseLocation() As Point
@@ -83,7 +83,7 @@ Partial Friend Class CALNONOR
     End Function
     Public Sub SetMouseLocation(value As Point)
         _textOffset = value
-        选中状态 = New Point(-1, -1)
+        HandleLinkClick(New Point(-1, -1))
     End Sub
     <DefaultValue(2)>
     Public Property Spacing As Integer
@@ -92,7 +92,7 @@ Partial Friend Class CALNONOR
         End Get
         Set(value As Integer)
             _baseOffset = value
-            选中状态 = New Point(-1, -1)
+            HandleLinkClick(New Point(-1, -1))
         End Set
     End Property
     <DefaultValue(False)>
@@ -102,7 +102,7 @@ Partial Friend Class CALNONOR
         End Get
         Set(value As Boolean)
             _hasCustomColor = value
-            选中状态 = New Point(-1, -1)
+            HandleLinkClick(New Point(-1, -1))
         End Set
     End Property
     <DefaultValue(GetType(Color), "Black")>
@@ -112,7 +112,7 @@ Partial Friend Class CALNONOR
         End Get
         Set(value As Color)
             _linkColor = value
-            选中状态 = New Point(-1, -1)
+            HandleLinkClick(New Point(-1, -1))
         End Set
     End Property
     <DefaultValue(GetType(Color), "0,102,204")>
@@ -122,7 +122,7 @@ Partial Friend Class CALNONOR
         End Get
         Set(value As Color)
             _hoverColor = value
-            选中状态 = New Point(-1, -1)
+            HandleLinkClick(New Point(-1, -1))
         End Set
     End Property
     <DefaultValue(GetType(Color), "51,153,255")>
@@ -141,7 +141,7 @@ Partial Friend Class CALNONOR
         End Get
         Set(value As Color)
             _underlineColor = value
-            选中状态 = New Point(-1, -1)
+            HandleLinkClick(New Point(-1, -1))
         End Set
     End Property
     <DefaultValue(True)>
@@ -151,7 +151,7 @@ Partial Friend Class CALNONOR
         End Get
         Set(value As Boolean)
             _isActivated = value
-            选中状态 = New Point(-1, -1)
+            HandleLinkClick(New Point(-1, -1))
         End Set
     End Property
     <DefaultValue(False)>
@@ -162,8 +162,8 @@ Partial Friend Class CALNONOR
         Set(value As Boolean)
             _isAutoSize = value
             ' Turning transparency off drops the cached image identifier.
-            If Not _isAutoSize Then _ImgIdentifier = Nothing
-            选中状态 = New Point(-1, -1)
+            If Not _isAutoSize Then _image = Nothing
+            HandleLinkClick(New Point(-1, -1))
         End Set
     End Property
     Public Function GetUpdateMode() As 更新方式
@@ -179,9 +179,9 @@ Partial Friend Class CALNONOR
         If DesignMode Then Return
         Select Case _updateMode
             Case 更新方式.自动
-                变量绑定.开始()
+                Bindings.SuspendUpdates()
             Case 更新方式.手动
-                变量绑定.停止()
+                Bindings.ResumeUpdates()
         End Select
     End Sub
     Public Sub RedrawLinks()
@@ -189,7 +189,7 @@ Partial Friend Class CALNONOR
         ' itself.
         If GetUpdateMode() = 更新方式.自动 Then Return
         Refresh()
-        变量绑定.刷新()
+        Bindings.手动()
     End Sub
 #End Region
 #Region "  事件  "
@@ -213,34 +213,34 @@ Partial Friend Class CALNONOR
             End If
             _displayText = _editTarget
             _editTarget = "" & _editTarget
-            变量列表.Clear()
+            变量集.Clear()
             If Not _isReadOnly Then
-                变量列表.Clear()
+                变量集.Clear()
             End If
-            ClearTextBlocks(Buff.块列表)
-            begin()
+            DSL.块列表.Clear()
+            RenderText()
             Refresh()
             ' Buff is reloaded and links are marked pending only when the text actually differs.
             If changed Then
                 _hasPendingLinks = True
-                Buff.设置文本(CStr(_editTarget))
+                DSL.代码文本 = CStr(_editTarget)
             End If
-            选中状态 = New Point(-1, -1)
+            HandleLinkClick(New Point(-1, -1))
             ' This event is raised on every set, even when the text is unchanged.
             RaiseEvent 文本更改(Me, oldText, _editTarget)
         End Set
     End Property
 
-    Private Sub LoadImageLinks()
-        清除链接()
+    Private Sub LoadImageLinks() Handles 变量集.ValueChanged, _缓存绑定对象.ValueChanged
+        _links.Clear()
         ' Every variable name is registered as ignored before loading, so the load sees the full
         ' list.
-        For Each g As 变量 In 变量列表
-            变量绑定._ignoredPropertyNames.Add(CStr(g.NameValue))
+        For Each g As 变量 In 变量集
+            Bindings._ignoredPropertyNames.Add(CStr(g.NameValue))
         Next
-        变量绑定.加载()
+        Bindings.加载()
         ' GetRawText reads this value, so it stays stale until this runs again.
-        _accessibleText = 取变量文本()
+        _accessibleText = BuildDisplayText()
     End Sub
 #End Region
 End Class

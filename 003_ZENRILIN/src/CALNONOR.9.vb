@@ -8,13 +8,13 @@ Partial Friend Class CALNONOR
     ''' </summary>
     Private Function BuildDisplayText() As String
         Try
-            If Me.Fis按钮 Then Return DirectCast(_editTarget, String)
+            If Me.DesignMode Then Return DirectCast(_editTarget, String)
             ' With neither bindings nor variables there is nothing to fill, so the template is
             ' returned as is.
-            If Me.绑定集合.Count = 0 AndAlso Me.变量集合.Count = 0 Then Return DirectCast(_editTarget, String)
+            If Me.Bindings.Count = 0 AndAlso Me.变量集.Count = 0 Then Return DirectCast(_editTarget, String)
 
             Dim 文本 As String = DirectCast(_editTarget, String)
-            Dim 列表 As String() = 提取标记文本(文本, IntConstOps.KMPqk3wUM(12168, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(12190, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(1684, IntConstOps.CIGTaprou), False)
+            Dim 列表 As String() = FernGlade.KMPqk3wUM(文本, IntConstOps.KMPqk3wUM(12168, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(12190, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(1684, IntConstOps.CIGTaprou), False, FernGlade.Primary)
 
             If 列表 IsNot Nothing AndAlso 列表.Length <> 0 Then
                 For Each p As String In 列表
@@ -24,10 +24,10 @@ Partial Friend Class CALNONOR
                         Dim ss As String = p.Replace(IntConstOps.KMPqk3wUM(1684, IntConstOps.CIGTaprou), "").Substring(0, p.IndexOf(IntConstOps.KMPqk3wUM(378, IntConstOps.CIGTaprou)))
                         Dim n3 As String = p.Replace(IntConstOps.KMPqk3wUM(1684, IntConstOps.CIGTaprou), "").Substring(p.IndexOf(IntConstOps.KMPqk3wUM(378, IntConstOps.CIGTaprou)) + 1)
                         ' Both parts must be numeric, or the fragment stays unchanged. The width
-                        ' is scaled as Gl宽度 * ss / n3: a width of 200 with 1 and 4 gives 50. A
+                        ' is scaled as Width * ss / n3: a width of 200 with 1 and 4 gives 50. A
                         ' zero n3 yields an infinite or NaN double, not an exception.
                         If IsNumeric(ss) AndAlso IsNumeric(n3) Then
-                            文本 = Replace(文本, IntConstOps.KMPqk3wUM(12206, IntConstOps.CIGTaprou) & p, IntConstOps.KMPqk3wUM(12236, IntConstOps.CIGTaprou) & CStr(Me.Gl宽度 * (CDbl(ss) / CDbl(n3))), 1, -1, CompareMethod.Text)
+                            文本 = Replace(文本, IntConstOps.KMPqk3wUM(12206, IntConstOps.CIGTaprou) & p, IntConstOps.KMPqk3wUM(12236, IntConstOps.CIGTaprou) & CStr(Me.Width * (CDbl(ss) / CDbl(n3))), 1, -1, CompareMethod.Text)
                         End If
                     End If
                 Next
@@ -35,13 +35,13 @@ Partial Friend Class CALNONOR
 
             Try
                 Dim scope As BindingScope = Nothing
-                For Each 项 As Object In Me.变量集合
+                For Each 项 As Object In Me.变量集
                     ' Each variable gets its own scope, chained to the previous one, so Matches
                     ' compares against this variable.
                     scope = New BindingScope(scope)
                     scope.Variable = CType(项, 变量)
                     ' Only the first matching bound value is used; later duplicates are ignored.
-                    Dim 绑定值 As 变量绑定类.Value = Me.绑定值集合.FirstOrDefault(New Func(Of 变量绑定类.Value, Boolean)(AddressOf scope.Matches))
+                    Dim 绑定值 As 变量绑定类.Value = Me.Bindings.FirstOrDefault(New Func(Of 变量绑定类.Value, Boolean)(AddressOf scope.Matches))
                     ' A null current value keeps whatever UserData the variable already had.
                     If 绑定值 IsNot Nothing AndAlso 绑定值._currentValue IsNot Nothing Then
                         scope.Variable.UserData = 绑定值._currentValue
@@ -50,8 +50,8 @@ Partial Friend Class CALNONOR
                     ' Empty or missing data takes the empty-value text before any formatting
                     ' branch, so formatting never sees empty data.
                     If scope.Variable.UserData Is Nothing OrElse Len(scope.Variable.UserData) = 0 Then
-                        文本 = Replace(文本, IntConstOps.KMPqk3wUM(12266, IntConstOps.CIGTaprou) & scope.Variable.名称, Me.空值文本, 1, -1, CompareMethod.Text)
-                        文本 = Replace(文本, IntConstOps.KMPqk3wUM(12086, IntConstOps.CIGTaprou) & scope.Variable.名称, Me.空值文本, 1, -1, CompareMethod.Text)
+                        文本 = Replace(文本, IntConstOps.KMPqk3wUM(12266, IntConstOps.CIGTaprou) & scope.Variable.名称, Me.GetLinkText(), 1, -1, CompareMethod.Text)
+                        文本 = Replace(文本, IntConstOps.KMPqk3wUM(12086, IntConstOps.CIGTaprou) & scope.Variable.名称, Me.GetLinkText(), 1, -1, CompareMethod.Text)
                     ElseIf 绑定值 IsNot Nothing AndAlso 绑定值._hasError Then
                         ' r stays the raw value when no date format is found or the conversion
                         ' throws.

@@ -18,7 +18,7 @@ Namespace ZENRILIN
         Private _decimalPlaces As Integer
         Private _bottomY As Integer
         '缓存及临时使用的变量
-        Private _cachedImage As Image
+        Private _cachedImage As IDisposable
         Private _textOpacity As Single
         Private _borderColor As Color
         Private _linkText As String
@@ -153,7 +153,7 @@ Namespace ZENRILIN
                 ' The clamped value is pushed to the renderer before the redraw below, so the
                 ' redraw uses the new opacity.
                 DSL._文字透明度 = _textOpacity
-                UpdateDisplay(New Point(-1, -1))
+                HandleLinkClick(New Point(-1, -1))
             End Set
         End Property
 
@@ -178,7 +178,7 @@ Namespace ZENRILIN
                 ' Any integer is stored as given without a range check, and the display is redrawn
                 ' at once.
                 _decimalPlaces = value
-                UpdateDisplay(New Point(-1, -1))
+                HandleLinkClick(New Point(-1, -1))
             End Set
         End Property
 

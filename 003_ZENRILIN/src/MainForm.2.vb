@@ -5,16 +5,16 @@ Namespace ZENRILIN
 Partial Friend Class MainForm
     Inherits System.Windows.Forms.Form
 
-    Private Sub OnFormLoad(sender As Object, e As System.EventArgs)
+    Private Sub OnFormLoad(sender As Object, e As System.EventArgs) Handles Me.Load
         Try
             ' The same query string is sent for checking and stored as the key.
-            Dim str = String.Format("?k={0}&t={1}&m={2}&s={3}", TextBox1.Text, TextBox2.Text, TextBox3.Text, TextBox4.Text)
+            Dim str = String.Format("?k={0}&t={1}&m={2}&s={3}", 文本框1.Text, 文本框2.Text, 文本框3.Text, 文本框4.Text)
             Dim r As DS单机授权.授权结果 = DS单机授权.DSB感应(CType(LicenseData, DS单机授权验证).ID, str, CType(LicenseData, DS单机授权验证).特征码, CType(LicenseData, DS单机授权验证).软件名称)
             ' When no result comes back, the timer is started only if it isn't already running.
             If Not 神扩展.神扩展.不存在(r) Then
                 With CType(LicenseData, DS单机授权验证)
-                    .已激活 = r.成功
-                    .可用天数 = CInt(r.剩余时间)
+                    .已激活 = r.已激活
+                    .可用天数 = CInt(r.可用天数)
                     .密钥 = str
                 End With
                 ' Set before assigning DialogResult, which closes the dialog and raises
@@ -28,7 +28,7 @@ Partial Friend Class MainForm
         End Try
     End Sub
 
-    Private Sub OnFormClosing(sender As Object, e As FormClosingEventArgs)
+    Private Sub OnFormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         ' Any close not preceded by a successful check reports Cancel.
         If Not _isInitializing Then
             DialogResult = System.Windows.Forms.DialogResult.Cancel
@@ -36,23 +36,23 @@ Partial Friend Class MainForm
     End Sub
 
     Private Sub OnFormStartup(sender As Object, e As EventArgs)
-        Me.HandleStartup(Me, Nothing)
+        Me.OnShown(e)
     End Sub
 
     Private Sub OnFormRefresh(sender As Object, e As EventArgs)
-        Me.HandleRefresh(Me, Nothing)
+        Me.Refresh()
     End Sub
 
     Private Sub OnFormActivated(sender As Object, e As EventArgs)
-        Me.HandleActivated(Me, Nothing)
+        Me.OnActivated(e)
     End Sub
 
     Private Sub OnFormDeactivate(sender As Object, e As EventArgs)
-        Me.HandleDeactivate(Me, Nothing)
+        Me.OnDeactivate(e)
     End Sub
 
-    Private Sub RunVerification()
-        延时(1000, False)
+    Private Sub RunVerification() Handles Timer1.Elapsed
+        神扩展.神扩展.延时(1000, False)
         ' Invoke needs a window handle.
         If Me.IsHandleCreated Then
             Try
@@ -64,7 +64,7 @@ Partial Friend Class MainForm
                     valid = String.Concat(key.Split(New String() {"", "", "", ""}, StringSplitOptions.None)).Length = 16
                     ' The control is updated only when the state changes.
                     If valid <> _isReady Then
-                        Me.Panel1.Controls(0).Visible = valid
+                        Me.TabPage2.Controls(0).Visible = valid
                         _isReady = valid
                     End If
                 End If

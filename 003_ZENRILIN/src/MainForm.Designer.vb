@@ -118,27 +118,26 @@ Partial Class MainForm
         Me.CALNONOR1.Name = "CALNONOR1"
         Me.CALNONOR1.Size = New System.Drawing.Size(432, 92)
         Me.CALNONOR1.TabIndex = 1
-        Me.CALNONOR1.文本 = resources.GetString("CALNONOR1.文本")
-        Me.CALNONOR1.文本位置 = New System.Drawing.Point(0, 5)
-        Me.CALNONOR1.Text = ""
-        Me.CALNONOR1.更新模式 = CALNONOR.更新方式.手动
+        Me.CALNONOR1.Text = resources.GetString("CALNONOR1.文本")
+        Me.CALNONOR1.SetMouseLocation(New System.Drawing.Point(0, 5))
+        Me.CALNONOR1.SetUpdateMode(CALNONOR.更新方式.手动)
         Me.CALNONOR1.阴影 = False
-        Me.CALNONOR1.TextRenderingHint = System.Drawing.Text.TextRenderingHint.ClearTypeGridFit
-        Me.CALNONOR1.文字缩放 = 1.0!
-        Me.CALNONOR1.描边 = False
-        Me.CALNONOR1.自动换行 = True
-        Me.CALNONOR1.行间距 = 4
-        Me.CALNONOR1.背景图像 = Nothing
-        Me.CALNONOR1.文字边距.Bottom = 0
-        Me.CALNONOR1.文字边距.Left = 0
-        Me.CALNONOR1.文字边距.Right = 0
-        Me.CALNONOR1.文字边距.Top = 0
+        Me.CALNONOR1.TextRendering = System.Drawing.Text.TextRenderingHint.ClearTypeGridFit
+        Me.CALNONOR1.Zoom = 1.0!
+        Me.CALNONOR1.Selectable = False
+        Me.CALNONOR1.AutoWrap = True
+        Me.CALNONOR1.TextAlignment = 4
+        Me.CALNONOR1.SetImage(Nothing)
+        Me.CALNONOR1.Padding.Bottom = 0
+        Me.CALNONOR1.Padding.Left = 0
+        Me.CALNONOR1.Padding.Right = 0
+        Me.CALNONOR1.Padding.Top = 0
         Me.CALNONOR1.圆角.BottomLeft = 0
         Me.CALNONOR1.圆角.BottomRight = 0
         Me.CALNONOR1.圆角.TopLeft = 0
         Me.CALNONOR1.圆角.TopRight = 0
         Me.CALNONOR1.边框宽度 = 1.0!
-        Me.CALNONOR1.下划线 = CT图形图像.彩色文字图像._下划线.鼠标悬浮时显示
+        Me.CALNONOR1.UnderlineStyle = CT图形图像.彩色文字图像._下划线.鼠标悬浮时显示
         Me.CALNONOR1.首行缩进 = 1
         '
         'DS容器1
@@ -170,19 +169,18 @@ Partial Class MainForm
         Me.CALNONOR2.Name = "CALNONOR2"
         Me.CALNONOR2.Size = New System.Drawing.Size(366, 41)
         Me.CALNONOR2.TabIndex = 1
-        Me.CALNONOR2.文本 = "CALNONOR2"
-        Me.CALNONOR2.文本位置 = New System.Drawing.Point(0, 5)
-        Me.CALNONOR2.Text = ""
-        Me.CALNONOR2.更新模式 = CALNONOR.更新方式.手动
+        Me.CALNONOR2.Text = "CALNONOR2"
+        Me.CALNONOR2.SetMouseLocation(New System.Drawing.Point(0, 5))
+        Me.CALNONOR2.SetUpdateMode(CALNONOR.更新方式.手动)
         Me.CALNONOR2.阴影 = False
-        Me.CALNONOR2.TextRenderingHint = System.Drawing.Text.TextRenderingHint.ClearTypeGridFit
-        Me.CALNONOR2.文字缩放 = 1.0!
-        Me.CALNONOR2.描边 = False
-        Me.CALNONOR2.背景图像 = Nothing
-        Me.CALNONOR2.文字边距.Bottom = 0
-        Me.CALNONOR2.文字边距.Left = 0
-        Me.CALNONOR2.文字边距.Right = 0
-        Me.CALNONOR2.文字边距.Top = 0
+        Me.CALNONOR2.TextRendering = System.Drawing.Text.TextRenderingHint.ClearTypeGridFit
+        Me.CALNONOR2.Zoom = 1.0!
+        Me.CALNONOR2.Selectable = False
+        Me.CALNONOR2.SetImage(Nothing)
+        Me.CALNONOR2.Padding.Bottom = 0
+        Me.CALNONOR2.Padding.Left = 0
+        Me.CALNONOR2.Padding.Right = 0
+        Me.CALNONOR2.Padding.Top = 0
         Me.CALNONOR2.圆角.BottomLeft = 0
         Me.CALNONOR2.圆角.BottomRight = 0
         Me.CALNONOR2.圆角.TopLeft = 0
@@ -199,20 +197,19 @@ Partial Class MainForm
         Me.CALNONOR3.Name = "CALNONOR3"
         Me.CALNONOR3.Size = New System.Drawing.Size(366, 29)
         Me.CALNONOR3.TabIndex = 1
-        Me.CALNONOR3.文本 = "CALNONOR3"
-        Me.CALNONOR3.文本位置 = New System.Drawing.Point(0, 5)
-        Me.CALNONOR3.Text = ""
-        Me.CALNONOR3.更新模式 = CALNONOR.更新方式.手动
+        Me.CALNONOR3.Text = "CALNONOR3"
+        Me.CALNONOR3.SetMouseLocation(New System.Drawing.Point(0, 5))
+        Me.CALNONOR3.SetUpdateMode(CALNONOR.更新方式.手动)
         Me.CALNONOR3.阴影 = False
-        Me.CALNONOR3.TextRenderingHint = System.Drawing.Text.TextRenderingHint.ClearTypeGridFit
-        Me.CALNONOR3.文字缩放 = 1.0!
-        Me.CALNONOR3.描边 = False
-        Me.CALNONOR3.自动换行 = True
-        Me.CALNONOR3.背景图像 = Nothing
-        Me.CALNONOR3.文字边距.Bottom = 0
-        Me.CALNONOR3.文字边距.Left = 0
-        Me.CALNONOR3.文字边距.Right = 0
-        Me.CALNONOR3.文字边距.Top = 0
+        Me.CALNONOR3.TextRendering = System.Drawing.Text.TextRenderingHint.ClearTypeGridFit
+        Me.CALNONOR3.Zoom = 1.0!
+        Me.CALNONOR3.Selectable = False
+        Me.CALNONOR3.AutoWrap = True
+        Me.CALNONOR3.SetImage(Nothing)
+        Me.CALNONOR3.Padding.Bottom = 0
+        Me.CALNONOR3.Padding.Left = 0
+        Me.CALNONOR3.Padding.Right = 0
+        Me.CALNONOR3.Padding.Top = 0
         Me.CALNONOR3.圆角.BottomLeft = 0
         Me.CALNONOR3.圆角.BottomRight = 0
         Me.CALNONOR3.圆角.TopLeft = 0
@@ -280,20 +277,19 @@ Partial Class MainForm
         Me.CALNONOR4.Name = "CALNONOR4"
         Me.CALNONOR4.Size = New System.Drawing.Size(163, 24)
         Me.CALNONOR4.TabIndex = 10
-        Me.CALNONOR4.文本 = "CALNONOR4"
-        Me.CALNONOR4.自动高度 = False
-        Me.CALNONOR4.文本位置 = New System.Drawing.Point(0, 5)
-        Me.CALNONOR4.Text = ""
-        Me.CALNONOR4.更新模式 = CALNONOR.更新方式.手动
+        Me.CALNONOR4.Text = "CALNONOR4"
+        Me.CALNONOR4.AutoSize2 = False
+        Me.CALNONOR4.SetMouseLocation(New System.Drawing.Point(0, 5))
+        Me.CALNONOR4.SetUpdateMode(CALNONOR.更新方式.手动)
         Me.CALNONOR4.阴影 = False
-        Me.CALNONOR4.TextRenderingHint = System.Drawing.Text.TextRenderingHint.ClearTypeGridFit
-        Me.CALNONOR4.文字缩放 = 1.0!
-        Me.CALNONOR4.描边 = False
-        Me.CALNONOR4.背景图像 = Nothing
-        Me.CALNONOR4.文字边距.Bottom = 0
-        Me.CALNONOR4.文字边距.Left = 0
-        Me.CALNONOR4.文字边距.Right = 0
-        Me.CALNONOR4.文字边距.Top = 0
+        Me.CALNONOR4.TextRendering = System.Drawing.Text.TextRenderingHint.ClearTypeGridFit
+        Me.CALNONOR4.Zoom = 1.0!
+        Me.CALNONOR4.Selectable = False
+        Me.CALNONOR4.SetImage(Nothing)
+        Me.CALNONOR4.Padding.Bottom = 0
+        Me.CALNONOR4.Padding.Left = 0
+        Me.CALNONOR4.Padding.Right = 0
+        Me.CALNONOR4.Padding.Top = 0
         Me.CALNONOR4.圆角.BottomLeft = 0
         Me.CALNONOR4.圆角.BottomRight = 0
         Me.CALNONOR4.圆角.TopLeft = 0
@@ -308,7 +304,7 @@ Partial Class MainForm
         Me.DS水平线1.Name = "DS水平线1"
         Me.DS水平线1.Size = New System.Drawing.Size(432, 1)
         Me.DS水平线1.TabIndex = 9
-        Me.DS水平线1.线条颜色 = System.Drawing.Color.FromArgb(200, 200, 200)
+        Me.DS水平线1.LineColor = System.Drawing.Color.FromArgb(200, 200, 200)
         '
         '按钮3
         '
@@ -377,26 +373,25 @@ Partial Class MainForm
         Me.CALNONOR5.Name = "CALNONOR5"
         Me.CALNONOR5.Size = New System.Drawing.Size(343, 3)
         Me.CALNONOR5.TabIndex = 4
-        Me.CALNONOR5.文本 = "CALNONOR5"
-        Me.CALNONOR5.文本位置 = New System.Drawing.Point(0, 0)
-        Me.CALNONOR5.Text = ""
-        Me.CALNONOR5.更新模式 = CALNONOR.更新方式.手动
+        Me.CALNONOR5.Text = "CALNONOR5"
+        Me.CALNONOR5.SetMouseLocation(New System.Drawing.Point(0, 0))
+        Me.CALNONOR5.SetUpdateMode(CALNONOR.更新方式.手动)
         Me.CALNONOR5.阴影 = False
-        Me.CALNONOR5.TextRenderingHint = System.Drawing.Text.TextRenderingHint.ClearTypeGridFit
-        Me.CALNONOR5.文字缩放 = 1.0!
-        Me.CALNONOR5.描边 = False
-        Me.CALNONOR5.自动换行 = True
-        Me.CALNONOR5.背景图像 = Nothing
-        Me.CALNONOR5.文字边距.Bottom = 0
-        Me.CALNONOR5.文字边距.Left = 0
-        Me.CALNONOR5.文字边距.Right = 0
-        Me.CALNONOR5.文字边距.Top = 0
+        Me.CALNONOR5.TextRendering = System.Drawing.Text.TextRenderingHint.ClearTypeGridFit
+        Me.CALNONOR5.Zoom = 1.0!
+        Me.CALNONOR5.Selectable = False
+        Me.CALNONOR5.AutoWrap = True
+        Me.CALNONOR5.SetImage(Nothing)
+        Me.CALNONOR5.Padding.Bottom = 0
+        Me.CALNONOR5.Padding.Left = 0
+        Me.CALNONOR5.Padding.Right = 0
+        Me.CALNONOR5.Padding.Top = 0
         Me.CALNONOR5.圆角.BottomLeft = 0
         Me.CALNONOR5.圆角.BottomRight = 0
         Me.CALNONOR5.圆角.TopLeft = 0
         Me.CALNONOR5.圆角.TopRight = 0
         Me.CALNONOR5.边框宽度 = 1.0!
-        Me.CALNONOR5.下划线 = CT图形图像.彩色文字图像._下划线.鼠标悬浮时显示
+        Me.CALNONOR5.UnderlineStyle = CT图形图像.彩色文字图像._下划线.鼠标悬浮时显示
         '
         'CALNONOR6
         '
@@ -409,26 +404,25 @@ Partial Class MainForm
         Me.CALNONOR6.Name = "CALNONOR6"
         Me.CALNONOR6.Size = New System.Drawing.Size(432, 135)
         Me.CALNONOR6.TabIndex = 2
-        Me.CALNONOR6.文本 = "CALNONOR6"
-        Me.CALNONOR6.文本位置 = New System.Drawing.Point(15, 20)
-        Me.CALNONOR6.Text = ""
-        Me.CALNONOR6.更新模式 = CALNONOR.更新方式.手动
+        Me.CALNONOR6.Text = "CALNONOR6"
+        Me.CALNONOR6.SetMouseLocation(New System.Drawing.Point(15, 20))
+        Me.CALNONOR6.SetUpdateMode(CALNONOR.更新方式.手动)
         Me.CALNONOR6.阴影 = False
-        Me.CALNONOR6.TextRenderingHint = System.Drawing.Text.TextRenderingHint.ClearTypeGridFit
-        Me.CALNONOR6.文字缩放 = 1.0!
-        Me.CALNONOR6.描边 = False
-        Me.CALNONOR6.行间距 = 4
-        Me.CALNONOR6.背景图像 = Nothing
-        Me.CALNONOR6.文字边距.Bottom = 0
-        Me.CALNONOR6.文字边距.Left = 0
-        Me.CALNONOR6.文字边距.Right = 0
-        Me.CALNONOR6.文字边距.Top = 0
+        Me.CALNONOR6.TextRendering = System.Drawing.Text.TextRenderingHint.ClearTypeGridFit
+        Me.CALNONOR6.Zoom = 1.0!
+        Me.CALNONOR6.Selectable = False
+        Me.CALNONOR6.TextAlignment = 4
+        Me.CALNONOR6.SetImage(Nothing)
+        Me.CALNONOR6.Padding.Bottom = 0
+        Me.CALNONOR6.Padding.Left = 0
+        Me.CALNONOR6.Padding.Right = 0
+        Me.CALNONOR6.Padding.Top = 0
         Me.CALNONOR6.圆角.BottomLeft = 0
         Me.CALNONOR6.圆角.BottomRight = 0
         Me.CALNONOR6.圆角.TopLeft = 0
         Me.CALNONOR6.圆角.TopRight = 0
         Me.CALNONOR6.边框宽度 = 1.0!
-        Me.CALNONOR6.下划线 = CT图形图像.彩色文字图像._下划线.鼠标悬浮时显示
+        Me.CALNONOR6.UnderlineStyle = CT图形图像.彩色文字图像._下划线.鼠标悬浮时显示
         Me.CALNONOR6.首行缩进 = 1
         '
         'DS水平线2
@@ -439,7 +433,7 @@ Partial Class MainForm
         Me.DS水平线2.Name = "DS水平线2"
         Me.DS水平线2.Size = New System.Drawing.Size(432, 1)
         Me.DS水平线2.TabIndex = 3
-        Me.DS水平线2.线条颜色 = System.Drawing.Color.FromArgb(200, 200, 200)
+        Me.DS水平线2.LineColor = System.Drawing.Color.FromArgb(200, 200, 200)
         '
         'DS容器2
         '
@@ -470,19 +464,18 @@ Partial Class MainForm
         Me.CALNONOR7.Name = "CALNONOR7"
         Me.CALNONOR7.Size = New System.Drawing.Size(366, 67)
         Me.CALNONOR7.TabIndex = 1
-        Me.CALNONOR7.文本 = "CALNONOR2"
-        Me.CALNONOR7.文本位置 = New System.Drawing.Point(0, 5)
-        Me.CALNONOR7.Text = ""
-        Me.CALNONOR7.更新模式 = CALNONOR.更新方式.手动
+        Me.CALNONOR7.Text = "CALNONOR2"
+        Me.CALNONOR7.SetMouseLocation(New System.Drawing.Point(0, 5))
+        Me.CALNONOR7.SetUpdateMode(CALNONOR.更新方式.手动)
         Me.CALNONOR7.阴影 = False
-        Me.CALNONOR7.TextRenderingHint = System.Drawing.Text.TextRenderingHint.ClearTypeGridFit
-        Me.CALNONOR7.文字缩放 = 1.0!
-        Me.CALNONOR7.描边 = False
-        Me.CALNONOR7.背景图像 = Nothing
-        Me.CALNONOR7.文字边距.Bottom = 0
-        Me.CALNONOR7.文字边距.Left = 0
-        Me.CALNONOR7.文字边距.Right = 0
-        Me.CALNONOR7.文字边距.Top = 0
+        Me.CALNONOR7.TextRendering = System.Drawing.Text.TextRenderingHint.ClearTypeGridFit
+        Me.CALNONOR7.Zoom = 1.0!
+        Me.CALNONOR7.Selectable = False
+        Me.CALNONOR7.SetImage(Nothing)
+        Me.CALNONOR7.Padding.Bottom = 0
+        Me.CALNONOR7.Padding.Left = 0
+        Me.CALNONOR7.Padding.Right = 0
+        Me.CALNONOR7.Padding.Top = 0
         Me.CALNONOR7.圆角.BottomLeft = 0
         Me.CALNONOR7.圆角.BottomRight = 0
         Me.CALNONOR7.圆角.TopLeft = 0
@@ -499,20 +492,19 @@ Partial Class MainForm
         Me.CALNONOR8.Name = "CALNONOR8"
         Me.CALNONOR8.Size = New System.Drawing.Size(366, 3)
         Me.CALNONOR8.TabIndex = 1
-        Me.CALNONOR8.文本 = "CALNONOR8"
-        Me.CALNONOR8.文本位置 = New System.Drawing.Point(0, 5)
-        Me.CALNONOR8.Text = ""
-        Me.CALNONOR8.更新模式 = CALNONOR.更新方式.手动
+        Me.CALNONOR8.Text = "CALNONOR8"
+        Me.CALNONOR8.SetMouseLocation(New System.Drawing.Point(0, 5))
+        Me.CALNONOR8.SetUpdateMode(CALNONOR.更新方式.手动)
         Me.CALNONOR8.阴影 = False
-        Me.CALNONOR8.TextRenderingHint = System.Drawing.Text.TextRenderingHint.ClearTypeGridFit
-        Me.CALNONOR8.文字缩放 = 1.0!
-        Me.CALNONOR8.描边 = False
-        Me.CALNONOR8.自动换行 = True
-        Me.CALNONOR8.背景图像 = Nothing
-        Me.CALNONOR8.文字边距.Bottom = 0
-        Me.CALNONOR8.文字边距.Left = 0
-        Me.CALNONOR8.文字边距.Right = 0
-        Me.CALNONOR8.文字边距.Top = 0
+        Me.CALNONOR8.TextRendering = System.Drawing.Text.TextRenderingHint.ClearTypeGridFit
+        Me.CALNONOR8.Zoom = 1.0!
+        Me.CALNONOR8.Selectable = False
+        Me.CALNONOR8.AutoWrap = True
+        Me.CALNONOR8.SetImage(Nothing)
+        Me.CALNONOR8.Padding.Bottom = 0
+        Me.CALNONOR8.Padding.Left = 0
+        Me.CALNONOR8.Padding.Right = 0
+        Me.CALNONOR8.Padding.Top = 0
         Me.CALNONOR8.圆角.BottomLeft = 0
         Me.CALNONOR8.圆角.BottomRight = 0
         Me.CALNONOR8.圆角.TopLeft = 0

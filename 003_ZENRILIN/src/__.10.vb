@@ -211,11 +211,12 @@ Friend Class 内部边距
         g下边 = 下
     End Sub
 
-    Public Function GetTop() As Integer
+    Public Property Top As Integer
+    Get
         Return CInt(c上边)
-    End Function
+    End Get
 
-    Public Sub SetTop(ByVal value As Integer)
+    Set(ByVal value As Integer)
         c上边 = value
         ' Copied to a local first so a removal between the null check and Invoke cannot leave it
         ' Nothing.
@@ -223,44 +224,51 @@ Friend Class 内部边距
         If handler IsNot Nothing Then
             handler.Invoke()
         End If
-    End Sub
+    End Set
+    End Property
 
-    Public Function GetLeft() As Integer
+    Public Property Left As Integer
+    Get
         Return CInt(i左边)
-    End Function
+    End Get
 
-    Public Sub SetLeft(ByVal value As Integer)
+    Set(ByVal value As Integer)
         i左边 = value
         Dim handler As UpdateEventHandler = _updateHandler
         If handler IsNot Nothing Then
             handler.Invoke()
         End If
-    End Sub
+    End Set
+    End Property
 
-    Public Function GetBottom() As Integer
+    Public Property Bottom As Integer
+    Get
         Return CInt(g下边)
-    End Function
+    End Get
 
-    Public Sub SetBottom(ByVal value As Integer)
+    Set(ByVal value As Integer)
         ' Every setter raises the update, even when the value is unchanged.
         g下边 = value
         Dim handler As UpdateEventHandler = _updateHandler
         If handler IsNot Nothing Then
             handler.Invoke()
         End If
-    End Sub
+    End Set
+    End Property
 
-    Public Function GetRight() As Integer
+    Public Property Right As Integer
+    Get
         Return CInt(h右边)
-    End Function
+    End Get
 
-    Public Sub SetRight(ByVal value As Integer)
+    Set(ByVal value As Integer)
         h右边 = value
         Dim handler As UpdateEventHandler = _updateHandler
         If handler IsNot Nothing Then
             handler.Invoke()
         End If
-    End Sub
+    End Set
+    End Property
 
 End Class
 

@@ -10,6 +10,7 @@ Namespace ZENRILIN
         Public Delegate Sub 已从对象上移出鼠标EventHandler(sender As Object)
         Public Delegate Sub 鼠标移入对象EventHandler(sender As Object, 信息 As 悬停信息)
         Public Delegate Sub 完成变量编辑EventHandler(链接 As CT图形图像.彩色文字图像.链接编辑)
+        Private Delegate Sub RaiseEvent_Hovers(信息 As 悬停信息)
 
         Partial Public NotInheritable Class 变量
             Friend Delegate Sub UpdateEventHandler()

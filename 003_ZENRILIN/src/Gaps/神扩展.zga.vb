@@ -225,6 +225,33 @@ Partial Public Module 神扩展
     Friend Declare Function MoveWindow Lib "user32" (hWnd As IntPtr, X As Integer, Y As Integer, nWidth As Integer, nHeight As Integer, bRepaint As Boolean) As Boolean
     Friend Declare Function ShowWindow Lib "user32" (hWnd As IntPtr, nCmdShow As Integer) As Boolean
 
+    Friend Declare Function FlashWindow Lib "user32" (hWnd As IntPtr, bInvert As Boolean) As Boolean
+    Private Declare Unicode Function GetLongPathName Lib "kernel32" Alias "GetLongPathNameW" (lpszShortPath As String, lpszLongPath As Global.System.Text.StringBuilder, cchBuffer As Integer) As Integer
+    Private Declare Unicode Function GetShortPathName Lib "kernel32" Alias "GetShortPathNameW" (lpszLongPath As String, lpszShortPath As Global.System.Text.StringBuilder, cchBuffer As Integer) As Integer
+
+    ''' <summary>the long form of a short (8.3) path, via the API (转换为长路径)</summary>
+    Private Function 转换短为长(短路径 As String) As String
+        Dim sb As New Global.System.Text.StringBuilder(1024)
+        Return If(GetLongPathName(短路径, sb, sb.Capacity) > 0, sb.ToString(), 短路径)
+    End Function
+
+    ''' <summary>the short (8.3) form of a path, via the API (转换为短路径)</summary>
+    Private Function 转换长为短(长路径 As String) As String
+        Dim sb As New Global.System.Text.StringBuilder(1024)
+        Return If(GetShortPathName(长路径, sb, sb.Capacity) > 0, sb.ToString(), 长路径)
+    End Function
+
+    ''' <summary>the first IPv4 address of the list as text; "" if it holds none (本机内网IP)</summary>
+    Private Function CstrV(地址 As IPAddress()) As String
+        Dim a = 地址.FirstOrDefault(Function(x) x.AddressFamily = Sockets.AddressFamily.InterNetwork)
+        Return If(a Is Nothing, "", a.ToString())
+    End Function
+
+    ''' <summary>the IPv4 addresses of this machine as text (本机所有内网IP)</summary>
+    Private Function 取本机所有IP() As String()
+        Return Dns.GetHostAddresses(Environment.MachineName).Where(Function(x) x.AddressFamily = Sockets.AddressFamily.InterNetwork).Select(Function(x) x.ToString()).ToArray()
+    End Function
+
 End Module
 
 ''' <summary>the system clock (Dt.同步至操作系统)</summary>

@@ -23,28 +23,28 @@ Namespace ZENRILIN
         End Class
 
         Private NotInheritable Class InstanceHolder433
-            Friend Shared ReadOnly Instance01 As Action(Of CALNONOR, CT图形图像.彩色文字图像) = Sub(c, v) c._colorTextImage = v
+            Friend Shared ReadOnly Instance01 As Action(Of CALNONOR, CT图形图像.彩色文字图像) = Sub(c, v) c.DSL = v
             Friend Shared Sub KMPqk3wUM(c As CALNONOR, v As CT图形图像.彩色文字图像, slot As Action(Of CALNONOR, CT图形图像.彩色文字图像))
                 slot(c, v)
             End Sub
         End Class
 
         Private NotInheritable Class LinkInfoProvider
-            Friend Shared ReadOnly Primary As Func(Of CALNONOR, CT图形图像.彩色文字图像) = Function(c) c._colorTextImage
+            Friend Shared ReadOnly Primary As Func(Of CALNONOR, CT图形图像.彩色文字图像) = Function(c) c.DSL
             Friend Shared Function KMPqk3wUM(c As CALNONOR, slot As Func(Of CALNONOR, CT图形图像.彩色文字图像)) As CT图形图像.彩色文字图像
                 Return slot(c)
             End Function
         End Class
 
         Private NotInheritable Class InstanceHolder463
-            Friend Shared ReadOnly Instance03 As Action(Of CALNONOR, 图形图像.切割边距) = Sub(c, v) c._cropMargin = v
+            Friend Shared ReadOnly Instance03 As Action(Of CALNONOR, 图形图像.切割边距) = Sub(c, v) c._边距 = v
             Friend Shared Sub KMPqk3wUM(c As CALNONOR, v As 图形图像.切割边距, slot As Action(Of CALNONOR, 图形图像.切割边距))
                 slot(c, v)
             End Sub
         End Class
 
         Private NotInheritable Class SpindleHolder
-            Friend Shared ReadOnly [Default] As Action(Of CALNONOR, 内部边距) = Sub(c, v) c._innerMargin = v
+            Friend Shared ReadOnly [Default] As Action(Of CALNONOR, 内部边距) = Sub(c, v) c._内部边距 = v
             Friend Shared Sub KMPqk3wUM(c As CALNONOR, v As 内部边距, slot As Action(Of CALNONOR, 内部边距))
                 slot(c, v)
             End Sub
@@ -64,9 +64,9 @@ Namespace ZENRILIN
             End Function
         End Class
 
-        ''' <summary>Sets the control's text, or adds a variable of that name to a 变量集合.</summary>
+        ''' <summary>Sets the control's _linkText (next to _borderColor in the constructor, as the fields stand), or adds a variable of that name to a 变量集合.</summary>
         Private NotInheritable Class InstanceHolder36
-            Friend Shared ReadOnly Instance16 As Action(Of Object, String) = Sub(c, s) DirectCast(c, Control).Text = s
+            Friend Shared ReadOnly Instance16 As Action(Of Object, String) = Sub(c, s) DirectCast(c, CALNONOR)._linkText = s
             Friend Shared ReadOnly Instance15 As Action(Of Object, String) = Sub(v, s) DirectCast(v, 变量集合).Add(s)
             Friend Shared Sub KMPqk3wUM(o As Object, s As String, slot As Action(Of Object, String))
                 slot(o, s)
@@ -97,9 +97,9 @@ Namespace ZENRILIN
             End Function
         End Class
 
-        ''' <summary>Boolean settings: the control's TabStop (a guess), a thread's IsBackground.</summary>
+        ''' <summary>Boolean settings: the control's _isDrawing (after _linkText, as the fields stand), a thread's IsBackground.</summary>
         Private NotInheritable Class SingletonHolder0392
-            Friend Shared ReadOnly Slot05 As Action(Of Object, Boolean) = Sub(c, v) DirectCast(c, Control).TabStop = v
+            Friend Shared ReadOnly Slot05 As Action(Of Object, Boolean) = Sub(c, v) DirectCast(c, CALNONOR)._isDrawing = v
             Friend Shared ReadOnly Slot06 As Action(Of Object, Boolean) = Sub(t, v) DirectCast(t, Threading.Thread).IsBackground = v
             Friend Shared Sub KMPqk3wUM(o As Object, v As Boolean, slot As Action(Of Object, Boolean))
                 slot(o, v)
@@ -289,7 +289,7 @@ Namespace ZENRILIN
 
         ''' <summary>Top plus bottom of the control's inner margin (内部边距; a guess for both slots).</summary>
         Private NotInheritable Class ControlHeightProvider
-            Friend Shared ReadOnly cSmdiuAxGr As Func(Of CALNONOR, Integer) = Function(c) c._innerMargin.GetTop() + c._innerMargin.GetBottom()
+            Friend Shared ReadOnly cSmdiuAxGr As Func(Of CALNONOR, Integer) = Function(c) c._内部边距.Top + c._内部边距.Bottom
             Friend Shared ReadOnly fA9d7rE0wO As Func(Of CALNONOR, Integer) = cSmdiuAxGr
             Friend Shared Function KMPqk3wUM(c As CALNONOR, slot As Func(Of CALNONOR, Integer)) As Integer
                 Return slot(c)

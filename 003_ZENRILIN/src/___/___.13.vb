@@ -377,7 +377,7 @@ Partial Public Module 神扩展
         Try
             Dim Pr = 新进程信息(可执行文件路径) '没办法像打开文件一样默认启动,必须使用此方式
             Pr.Start()
-            Pr.等待退出(默认超时时间)
+            Pr.WaitForExit(默认超时时间)
             Return Pr
         Catch ex As Exception
         End Try
@@ -395,7 +395,7 @@ Partial Public Module 神扩展
         Try
             Dim Pr = 新进程信息(可执行文件路径, 参数) '没办法像打开文件一样默认启动,必须使用此方式
             Pr.Start()
-            Pr.等待退出(默认超时时间)
+            Pr.WaitForExit(默认超时时间)
             Return Pr
         Catch ex As Exception
         End Try
@@ -417,7 +417,7 @@ Partial Public Module 神扩展
         Try
             Dim Pr = 新进程信息(可执行文件路径, 参数) '没办法像打开文件一样默认启动,必须使用此方式
             Pr.Start()
-            Pr.等待退出(默认超时时间)
+            Pr.WaitForExit(默认超时时间)
             Return Pr
         Catch ex As Exception
         End Try

@@ -263,11 +263,11 @@ Partial Public Module 神扩展
     Public Function 导出控件属性到Json(父控件 As Control, 字典 As DORVAZO.DualValueEntryCollection(Of String, String), Optional 包含子级的子级 As Boolean = True) As String
         Dim DC = 字典
         Dim V As New List(Of 控件值)
-        父控件.遍历控件(Sub(A)
+        父控件.遍历控件(Sub(A As Control)
                             ' Only controls whose Tag text is a key in 字典 are exported. Controls
                             ' with no Tag are skipped.
-                            If A.Tag IsNot Nothing AndAlso DC.Qu.取存在(A.Tag.到文本) IsNot Nothing Then
-                                V.Add(New 控件值(A, DC(A.Tag.到文本(), A)))
+                            If A.Tag IsNot Nothing AndAlso DC.包含(A.Tag.ToString()) Then
+                                V.Add(New 控件值(A, DC(A.Tag.ToString()).值))
                             End If
                         End Sub, 包含子级的子级)
         Return V.Json序列化(True, True)

@@ -52,7 +52,7 @@ Namespace ZENRILIN.神扩展
         ''' <returns></returns>
         <Extension>
         Public Function 获取QQ昵称(S As String) As String
-            Return S.中间(用作标记文本.回车 & 用作标记文本.神道分割符)
+            Return S.提取中间文本(用作标记文本.回车 & 用作标记文本.神道分割符, 用作标记文本.回车 & 用作标记文本.神道分割符)
         End Function
 
         ''' <summary>
@@ -142,7 +142,7 @@ Namespace ZENRILIN.神扩展
         ''' </summary>
         ''' <returns></returns>
         Public Function 本机外网IP() As String
-            Return 神网络.取内容 & 用作标记文本.神道分割符
+            Return 网络.神网络.取内容 & 用作标记文本.神道分割符
         End Function
 
         ''' <summary>
@@ -150,14 +150,14 @@ Namespace ZENRILIN.神扩展
         ''' </summary>
         ''' <returns></returns>
         Public Function 本机内网IP() As String
-            Return CstrV(神系统.神.Dns.GetHostAddresses(神系统.神常量.计算机名))
+            Return CstrV(Net.Dns.GetHostAddresses(Environment.MachineName))
         End Function
 
         ''' <summary>
         ''' [神扩展]获取本机所有内网的IP地址
         ''' </summary>
         Public Function 本机所有内网IP() As String()
-            Return 神系统.取本机所有IP()
+            Return 取本机所有IP()
         End Function
 
 #End Region
@@ -404,7 +404,7 @@ Namespace ZENRILIN.神扩展
         ''' </summary>
         ''' <returns></returns>
         Public Function 当前计算机名称() As String
-            Return 神系统.神常量.计算机名
+            Return Environment.MachineName
         End Function
 
         ''' <summary>

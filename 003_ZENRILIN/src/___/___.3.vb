@@ -53,7 +53,7 @@ Partial Module 神扩展
         Try
             '获取当前类的所有字段(包括基类的)
             Dim Fis As FieldInfo() = 要赋值的对象.GetType _
-            .获取字段(BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Static Or BindingFlags.GetField)
+            .GetFields(BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Static Or BindingFlags.GetField)
 
             Dim Fif As FieldInfo
             For i As Int32 = 0 To Fis.Length - 1
@@ -111,7 +111,7 @@ Partial Module 神扩展
             Next
 
             For Each Pif In 要赋值的对象.GetType _
-            .获取属性(BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Static Or BindingFlags.GetProperty)
+            .GetProperties(BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Static Or BindingFlags.GetProperty)
 
                 If 不包含(R.Table.Columns, Function(E) E.ColumnName = Pif.Name) Then GoTo 继续2P
 
@@ -168,11 +168,11 @@ Partial Module 神扩展
 
         Dim L As New List(Of T)
 
-        Dt.遍历Table行(Sub(R) L.Add(R.创建对象(Of T)))
+        遍历所有行(Dt, Sub(R) L.Add(R.创建对象(Of T)))
 
         ' An empty table also returns 空值, the same as a missing table. Callers must test for that
         ' value, not for a zero count.
-        If L.个数 = 0 Then Return 空值 Else Return L
+        If L.Count = 0 Then Return 空值 Else Return L
 
     End Function
 
@@ -185,7 +185,7 @@ Partial Module 神扩展
     <Extension>
     Public Function 询问(问什么 As String, Optional 按钮 As 询问对话框按钮 = 询问对话框按钮.是和否) As DialogResult
         ' The title comes from 标题某某.
-        Return MessageBox.Show(问什么, 标题某某, If(按钮 = 询问对话框按钮.是和否, System.Windows.Forms.MessageBoxButtons.YesNo, System.Windows.Forms.MessageBoxButtons.OKCancel), MessageBoxIcon.Question)
+        Return MessageBox.Show(问什么, 信息Ⅰ, If(按钮 = 询问对话框按钮.是和否, System.Windows.Forms.MessageBoxButtons.YesNo, System.Windows.Forms.MessageBoxButtons.OKCancel), MessageBoxIcon.Question)
     End Function
     ''' <summary>
     ''' 根据给定的对象的字段属性在指定的ListView中生成列(标题文本为字段属性的名称)
@@ -197,25 +197,25 @@ Partial Module 神扩展
     <Extension>
     Public Sub 从对象字段属性生成列(DGV As ListView, 来源对象 As Object, Optional 先清空原有的列 As Boolean = True, Optional 排除字段或属性名 As String() = Nothing)
         ' When the list is not cleared, the new columns are appended after the existing ones.
-        If 先清空原有的列 Then DGV.Columns.清空()
+        If 先清空原有的列 Then DGV.Columns.Clear()
 
         Dim T = 来源对象.GetType
 
         ' Fields are added before properties, so field columns always come first. Exclusion uses
         ' an exact, case-sensitive name match. Nothing means no member is excluded.
-        T.获取字段(False).遍历(Sub(字段 As String) If 排除字段或属性名 Is Nothing OrElse Not 排除字段或属性名.Contains(字段) Then DGV.添加列(Of 字符串)(字段, False))
-        T.获取属性(False).遍历(Sub(属性 As String) If 排除字段或属性名 Is Nothing OrElse Not 排除字段或属性名.Contains(属性) Then DGV.添加列(Of 字符串)(属性, False))
+        T.获取所有字段(False).遍历(Sub(字段 As String) If 排除字段或属性名 Is Nothing OrElse Not 排除字段或属性名.Contains(字段) Then DGV.添加列(Of 字符串)(字段, False))
+        T.获取所有属性(False).遍历(Sub(属性 As String) If 排除字段或属性名 Is Nothing OrElse Not 排除字段或属性名.Contains(属性) Then DGV.添加列(Of 字符串)(属性, False))
 
     End Sub
 
     <Extension>
     Public Sub 从对象字段属性生成列(DGV As ListView, 来源类型 As Type, Optional 先清空原有的列 As Boolean = True, Optional 排除字段或属性名 As String() = Nothing)
-        If 先清空原有的列 Then DGV.Columns.清空()
+        If 先清空原有的列 Then DGV.Columns.Clear()
 
         Dim T = 来源类型
 
-        T.获取字段(False).遍历(Sub(字段 As String) If 排除字段或属性名 Is Nothing OrElse Not 排除字段或属性名.Contains(字段) Then DGV.添加列(Of 字符串)(字段, False))
-        T.获取属性(False).遍历(Sub(属性 As String) If 排除字段或属性名 Is Nothing OrElse Not 排除字段或属性名.Contains(属性) Then DGV.添加列(Of 字符串)(属性, False))
+        T.获取所有字段(False).遍历(Sub(字段 As String) If 排除字段或属性名 Is Nothing OrElse Not 排除字段或属性名.Contains(字段) Then DGV.添加列(Of 字符串)(字段, False))
+        T.获取所有属性(False).遍历(Sub(属性 As String) If 排除字段或属性名 Is Nothing OrElse Not 排除字段或属性名.Contains(属性) Then DGV.添加列(Of 字符串)(属性, False))
 
     End Sub
 
@@ -251,7 +251,7 @@ Partial Module 神扩展
 
         ' Each column gets exactly one sub-item, so sub-item indexes line up with column indexes.
         ' Sub-item 0 is the item's own text.
-        For i = 0 To Lv.Columns.个数 - 1
+        For i = 0 To Lv.Columns.Count - 1
 
             Dim Si = If(i = 0, R.SubItems(0), R.SubItems.Add(""))
 

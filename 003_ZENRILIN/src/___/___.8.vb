@@ -51,17 +51,17 @@ Partial Module 神扩展
         ' Each overload replaces the column's whole edit setting, so earlier options are not
         ' merged.
         LVC.Tag = Nothing
-        LVC.Tag = New 列编辑 With {.IsEditable = B, .ColumnType = Tp, .DefaultValue = 属性名, .行为 = Act}
+        LVC.Tag = New 列编辑 With {.IsEditable = B, .ColumnType = Tp, .DefaultValue = 属性名, .Lv子控件设置函数 = Act}
     End Sub
 
     <Runtime.CompilerServices.Extension> Public Sub 启用编辑(LVC As ColumnHeader, B As Boolean, Tp As Type, 属性名 As String, 控件初始属性 As DORVAZO.IniDictionary(Of Object), Optional Act As Action(Of ListViewItem, ListViewItem.ListViewSubItem) = Nothing)
         LVC.Tag = Nothing
-        LVC.Tag = New 列编辑 With {.IsEditable = B, .ColumnType = Tp, .DefaultValue = 属性名, .行为 = Act, .OptionSource = 控件初始属性}
+        LVC.Tag = New 列编辑 With {.IsEditable = B, .ColumnType = Tp, .DefaultValue = 属性名, .Lv子控件设置函数 = Act, .OptionSource = 控件初始属性}
     End Sub
 
     <Runtime.CompilerServices.Extension> Public Sub 启用编辑(LVC As ColumnHeader, Act As Action(Of ListViewItem, ListViewItem.ListViewSubItem))
         LVC.Tag = Nothing
-        LVC.Tag = New 列编辑 With {.IsEditable = True, .行为 = Act}
+        LVC.Tag = New 列编辑 With {.IsEditable = True, .Lv子控件设置函数 = Act}
     End Sub
 
     <Runtime.CompilerServices.Extension> Public Sub 启用编辑(LVC As ColumnHeader, B As Boolean)
