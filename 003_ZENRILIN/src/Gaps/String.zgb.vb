@@ -70,5 +70,15 @@ Partial Public Module 神扩展
         Return System.Text.RegularExpressions.Regex.Replace(S, "\\u([0-9a-fA-F]{4})", Function(M) ChrW(Convert.ToInt32(M.Groups(1).Value, 16)))
     End Function
 
+    ''' <summary>
+    ''' _从网址获取图像: downloads the address and reads it as an image.
+    ''' </summary>
+    <Extension>
+    Friend Function _从网址获取图像(网址 As String) As Bitmap
+        Using 客户端 As New Net.WebClient, 流 As New IO.MemoryStream(客户端.DownloadData(网址))
+            Return New Bitmap(流)
+        End Using
+    End Function
+
 End Module
 End Namespace

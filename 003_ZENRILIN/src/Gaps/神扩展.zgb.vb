@@ -82,5 +82,33 @@ Partial Public Module 神扩展
         Return Decimal.TryParse(Convert.ToString(值, Globalization.CultureInfo.InvariantCulture), Globalization.NumberStyles.Any, Globalization.CultureInfo.InvariantCulture, 结果)
     End Function
 
+    ''' <summary>
+    ''' OutExceptionInf: writes a caught exception to the debug output (the fade animations, ___.47.vb).
+    ''' </summary>
+    Friend Sub OutExceptionInf(ex As Exception)
+        Debug.WriteLine(ex.ToString())
+    End Sub
+
+    ''' <summary>
+    ''' Warn: a usage warning to the debug output (给内部成员赋值, ___.38.vb).
+    ''' </summary>
+    Friend Sub Warn(消息 As String)
+        Debug.WriteLine(消息)
+    End Sub
+
+    ''' <summary>
+    ''' 移除项: the items without those equal to 要移除的项; with 全部移除 False only the first such item
+    ''' goes (从CSV字符串创建DataTable drops the empty lines with it, ___.45.vb).
+    ''' </summary>
+    Friend Function 移除项(Of T)(项 As T(), 要移除的项 As T, Optional 全部移除 As Boolean = True) As T()
+        Dim 结果 As New List(Of T)(项)
+        If 全部移除 Then
+            结果.RemoveAll(Function(X) Equals(X, 要移除的项))
+        Else
+            结果.Remove(要移除的项)
+        End If
+        Return 结果.ToArray()
+    End Function
+
 End Module
 End Namespace

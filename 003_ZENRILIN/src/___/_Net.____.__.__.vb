@@ -19,7 +19,7 @@ Partial Public Module 神扩展
         ' Work on a clone so the caller's bitmap is left unchanged. The clone is what gets
         ' adjusted and returned, and the caller owns and disposes it.
         Dim N As Bitmap = 要调整亮度的图像.克隆副本
-        N.更改亮度(亮度值_负128到128)
+        CT图形图像.AdjustBrightness(N, 亮度值_负128到128)
         Return N
     End Function
     ''' <summary>
@@ -122,7 +122,7 @@ Partial Public Module 神扩展
     End Function
 
     Public Function 非透明区域的Region和GraphicsPath(图像 As Bitmap, Optional 透明检测容差 As Single = 0.2, Optional 边缘扩展 As Integer = 1) As 图形图像.形状和路径
-        Return ImageHelper.GetOpaqueRegion(图像, 透明检测容差, 边缘扩展)
+        Return CT图形图像.CreateShapeFromBitmap(图像, 透明检测容差, 边缘扩展)
     End Function
 
 #Region "创建/克隆市绘画板"

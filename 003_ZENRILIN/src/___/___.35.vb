@@ -306,10 +306,10 @@ Partial Public Module 神扩展
             End If
             ' At exactly 1 the copy is drawn without the 亮度 step.
             If 透明度 <> 1 Then
-                NBP.亮度(透明度)
+                SetOpacity(NBP, 透明度)
             End If
             ' Greyscale is applied after the opacity step, to the same copy.
-            If 灰度效果 = True Then NBP.变灰度效果()
+            If 灰度效果 = True Then CT图形图像.ToGrayscale(NBP)
             画布.DrawImage(NBP, New Drawing.Rectangle(Dst.X, Dst.Y, DW, DH), New Rectangle(选取左上角X, 选取左上角Y, 选取宽度1, 选取高度1), System.Drawing.GraphicsUnit.Pixel)
             ' The copy is freed here only on the normal path.
             NBP.Dispose()
@@ -404,9 +404,9 @@ Partial Public Module 神扩展
                 Sx = 透明度
             End If
             If Sx <> 1 Then
-                NBP.亮度(Sx)
+                SetOpacity(NBP, Sx)
             End If
-            If 灰度效果 = True Then NBP.变灰度效果()
+            If 灰度效果 = True Then CT图形图像.ToGrayscale(NBP)
 
             画布.DrawImage(NBP, New Drawing.Rectangle(0, 0, NW, NH), New Rectangle(0, 0, bmp.宽度, bmp.高度), System.Drawing.GraphicsUnit.Pixel)
 

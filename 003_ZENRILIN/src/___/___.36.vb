@@ -82,7 +82,7 @@ Namespace ZENRILIN.神扩展
                 ' Opacity and grayscale work on the 32bpp ARGB clone, so the caller's bitmap is
                 ' never altered.
                 If 灰度效果 Then
-                    ConvertToGrayscale(原图)
+                    CT图形图像.ToGrayscale(原图)
                 End If
 #Enable Warning BC40005
 
@@ -123,7 +123,7 @@ Namespace ZENRILIN.神扩展
                 ' untouched.
                 If 透明 <> 1 Then SetOpacity(原图, 透明)
 #Disable Warning BC40005
-                If 灰度效果 Then ConvertToGrayscale(原图)
+                If 灰度效果 Then CT图形图像.ToGrayscale(原图)
 #Enable Warning BC40005
                 ' Stretching uses the visible clip bounds, so a clipped canvas gets only the clip
                 ' size, rounded by CInt; for example, 640.5 becomes 640 and 641.5 becomes 642. The

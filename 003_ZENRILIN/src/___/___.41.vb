@@ -160,7 +160,7 @@ Namespace ZENRILIN.神扩展
             ' Errors are shown in a message box and reported as False. With no declared return
             ' type, the result is an Object.
             Try
-                Call (New 反射.序列化).序列化到文件(文件路径, D)
+                Call IO.File.WriteAllBytes(文件路径, (New 反射.序列化).序列化对象(D))
                 Return True
             Catch ex As Exception
                 Call MsgBox(ex.Message, , "错误")
@@ -190,14 +190,14 @@ Namespace ZENRILIN.神扩展
                     LS.Add(0)
                     Select Case 启用压缩
                         Case True
-                            LS.AddRange(GZip_Bytes压缩(序列化器.序列化到Bytes数组(D)))
+                            LS.AddRange(GZip压缩_Byte数组(序列化器.序列化对象(D)))
                         Case False
-                            LS.AddRange(序列化器.序列化到Bytes数组(D))
+                            LS.AddRange(序列化器.序列化对象(D))
                     End Select
                 Else
                     Throw New Exception("文件头标识无效")
                 End If
-                Call 写文件_Bytes(文件路径, LS.ToArray)
+                Call IO.File.WriteAllBytes(文件路径, LS.ToArray)
                 Return True
             Catch ex As Exception
                 ' Unlike 序列化到文件_DS格式, failures here propagate to the caller. Throw ex restarts the
@@ -208,7 +208,7 @@ Namespace ZENRILIN.神扩展
         ''' <param name="文件路径">不能为文件夹,必须制定具体文件名</param>
         Public Function 序列化到文件_XML格式(Of T As Class)(D As T, 文件路径 As String)
             Try
-                Call (New 反射.XML序列化).序列化到文件(文件路径, D)
+                Call (New 反射.XML序列化).序列化(文件路径, D)
                 Return True
             Catch ex As Exception
                 ' Unlike the DS format, XML errors go only to the console.
@@ -235,9 +235,9 @@ Namespace ZENRILIN.神扩展
                     LS.Add(0)
                     Select Case 启用压缩
                         Case True
-                            LS.AddRange(GZip_Bytes压缩(序列化器.序列化到Bytes数组(Obj)))
+                            LS.AddRange(GZip压缩_Byte数组(序列化器.序列化对象(Obj)))
                         Case False
-                            LS.AddRange(序列化器.序列化到Bytes数组(Obj))
+                            LS.AddRange(序列化器.序列化对象(Obj))
                     End Select
                 Else
                     Throw New Exception("文件头标识无效")
@@ -249,7 +249,7 @@ Namespace ZENRILIN.神扩展
         End Function
         Public Function 序列化成Bytes数组_DS格式(Of T As Class)(Obj As T) As Byte()
             Try
-                Return (New 反射.序列化).序列化到Bytes数组(Obj)
+                Return (New 反射.序列化).序列化对象(Obj)
             Catch ex As Exception
                 ' On failure the user sees a message box and the caller gets Nothing.
                 Call Interaction.MsgBox(ex.Message)
@@ -260,7 +260,7 @@ Namespace ZENRILIN.神扩展
             Try
                 ' Obj only fixes T and its value is never read. The result is converted to T
                 ' inside the Try, so a wrong stored type also ends in Nothing.
-                Return (New 反射.序列化).从Byte数组反序列化(Bytes)
+                Return (New 反射.序列化).反序列化(Bytes)
             Catch ex As Exception
                 ' Callers cannot tell a failure from a stored Nothing.
                 Return Nothing
@@ -268,7 +268,7 @@ Namespace ZENRILIN.神扩展
         End Function
         Public Function 反序列化_DS格式(Of T As Class)(Bytes As Byte()) As T
             Try
-                Return (New 反射.序列化).从Byte数组反序列化(Bytes)
+                Return (New 反射.序列化).反序列化(Bytes)
             Catch ex As Exception
                 Return Nothing
             End Try
@@ -276,7 +276,7 @@ Namespace ZENRILIN.神扩展
         ''' <param name="文件路径">不能为文件夹,必须制定具体文件名</param>
         Public Function 从文件路径反序列化_DS格式(文件路径 As String)
             Try
-                Return (New 反射.序列化).从文件路径反序列化(文件路径)
+                Return (New 反射.序列化).反序列化(文件路径)
             Catch ex As Exception
                 Return Nothing
             End Try
@@ -284,14 +284,14 @@ Namespace ZENRILIN.神扩展
         ''' <param name="文件路径">不能为文件夹,必须制定具体文件名</param>
         Public Function 从文件路径反序列化_DS格式(Of T As Class)(文件路径 As String) As T
             Try
-                Return (New 反射.序列化).从文件路径反序列化(文件路径)
+                Return (New 反射.序列化).反序列化(文件路径)
             Catch ex As Exception
                 Return Nothing
             End Try
         End Function
         Public Function 序列化成XML字符串_XML格式(Of T As Class)(Obj As T) As String
             Try
-                Return (New 反射.XML序列化).序列化成字符串(Obj)
+                Return (New 反射.XML序列化).序列化(Obj)
             Catch ex As Exception
                 Call MsgBox(ex.Message, , "错误")
                 Return Nothing
@@ -302,7 +302,7 @@ Namespace ZENRILIN.神扩展
             Try
                 ' The string is turned into bytes with 编码 before parsing, so 编码 has to match the
                 ' encoding the XML text assumes.
-                Return (New 反射.XML序列化).从字符串反序列化(编码.GetBytes(XML), GetType(T))
+                Return (New 反射.XML序列化).反序列化(编码.GetBytes(XML), GetType(T))
             Catch
                 Return Nothing
             End Try
@@ -312,21 +312,21 @@ Namespace ZENRILIN.神扩展
             Try
                 ' Reading, missing files and type mismatches all end in Nothing, and no message is
                 ' shown.
-                Return (New 反射.XML序列化).从文件路径反序列化(文件路径, GetType(T))
+                Return (New 反射.XML序列化).反序列化(文件路径, GetType(T))
             Catch
                 Return Nothing
             End Try
         End Function
         Public Function 从Byte数组反序列化_XML格式(Of T As Class)(Obj As T, Bts As Byte()) As T
             Try
-                Return (New 反射.XML序列化).从字符串反序列化(Bts, GetType(T))
+                Return (New 反射.XML序列化).反序列化(Bts, GetType(T))
             Catch
                 Return Nothing
             End Try
         End Function
         Public Function 从XML字符串反序列化_XML序列化格式(Of T As Class)(XML As String) As T
             Try
-                Return (New 反射.XML序列化).从字符串反序列化(编码.GetBytes(XML), GetType(T))
+                Return (New 反射.XML序列化).反序列化(Encoding.UTF8.GetBytes(XML), GetType(T))
             Catch
                 Return Nothing
             End Try
@@ -334,14 +334,14 @@ Namespace ZENRILIN.神扩展
         ''' <param name="文件路径">不能为文件夹,必须制定具体文件名</param>
         Public Function 从文件路径反序列化_XML格式(Of T As Class)(文件路径 As String) As T
             Try
-                Return (New 反射.XML序列化).从文件路径反序列化(文件路径, GetType(T))
+                Return (New 反射.XML序列化).反序列化(文件路径, GetType(T))
             Catch
                 Return Nothing
             End Try
         End Function
         Public Function 从Byte数组反序列化_XML格式(Of T As Class)(Bts As Byte()) As T
             Try
-                Return (New 反射.XML序列化).从字符串反序列化(Bts, GetType(T))
+                Return (New 反射.XML序列化).反序列化(Bts, GetType(T))
             Catch
                 Return Nothing
             End Try
@@ -350,7 +350,7 @@ Namespace ZENRILIN.神扩展
         Public Function 序列化成XML字符串_XML格式(Of T As Class)(Obj As T, 编码 As Encoding) As String
             Try
                 ' Only this overload lets the caller choose the text encoding of the output.
-                Return (New 反射.XML序列化).序列化成字符串(Obj, 编码)
+                Return (New 反射.XML序列化).序列化(Obj, 编码)
             Catch ex As Exception
                 Call MsgBox(ex.Message, , "错误")
                 Return Nothing
@@ -360,7 +360,7 @@ Namespace ZENRILIN.神扩展
 
         Public Function 从XML字符串反序列化_XML序列化格式(Of T As Class)(Obj As T, XML As String) As T
             Try
-                Return (New 反射.XML序列化).从字符串反序列化(编码.GetBytes(XML), GetType(T))
+                Return (New 反射.XML序列化).反序列化(Encoding.UTF8.GetBytes(XML), GetType(T))
             Catch
                 Return Nothing
             End Try
@@ -371,7 +371,7 @@ Namespace ZENRILIN.神扩展
             Try
                 ' The encoding given here is used to read the file, so it must match the one used
                 ' to write it.
-                Return (New 反射.XML序列化).从文件路径反序列化(文件路径, GetType(T), 编码)
+                Return (New 反射.XML序列化).反序列化(文件路径, GetType(T), 编码)
             Catch
                 Return Nothing
             End Try

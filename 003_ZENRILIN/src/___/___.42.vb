@@ -10,7 +10,7 @@ Partial Public Module 神扩展
         ' Every failure, including a null array, bad XML or a type mismatch, is swallowed and
         ' returns Nothing. Callers cannot tell failure apart from an empty result.
         Try
-            Return New ZENRILIN.反射.XML序列化().从Byte数组反序列化(Bts, GetType(T), 编码)
+            Return New ZENRILIN.反射.XML序列化().反序列化(Bts, GetType(T), 编码)
         Catch ex As Exception
             Return Nothing
         End Try
@@ -20,7 +20,7 @@ Partial Public Module 神扩展
         Try
             ' The string is always turned into UTF-8 bytes first, and 编码 is passed on as well, so
             ' 编码 should match UTF-8 for non-ASCII text.
-            Return New ZENRILIN.反射.XML序列化().从Byte数组反序列化(System.Text.Encoding.UTF8.GetBytes(XML), GetType(T), 编码)
+            Return New ZENRILIN.反射.XML序列化().反序列化(System.Text.Encoding.UTF8.GetBytes(XML), GetType(T), 编码)
         Catch ex As Exception
             Return Nothing
         End Try
@@ -29,7 +29,7 @@ Partial Public Module 神扩展
     Public Function 从文件路径反序列化_XML格式(Of T As Class)(文件路径 As String, 编码 As System.Text.Encoding) As T
         ' A missing file or unreadable XML returns Nothing instead of throwing.
         Try
-            Return New ZENRILIN.反射.XML序列化().从文件路径反序列化(文件路径, GetType(T), 编码)
+            Return New ZENRILIN.反射.XML序列化().反序列化(文件路径, GetType(T), 编码)
         Catch ex As Exception
             Return Nothing
         End Try
@@ -37,7 +37,7 @@ Partial Public Module 神扩展
     <System.Runtime.CompilerServices.Extension()> _
     Public Function 从Byte数组反序列化_XML格式(Of T As Class)(Bts As Byte(), 编码 As System.Text.Encoding) As T
         Try
-            Return New ZENRILIN.反射.XML序列化().从Byte数组反序列化(Bts, GetType(T), 编码)
+            Return New ZENRILIN.反射.XML序列化().反序列化(Bts, GetType(T), 编码)
         Catch ex As Exception
             Return Nothing
         End Try
@@ -82,10 +82,9 @@ Partial Public Module 神扩展
                 If Type.GetFields(标记).Length Then If 输出值类型 Then L.Add(8942.文本())
                 For Each FI As FieldInfo In Type.GetFields(标记)
                     If FI.FieldType.IsEnum Then
-                        Dim V As String = FI.GetValue(Obj).ToSexString
-                        ' When 枚举输出 is 值, the enum text is converted through 枚举值转微软解释 before
-                        ' formatting. Otherwise the name form is kept.
-                        If 枚举输出 = 神扩展.枚举输出方式.值 Then V = FI.GetValue(Obj).ToString.枚举值转微软解释().ToSexString
+                        Dim V As String = FI.GetValue(Obj).ToString
+                        ' When 枚举输出 is 值, the enum's number is written. Otherwise the name form is kept.
+                        If 枚举输出 = 神扩展.枚举输出方式.值 Then V = Convert.ToInt64(FI.GetValue(Obj)).ToString()
                         L.Add(String.Format(8978.文本(), If(输出值类型, String.Format(9014.文本(), FI.FieldType.Name, 566.文本()), ""), FI.Name, If(值自动加双引号, 3670.文本(), ""), V, If(值自动加双引号, 3670.文本(), "")))
                     Else
                         L.Add(String.Format(8978.文本(), If(输出值类型, String.Format(9014.文本(), FI.FieldType.Name, 566.文本()), ""), FI.Name, If(值自动加双引号, 3670.文本(), ""), FI.GetValue(Obj), If(值自动加双引号, 3670.文本(), "")))
@@ -98,8 +97,8 @@ Partial Public Module 神扩展
                 ' whole listing then ends in the Catch and returns "".
                 For Each PI As PropertyInfo In Type.GetProperties(标记)
                     If PI.PropertyType.IsEnum Then
-                        Dim V As String = PI.GetValue(Obj, Nothing).ToSexString
-                        If 枚举输出 = 神扩展.枚举输出方式.值 Then V = PI.GetValue(Obj, Nothing).ToString.枚举值转微软解释().ToSexString
+                        Dim V As String = PI.GetValue(Obj, Nothing).ToString
+                        If 枚举输出 = 神扩展.枚举输出方式.值 Then V = Convert.ToInt64(PI.GetValue(Obj, Nothing)).ToString()
                         L.Add(String.Format(8978.文本(), If(输出值类型, String.Format(9014.文本(), PI.PropertyType.Name, 566.文本()), ""), PI.Name, If(值自动加双引号, 3670.文本(), ""), V, If(值自动加双引号, 3670.文本(), "")))
                     Else
                         L.Add(String.Format(8978.文本(), If(输出值类型, String.Format(9014.文本(), PI.PropertyType.Name, 566.文本()), ""), PI.Name, If(值自动加双引号, 3670.文本(), ""), PI.GetValue(Obj, Nothing), If(值自动加双引号, 3670.文本(), "")))
@@ -134,7 +133,7 @@ Partial Public Module 神扩展
         Catch ex As Exception
             ' On any failure a debug popup is shown and an empty string is returned, so an empty
             ' result does not always mean there were no members.
-            ZENRILIN.调试.弹窗调试(ex.Message, "", 572.文本(), Nothing)
+            ZENRILIN.调试.信息框(ex.Message, "", 572.文本(), Nothing)
             Return ""
         End Try
     End Function
@@ -212,7 +211,7 @@ Partial Public Module 神扩展
     ''' </summary>
     <System.Runtime.CompilerServices.Extension()> _
     Public Sub 关闭窗体遮罩(宿主窗体 As Form)
-        ZENRILIN.窗体效果.关闭窗体遮罩(宿主窗体)
+        控件.Form窗体.关闭窗体遮罩(宿主窗体)
     End Sub
 
     ''' <summary>
@@ -220,7 +219,7 @@ Partial Public Module 神扩展
     ''' </summary>
     <System.Runtime.CompilerServices.Extension()> _
     Public Sub 关闭窗体遮罩(F As Form, 遮罩名称 As String)
-        ZENRILIN.窗体效果.关闭窗体遮罩(遮罩名称)
+        控件.Form窗体.关闭窗体遮罩(遮罩名称)
     End Sub
 
     ''' <summary>

@@ -286,7 +286,7 @@ Namespace ZENRILIN.神扩展
         End Function
 
         Public Function 当前程序路径() As String
-            Return CurrentProject.FilePath
+            Return System.Windows.Forms.Application.ExecutablePath
         End Function
     End Module
 End Namespace

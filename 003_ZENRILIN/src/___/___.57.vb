@@ -20,7 +20,7 @@ Partial Public Module 神扩展
         ' Every option, including a Nothing Act, is passed through unchanged. The returned task
         ' completes only when the text-overlay task does, and its exceptions surface to the
         ' caller.
-        Await 遮罩层.添加遮罩(宿主窗体).显示文字遮罩(显示文字, 文字颜色, 文字描边, 字体, 字体渲染, 遮罩暗度百分比, 淡入效果, 鼠标点击关闭遮罩, Act)
+        Await 控件.Form窗体.显示窗体遮罩(宿主窗体, 显示文字, 文字颜色, 文字描边, 字体, 字体渲染, 遮罩暗度百分比, 淡入效果, 鼠标点击关闭遮罩, Act)
     End Function
 
 

@@ -42,7 +42,7 @@ Partial Public Module 神扩展
                 Try
                     ' Each member has its own Try, so a member that fails to read or write is
                     ' skipped and copying goes on with the next one.
-                    C拷贝字段属性值到.ILEmit_PutValue(拷贝目标, 拷贝源Single.Name, 拷贝源Single.GetValue(拷贝源), 成员类型.所有)
+                    给内部成员赋值2(拷贝目标, 拷贝源Single.Name, 拷贝源Single.GetValue(拷贝源), 成员类型.所有)
                 Catch ex As Exception
                 End Try
             Next
@@ -52,7 +52,7 @@ Partial Public Module 神扩展
                 If 已拷贝属性或字段名称集合.Contains(拷贝源Single.Name.ToLower) Then Continue For
                 Try
                     ' The Nothing index means an indexed property throws here and is skipped.
-                    C拷贝字段属性值到.ILEmit_PutValue(拷贝目标, 拷贝源Single.Name, 拷贝源Single.GetValue(拷贝源, Nothing), 成员类型.所有)
+                    给内部成员赋值2(拷贝目标, 拷贝源Single.Name, 拷贝源Single.GetValue(拷贝源, Nothing), 成员类型.所有)
                 Catch ex As Exception
                 End Try
             Next

@@ -32,7 +32,7 @@ Partial Public Module 神扩展
     <Extension> Public Function 剪成圆形(源图 As Bitmap, Optional 向内缩进 As Integer = 0) As Bitmap
         ' The in-place circle cut runs on the value 克隆 returns. 源图 itself is never passed to
         ' 剪切成_圆形.
-        Dim 结果 As Bitmap = 源图.克隆()
+        Dim 结果 As Bitmap = 源图.克隆副本()
         结果.剪切成_圆形(向内缩进)
         Return 结果
     End Function
@@ -60,7 +60,7 @@ Partial Public Module 神扩展
     ''' <param name="限定宽度">限定此图片宽度</param>
     ''' <returns></returns>
     <Extension> Public Function 缩放到指定宽度并居中(源图 As Bitmap, 限定宽度 As Integer) As Bitmap
-        Return 源图.缩放图像并居中(限定宽度)
+        Return CT图形图像.ResizeToSquare(源图, 限定宽度)
     End Function
     ''' <summary>
     ''' 计算两张图片相似度
@@ -70,7 +70,7 @@ Partial Public Module 神扩展
     ''' <param name="容差0_200">指定两张相同的图片获取相似度也不能获取到100%，可以设置容差提高命中度</param>
     ''' <returns>返回0-100的整数</returns>
     <Extension> Public Function 对比相似度(源图 As Bitmap, 对比图 As Bitmap, 容差0_200 As Integer) As Single
-        Return 源图.获取相似度(对比图, 容差0_200)
+        Return 图形图像.对比相似度(源图, 对比图, 容差0_200)
     End Function
     ''' <summary>
     ''' 计算两张图片相似度
@@ -79,7 +79,7 @@ Partial Public Module 神扩展
     ''' <param name="对比图">要与源图获取相似度的对比图</param>
     ''' <returns>返回0-100的整数</returns>
     <Extension> Public Function 对比相似度(源图 As Bitmap, 对比图 As Bitmap) As Single
-        Return 源图.获取相似度(对比图)
+        Return 图形图像.对比相似度(源图, 对比图, 0)
     End Function
     ''' <summary>
     ''' 将两张图按位置进行对比，相同的颜色应用填充颜色
@@ -160,7 +160,7 @@ Partial Public Module 神扩展
     ''' <returns></returns>
     <Extension> Public Function 缩放到指定宽度并居中(源图 As Image, 限定宽度 As Integer) As Image
         ' The source object itself is handed to 缩放图像并居中; this layer makes no copy.
-        Return DirectCast(源图, Bitmap).缩放图像并居中(限定宽度)
+        Return CT图形图像.ResizeToSquare(源图, 限定宽度)
     End Function
     ''' <summary>
     ''' 计算两张图片相似度
@@ -172,7 +172,7 @@ Partial Public Module 神扩展
     <Extension> Public Function 对比相似度(源图 As Image, 对比图 As Image, 容差0_200 As Integer) As Single
         ' Both arguments are cast before any comparison starts. A non-Bitmap in either position
         ' throws instead of reaching the size check that returns 0.
-        Return DirectCast(源图, Bitmap).获取相似度(DirectCast(对比图, Bitmap), 容差0_200)
+        Return 图形图像.对比相似度(DirectCast(源图, Bitmap), DirectCast(对比图, Bitmap), 容差0_200)
     End Function
     ''' <summary>
     ''' 计算两张图片相似度
@@ -183,7 +183,7 @@ Partial Public Module 神扩展
     <Extension> Public Function 对比相似度(源图 As Image, 对比图 As Image) As Single
         ' As with the tolerance overload, both images are cast first, and a non-Bitmap in either
         ' position throws.
-        Return DirectCast(源图, Bitmap).获取相似度(DirectCast(对比图, Bitmap))
+        Return 图形图像.对比相似度(DirectCast(源图, Bitmap), DirectCast(对比图, Bitmap), 0)
     End Function
     ''' <summary>
     ''' 将两张图按位置进行对比，相同的颜色应用填充颜色
@@ -238,7 +238,7 @@ Partial Public Module 神扩展
     ''' <param name="行距">行距，可用于部分不规则的文本布局方式</param>
     ''' <returns></returns>
     <Extension> Public Function 获取绘制文字所需大小(G As Graphics, 要绘制的文本 As String, 字体 As Font, Optional 限制最大宽度 As Integer = Integer.MaxValue, Optional 行距 As Integer = 2) As Size
-        Return G.测量文本大小(要绘制的文本, 字体, 限制最大宽度, 行距)
+        Return CT图形图像.MeasureTextWithGraphics(G, 要绘制的文本, 字体, 限制最大宽度)
     End Function
     ''' <summary>
     ''' 获取绘制文字所需的大小
@@ -249,7 +249,7 @@ Partial Public Module 神扩展
     ''' <param name="行距">行距，可用于部分不规则的文本布局方式</param>
     ''' <returns></returns>
     <Extension> Public Function 获取绘制文字所需大小(要绘制的文本 As String, 字体 As Font, Optional 限制最大宽度 As Integer = Integer.MaxValue, Optional 行距 As Integer = 2) As Size
-        Return 要绘制的文本.临时创建图像测量文本大小(字体, 限制最大宽度, 行距)
+        Return CT图形图像.MeasureTextSize(要绘制的文本, 字体, 限制最大宽度)
     End Function
     ''' <summary>
     ''' 获取绘制彩色文字所需的大小，可用于智能判断日期时间的的大小
@@ -261,7 +261,7 @@ Partial Public Module 神扩展
     ''' <param name="行距">行距，可用于部分不规则的文本布局方式</param>
     ''' <returns></returns>
     <Extension> Public Function 获取绘制彩色文字所需大小(G As Graphics, 要绘制的文本 As String, 字体 As Font, Optional 限制最大宽度 As Integer = Integer.MaxValue, Optional 行距 As Integer = 2) As Size
-        Return G.MeasureStringColored(要绘制的文本, 字体, 限制最大宽度, 行距)
+        Return CT图形图像.MeasureColoredText(要绘制的文本, 字体, 限制最大宽度, 行距)
     End Function
     ''' <summary>
     ''' 计算图像的平均色
@@ -292,7 +292,7 @@ Partial Public Module 神扩展
     ''' <param name="描边颜色">文字描边的颜色</param>
     ''' <param name="对齐方式">文字的对齐方式</param>
     <Extension> Public Sub 绘制描边文字(G As Graphics, 要绘制的文字 As String, 字体 As Font, 要绘制的区域 As Rectangle, 文字颜色 As Color, 描边颜色 As Color, 对齐方式 As StringFormat)
-        G.DrawStringOutline(要绘制的文字, 字体, 要绘制的区域, 文字颜色, 描边颜色, 对齐方式)
+        CT图形图像.DrawShadowedText(G, 要绘制的文字, 字体, 要绘制的区域, 文字颜色, 描边颜色, 对齐方式)
     End Sub
     ''' <summary>
     ''' 将描边文字绘制至画布上
@@ -318,7 +318,7 @@ Partial Public Module 神扩展
     ''' <param name="文字颜色">文字最终颜色</param>
     ''' <param name="描边颜色">文字描边的颜色</param>
     <Extension> Public Sub 绘制描边文字(G As Graphics, 要绘制的文字 As String, 字体 As Font, 要绘制的区域 As Rectangle, 文字颜色 As Color, 描边颜色 As Color)
-        G.DrawStringOutline(要绘制的文字, 字体, 要绘制的区域, 文字颜色, 描边颜色)
+        CT图形图像.DrawOutlinedText(G, 要绘制的文字, 字体, 要绘制的区域, 文字颜色, 描边颜色)
     End Sub
     ''' <summary>
     ''' 将描边文字绘制至画布上
@@ -385,7 +385,7 @@ Partial Public Module 神扩展
         Dim G As Graphics = Graphics.FromImage(图像)
         ' The clip is exactly the bitmap's own rectangle from the origin. A 100×50 image clips to
         ' (0,0)-(100,50), and anything drawn past those edges is discarded.
-        G.Clip = New Region(New Rectangle(0, 0, 图像.宽, 图像.高))
+        G.Clip = New Region(New Rectangle(0, 0, 图像.宽度, 图像.高度))
         Return G
     End Function
     ''' <summary>
@@ -397,7 +397,7 @@ Partial Public Module 神扩展
         ' The shadow is added to a Clone, so the argument keeps its pixels. The overload with 偏移量
         ' differs only in passing the offset on.
         Dim 结果 As Bitmap = DirectCast(要应用投影特效的图像.Clone(), Bitmap)
-        结果.添加投影(影子大小, 影子浓度)
+        图形图像.投影(结果, 影子大小, 影子浓度, Point.Empty)
         Return 结果
     End Function
     ''' <summary>
@@ -412,7 +412,7 @@ Partial Public Module 神扩展
     <Extension> Public Function 外发光(要应用外发光的图像 As Bitmap, 光晕颜色 As Color, 光晕大小 As Integer, 光晕浓度 As Integer, Optional 挖空处理 As Boolean = False) As Bitmap
         ' Cloning into Format32bppArgb gives the result an alpha channel, whatever pixel format
         ' the source had.
-        Dim 结果 As Bitmap = 要应用外发光的图像.Clone(New Rectangle(0, 0, 要应用外发光的图像.宽 - 1, 要应用外发光的图像.高 - 1), PixelFormat.Format32bppArgb)
+        Dim 结果 As Bitmap = 要应用外发光的图像.Clone(New Rectangle(0, 0, 要应用外发光的图像.宽度 - 1, 要应用外发光的图像.高度 - 1), PixelFormat.Format32bppArgb)
         结果.添加外发光(光晕颜色, 光晕大小, 光晕浓度, 挖空处理)
         Return 结果
     End Function
@@ -424,7 +424,7 @@ Partial Public Module 神扩展
     ''' <returns></returns>
     <Extension> Public Function 投影(要应用投影特效的图像 As Bitmap, 影子大小 As Integer, 影子浓度 As Integer, 偏移量 As Point) As Bitmap
         Dim 结果 As Bitmap = DirectCast(要应用投影特效的图像.Clone(), Bitmap)
-        结果.添加投影(影子大小, 影子浓度, 偏移量)
+        图形图像.投影(结果, 影子大小, 影子浓度, 偏移量)
         Return 结果
     End Function
     ''' <summary>
@@ -436,7 +436,7 @@ Partial Public Module 神扩展
         ' The hollow shadow is also built on a Clone. The offset overload below keeps the same
         ' order.
         Dim 结果 As Bitmap = DirectCast(要应用挖空投影特效的图像.Clone(), Bitmap)
-        结果.添加挖空投影(影子大小, 影子浓度)
+        图形图像.挖空投影(结果, 影子大小, 影子浓度)
         Return 结果
     End Function
     ''' <summary>
@@ -446,7 +446,7 @@ Partial Public Module 神扩展
     ''' <returns></returns>
     <Extension> Public Function 挖空投影(要应用挖空投影特效的图像 As Bitmap, 影子大小 As Integer, 影子浓度 As Integer, 偏移量 As Point) As Bitmap
         Dim 结果 As Bitmap = DirectCast(要应用挖空投影特效的图像.Clone(), Bitmap)
-        结果.添加挖空投影(影子大小, 影子浓度, 偏移量)
+        图形图像.挖空投影(结果, 影子大小, 影子浓度, 偏移量)
         Return 结果
     End Function
     ''' <summary>
@@ -459,7 +459,7 @@ Partial Public Module 神扩展
         ' Unlike the other effects here, no copy is taken. 结果 is the caller's bitmap itself, so
         ' 应用模糊 changes the input and the same instance comes back.
         Dim 结果 As Bitmap = 要应用模糊特效的图像
-        结果.应用模糊(模糊半径)
+        CT图形图像.CompressBitmap(结果, 模糊半径)
         Return 结果
     End Function
     ''' <summary>
@@ -482,7 +482,7 @@ Partial Public Module 神扩展
     ''' <returns></returns>
     <Extension> Public Function 灰度(要应用灰度特效的图像 As Bitmap) As Bitmap
         Dim 结果 As Bitmap = DirectCast(要应用灰度特效的图像.Clone(), Bitmap)
-        结果.转灰度()
+        CT图形图像.ToGrayscale(结果)
         Return 结果
     End Function
     ''' <summary>
@@ -497,7 +497,7 @@ Partial Public Module 神扩展
         ' Tinting happens on a Clone. 浓度 is passed through unclamped, so the rule that 0 means the
         ' original image depends on 应用染色.
         Dim 结果 As Bitmap = DirectCast(要染色的图像.Clone(), Bitmap)
-        结果.应用染色(要染的颜色, 模式, 浓度)
+        CT图形图像.Tint(结果, 要染的颜色, CType(模式, CT图形图像.染色模式), 浓度)
         Return 结果
     End Function
     ''' <summary>
