@@ -20,4 +20,23 @@ Public Class ZenRestTests
         Assert.False(c.编译到文件("public class A{", p))
         Assert.NotEmpty(c.错误信息)
     End Sub
+
+    ''' <summary>J15: an edition name converts to its preset, whose code and name read the fields the preset fills.</summary>
+    <Fact>
+    Public Sub EditionNameConvertsToPreset()
+        Dim v As 语言和版本.次版本 = "零售版"
+        Assert.Equal("Retail", v.标识)
+        Assert.Equal("Retail(零售版)", v.ToString())
+    End Sub
+
+    ''' <summary>J14: the OEM maker is written to and read from HKLM\...\services\OEMINFO (Mono keeps the hive in files).</summary>
+    <Fact>
+    Public Sub OemMakerGoesToRegistry()
+        Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SYSTEM\CurrentControlSet\services\OEMINFO").Close()
+        系统信息.OEM信息.制造商 = "TestCo"
+        Using k = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SYSTEM\CurrentControlSet\services\OEMINFO")
+            Assert.Equal("TestCo", k.GetValue("制造商"))
+        End Using
+        Assert.Equal("TestCo", 系统信息.OEM信息.制造商)
+    End Sub
 End Class
