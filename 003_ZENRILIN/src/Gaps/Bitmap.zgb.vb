@@ -291,5 +291,32 @@ Partial Public Module 神扩展
         逐像素处理(图像, Function(C, x, y) Color.FromArgb(C.A, 限幅(C.R * kR), 限幅(C.G * kG), 限幅(C.B * kB)))
     End Sub
 
+    ''' <summary>
+    ''' The in-place steps the copying wrappers of _Net.____.__.__.vb run on their copy.
+    ''' </summary>
+    Friend Sub 应用反色(图像 As Bitmap)
+        逐像素处理(图像, Function(C, x, y) Color.FromArgb(C.A, 255 - C.R, 255 - C.G, 255 - C.B))
+    End Sub
+
+    ''' <summary>
+    ''' Pixels whose channels are within 色彩容差百分比 % of 选定的颜色 become 替换成颜色; the alpha is compared and
+    ''' replaced only with 处理透明通道.
+    ''' </summary>
+    Friend Sub 应用替换颜色(图像 As Bitmap, 选定的颜色 As Color, 替换成颜色 As Color, 色彩容差百分比 As Double, 处理透明通道 As Boolean)
+        Dim 容差 = 255 * Math.Max(0, 色彩容差百分比) / 100
+        逐像素处理(图像, Function(C, x, y)
+                             Dim 近 = Math.Abs(CInt(C.R) - 选定的颜色.R) <= 容差 AndAlso Math.Abs(CInt(C.G) - 选定的颜色.G) <= 容差 AndAlso Math.Abs(CInt(C.B) - 选定的颜色.B) <= 容差 AndAlso (Not 处理透明通道 OrElse Math.Abs(CInt(C.A) - 选定的颜色.A) <= 容差)
+                             If Not 近 Then Return C
+                             Return If(处理透明通道, 替换成颜色, Color.FromArgb(C.A, 替换成颜色))
+                         End Function)
+    End Sub
+
+    ''' <summary>
+    ''' Multiplies the red, green and blue channels by the given percentages (100 keeps a channel).
+    ''' </summary>
+    Friend Sub 应用调整色调(图像 As Bitmap, 红色百分比 As Double, 绿色百分比 As Double, 蓝色百分比 As Double)
+        逐像素处理(图像, Function(C, x, y) Color.FromArgb(C.A, 限幅(C.R * 红色百分比 / 100), 限幅(C.G * 绿色百分比 / 100), 限幅(C.B * 蓝色百分比 / 100)))
+    End Sub
+
 End Module
 End Namespace

@@ -16,5 +16,16 @@ Partial Public Module 神扩展
                          End Function)
     End Sub
 
+    ''' <summary>
+    ''' Keeps only the chosen channels (黄 = red and green, 粉 = red and blue, 青 = green and blue) and
+    ''' sets the others to 0.
+    ''' </summary>
+    Friend Sub 应用保留色彩通道(图像 As Bitmap, 通道 As 图形图像.色彩通道)
+        Dim 红 = 通道 = 图形图像.色彩通道.红 OrElse 通道 = 图形图像.色彩通道.黄 OrElse 通道 = 图形图像.色彩通道.粉
+        Dim 绿 = 通道 = 图形图像.色彩通道.绿 OrElse 通道 = 图形图像.色彩通道.黄 OrElse 通道 = 图形图像.色彩通道.青
+        Dim 蓝 = 通道 = 图形图像.色彩通道.蓝 OrElse 通道 = 图形图像.色彩通道.粉 OrElse 通道 = 图形图像.色彩通道.青
+        逐像素处理(图像, Function(C, x, y) Color.FromArgb(C.A, If(红, C.R, 0), If(绿, C.G, 0), If(蓝, C.B, 0)))
+    End Sub
+
 End Module
 End Namespace

@@ -28,7 +28,7 @@ Partial Public Module 神扩展
     ''' <param name="要应用反色特效的图像">要应用反色特效的图像</param>
     <Extension()> Public Function 反色(要应用反色特效的图像 As Bitmap) As Bitmap
         Dim N As Bitmap = 要应用反色特效的图像.克隆副本
-        N.反色()
+        应用反色(N)
         Return N
     End Function
     ''' <summary>
@@ -43,7 +43,7 @@ Partial Public Module 神扩展
         ' always runs on 32-bit pixels that have an alpha channel. The rectangle covers the whole
         ' image.
         Dim 图像 As Bitmap = 要应用替换颜色的图像.克隆副本(New Rectangle(0, 0, 要应用替换颜色的图像.宽度, 要应用替换颜色的图像.高度), PixelFormat.Format32bppArgb)
-        图像.替换颜色(选定的颜色, 替换成颜色, 色彩容差百分比, 处理透明通道)
+        应用替换颜色(图像, 选定的颜色, 替换成颜色, 色彩容差百分比, 处理透明通道)
         Return 图像
     End Function
     ''' <summary>
@@ -52,7 +52,7 @@ Partial Public Module 神扩展
     ''' <param name="要应用保留色彩通道特效的图像">要应用保留色彩通道特效的图像</param>
     <Extension()> Public Function 保留色彩通道(要应用保留色彩通道特效的图像 As Bitmap, 要保留的色彩通道 As 图形图像.色彩通道) As Bitmap
         Dim N As Bitmap = 要应用保留色彩通道特效的图像.克隆副本
-        N.保留色彩通道(要保留的色彩通道)
+        应用保留色彩通道(N, 要保留的色彩通道)
         Return N
     End Function
     ''' <summary>
@@ -80,7 +80,7 @@ Partial Public Module 神扩展
     ''' <returns>返回调整过颜色的<see cref="Bitmap"></see>图像</returns>
     <Extension()> Public Function 调整色调(要调整色调的图像 As Bitmap, 红色百分比 As Double, 绿色百分比 As Double, 蓝色百分比 As Double) As Bitmap
         Dim N As Bitmap = 要调整色调的图像.克隆副本
-        N.调整色调(红色百分比, 绿色百分比, 蓝色百分比)
+        应用调整色调(N, 红色百分比, 绿色百分比, 蓝色百分比)
         Return N
     End Function
 
@@ -95,7 +95,7 @@ Partial Public Module 神扩展
         ' Resizing is applied to a clone, so the returned bitmap has the new size while the source
         ' keeps its own.
         Dim N As Bitmap = 要调整大小的图像.克隆副本()
-        N.调整大小(指定新的大小)
+        CT图形图像.ResizeImage(N, 指定新的大小.Width, 指定新的大小.Height)
         Return N
     End Function
     ''' <summary>
@@ -105,7 +105,7 @@ Partial Public Module 神扩展
     ''' <param name="倍率">倍率</param>
     <Extension()> Public Function 调整大小(要调整大小的图像 As Bitmap, 倍率 As Double) As Bitmap
         Dim N As Bitmap = 要调整大小的图像.克隆副本()
-        N.调整大小(倍率)
+        CT图形图像.ResizeImage(N, CInt(N.Width * 倍率), CInt(N.Height * 倍率))
         Return N
     End Function
 #End Region
@@ -337,7 +337,7 @@ Partial Public Module 神扩展
     ''' <param name="要调整亮度的图像">要调整亮度的图像</param>
     <Extension()> Public Function 更改亮度(要调整亮度的图像 As Image, 亮度值_负128到128 As Integer) As Image
         Dim N As Bitmap = CType(要调整亮度的图像.Clone(), Image)
-        N.更改亮度(亮度值_负128到128)
+        CT图形图像.AdjustBrightness(N, 亮度值_负128到128)
         Return N
     End Function
     ''' <summary>
@@ -345,7 +345,7 @@ Partial Public Module 神扩展
     ''' </summary>
     <Extension()> Public Function 反色(要应用反色特效的图像 As Image) As Image
         Dim N As Bitmap = CType(要应用反色特效的图像.Clone(), Image)
-        N.反色()
+        应用反色(N)
         Return N
     End Function
     ''' <summary>
@@ -359,7 +359,7 @@ Partial Public Module 神扩展
         ' Unlike the Bitmap overload, this one casts first, so the Image must be a Bitmap. The
         ' copy is again forced to Format32bppArgb, covering the full Width×Height.
         Dim 图像 As Bitmap = CType(要应用替换颜色的图像, Bitmap).克隆副本(New Rectangle(0, 0, 要应用替换颜色的图像.Width, 要应用替换颜色的图像.Height), PixelFormat.Format32bppArgb)
-        图像.替换颜色(选定的颜色, 替换成颜色, 色彩容差百分比, 处理透明通道)
+        应用替换颜色(图像, 选定的颜色, 替换成颜色, 色彩容差百分比, 处理透明通道)
         ' A new 32bppArgb bitmap is returned, separate from the input, and the caller owns it.
         Return 图像
     End Function
