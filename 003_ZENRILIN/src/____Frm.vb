@@ -24,13 +24,13 @@ Class 数值编辑Frm
 
     Private Sub 数值编辑Frm_Load(sender As Object, e As EventArgs) Handles Me.Load
         Me.TopMost = True
-        Me.设置对话按钮(Me.Button2, Me.Button1, Nothing)
+        神扩展.神扩展.设置对话按钮(Me, Me.Button2, Me.Button1, Nothing)
     End Sub
 
     Private Sub 数值编辑Frm_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         Me.NumericUpDown1.Focus()
         Me.NumericUpDown1.Select()
-        Me.应用控件样式(True, True, New Type() {GetType(Button), GetType(NumericUpDown)}, Nothing)
+        神扩展.神扩展.设置鼠标拖动(Me, True, True, New Type() {GetType(Button), GetType(NumericUpDown)}, Nothing)
     End Sub
 
     Private Sub 数值编辑Frm_限制整数(sender As Object, e As KeyEventArgs) Handles NumericUpDown1.KeyDown

@@ -4,7 +4,7 @@ Namespace ZENRILIN.神扩展
 
     ''' <summary>
     ''' Members of 神扩展 called by 解析转换 (Bytes解析包, 字符与拼音), 反射.序列化
-    ''' (files ____.37/38.vb, _____.vb) and written nowhere else.
+    ''' (files ____.37/38.vb, _____.vb) and 数值编辑Frm (____Frm.vb) and written nowhere else.
     ''' </summary>
     Partial Public Module 神扩展
 
@@ -44,6 +44,18 @@ Namespace ZENRILIN.神扩展
         Public Function 消息拼接(ParamArray 部分 As Object()) As String
             Return String.Join(", ", 部分.Select(Function(x) If(x Is Nothing, "", x.ToString())))
         End Function
+
+        ''' <summary>对话框的按钮：确定按钮 响应 Enter，取消按钮 响应 Esc，关闭按钮 (可为 Nothing) 点击时以 Cancel 关闭窗体</summary>
+        <Extension> Public Sub 设置对话按钮(F As Form, 确定按钮 As IButtonControl, 取消按钮 As IButtonControl, 关闭按钮 As Control)
+            F.AcceptButton = 确定按钮
+            F.CancelButton = 取消按钮
+            If 关闭按钮 IsNot Nothing Then
+                AddHandler 关闭按钮.Click, Sub()
+                                           F.DialogResult = DialogResult.Cancel
+                                           F.Close()
+                                       End Sub
+            End If
+        End Sub
 
     End Module
 
