@@ -108,7 +108,7 @@ Partial Public Module DORVAZO
             Arr = INI字符串.分割成数组(True, True)
             Arr.遍历(
                 Sub(Item)
-                    添加或设置(Item.提取指定字符串之前("="), Item.提取指定字符串之后("="))
+                    添加或设置(Item.提取指定字符串之前("="), CType(Convert.ChangeType(Item.提取指定字符串之后("="), GetType(值类型)), 值类型))
                 End Sub
             )
         End Sub
