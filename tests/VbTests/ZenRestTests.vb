@@ -39,4 +39,13 @@ Public Class ZenRestTests
         End Using
         Assert.Equal("TestCo", 系统信息.OEM信息.制造商)
     End Sub
+
+    ''' <summary>J7: bytes from the binary serializer read back through 反序列化(Byte()) (its DS-header check passes plain data on).</summary>
+    <Fact>
+    Public Sub BinaryBytesDeserializeBack()
+        Dim s As New 反射.序列化
+        Dim back = CType(s.反序列化(s.序列化对象(New List(Of String) From {"a", "b"})), List(Of String))
+        Assert.Equal({"a", "b"}, back)
+        Assert.Null(s.反序列化(New Byte() {}))
+    End Sub
 End Class
