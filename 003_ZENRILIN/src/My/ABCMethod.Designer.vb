@@ -1,9 +1,11 @@
 Option Strict On
 Option Explicit On
 
-' The resource set ABCMethod: 拼音字符 is the pinyin table (a DS-format IniDictionary(Of String()),
-' read by 解析转换.字符与拼音). The source does not ship it and it is not built here, so the
-' resource set is absent and 拼音字符 throws MissingManifestResourceException.
+' The resource set ABCMethod (My/ABCMethod.resx). 拼音字符 is the pinyin table 解析转换.字符与拼音 reads: a
+' DS-format IniDictionary(Of String()) from each CJK character (U+4E00-U+9FFF) to its readings. The
+' table ships as plain text, My/Resources/拼音字符.txt, one "字=reading,reading" line per character
+' (readings without tone marks, ü as v), taken from the Unihan database's kMandarin and
+' kHanyuPinyin fields; this property builds the DS-format bytes from it.
 Namespace My.Resources
 
     <Global.System.Diagnostics.DebuggerNonUserCodeAttribute()>
@@ -22,7 +24,13 @@ Namespace My.Resources
 
         Friend Shared ReadOnly Property 拼音字符() As Byte()
             Get
-                Return CType(ResourceManager.GetObject("拼音字符"), Byte())
+                Dim 表 As New Global.ZENRILIN.神扩展.DORVAZO.IniDictionary(Of String())
+                Dim 项集合 As Global.System.Collections.Generic.ICollection(Of Global.ZENRILIN.神扩展.DORVAZO.键值(Of String())) = 表
+                For Each 行 As String In ResourceManager.GetString("拼音字符").Split({ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries)
+                    Dim i As Integer = 行.IndexOf("="c)
+                    项集合.Add(New Global.ZENRILIN.神扩展.DORVAZO.键值(Of String()) With {.键名称 = 行.Substring(0, i), .值 = 行.Substring(i + 1).Split(","c)})
+                Next
+                Return Global.ZENRILIN.神扩展.神扩展.序列化成Bytes数组_DS格式(表)
             End Get
         End Property
 
