@@ -80,8 +80,9 @@ Partial Friend Class CALNONOR
         ' The pending flag is cleared after the paint, so links are refreshed at most once per
         ' request.
         _hasPendingLinks = False
+        ' Outside a layout pass the size follows what was just drawn (_bottomY).
         If Not _isBorderVisible Then
-            Invalidate()
+            ApplyLayout()
         End If
     End Sub
 

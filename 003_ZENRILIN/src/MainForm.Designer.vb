@@ -95,7 +95,7 @@ Partial Class MainForm
         Me.按钮1.Size = New System.Drawing.Size(381, 54)
         Me.按钮1.TabIndex = 2
         Me.按钮1.Text = "按钮1"
-        Me.按钮1.图标 = Nothing
+        Me.按钮1.SetImage(Nothing)
         Me.按钮1.说明 = "说明1"
         '
         '按钮2
@@ -106,7 +106,7 @@ Partial Class MainForm
         Me.按钮2.Size = New System.Drawing.Size(381, 54)
         Me.按钮2.TabIndex = 2
         Me.按钮2.Text = "按钮2"
-        Me.按钮2.图标 = Nothing
+        Me.按钮2.SetImage(Nothing)
         Me.按钮2.说明 = "说明2"
         '
         'CALNONOR1
@@ -151,14 +151,14 @@ Partial Class MainForm
         Me.DS容器1.Name = "DS容器1"
         Me.DS容器1.Size = New System.Drawing.Size(432, 70)
         Me.DS容器1.TabIndex = 0
-        Me.DS容器1.背景偏移 = New System.Drawing.Point(0, 0)
-        Me.DS容器1.背景图像 = Nothing
+        Me.DS容器1.SetOffset(New System.Drawing.Point(0, 0))
+        Me.DS容器1.SetImage(Nothing)
         Me.DS容器1.圆角.BottomLeft = 0
         Me.DS容器1.圆角.BottomRight = 0
         Me.DS容器1.圆角.TopLeft = 0
         Me.DS容器1.圆角.TopRight = 0
         Me.DS容器1.渐变起始色 = System.Drawing.Color.Empty
-        Me.DS容器1.渐变结束色 = System.Drawing.Color.Empty
+        Me.DS容器1.GradientColor = System.Drawing.Color.Empty
         Me.DS容器1.边框宽度 = 1.0!
         '
         'CALNONOR2
@@ -314,7 +314,7 @@ Partial Class MainForm
         Me.按钮3.Size = New System.Drawing.Size(381, 42)
         Me.按钮3.TabIndex = 5
         Me.按钮3.Text = "按钮3"
-        Me.按钮3.图标 = Nothing
+        Me.按钮3.SetImage(Nothing)
         '
         '按钮4
         '
@@ -324,7 +324,7 @@ Partial Class MainForm
         Me.按钮4.Size = New System.Drawing.Size(381, 42)
         Me.按钮4.TabIndex = 4
         Me.按钮4.Text = "按钮4"
-        Me.按钮4.图标 = Nothing
+        Me.按钮4.SetImage(Nothing)
         '
         '文本框4
         '
@@ -446,14 +446,14 @@ Partial Class MainForm
         Me.DS容器2.Name = "DS容器2"
         Me.DS容器2.Size = New System.Drawing.Size(432, 70)
         Me.DS容器2.TabIndex = 1
-        Me.DS容器2.背景偏移 = New System.Drawing.Point(0, 0)
-        Me.DS容器2.背景图像 = Nothing
+        Me.DS容器2.SetOffset(New System.Drawing.Point(0, 0))
+        Me.DS容器2.SetImage(Nothing)
         Me.DS容器2.圆角.BottomLeft = 0
         Me.DS容器2.圆角.BottomRight = 0
         Me.DS容器2.圆角.TopLeft = 0
         Me.DS容器2.圆角.TopRight = 0
         Me.DS容器2.渐变起始色 = System.Drawing.Color.Empty
-        Me.DS容器2.渐变结束色 = System.Drawing.Color.Empty
+        Me.DS容器2.GradientColor = System.Drawing.Color.Empty
         Me.DS容器2.边框宽度 = 1.0!
         '
         'CALNONOR7

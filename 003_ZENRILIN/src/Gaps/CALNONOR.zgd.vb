@@ -24,10 +24,6 @@ Namespace ZENRILIN
         End Property
 
         ''' <summary>Corner radii and border width the designer sets; the label draws neither.</summary>
-        Public Class 圆角半径
-            Public TopLeft, TopRight, BottomLeft, BottomRight As Integer
-        End Class
-
         <Browsable(False)>
         Public ReadOnly Property 圆角 As New 圆角半径
         Public Property 边框宽度 As Single = 1.0!
