@@ -1,7 +1,18 @@
+Imports System.Net
+Imports Microsoft.Win32
 Imports ZENRILIN.神扩展
 
-''' <summary>ZENRILIN 神扩展 part 1 jobs: date text (J25).</summary>
+''' <summary>ZENRILIN 神扩展 part 1 jobs: strings (J23), date text (J25), crypto and checksums (J26), download (J27), registry (J28).</summary>
 Public Class ZenExt1Tests
+    ''' <summary>J23: the text between two markers, every such text, and a Name=Value lookup.</summary>
+    <Fact>
+    Public Sub ExtractsTextBetweenMarkers()
+        Assert.Equal("x", "a[x]b".提取中间文本("[", "]"))
+        Assert.Equal({"1", "2"}, "[1][2]".提取所有中间文本("[", "]"))
+        Assert.Equal("v", {"a=1", "k=v"}.提取值("k"))
+        Assert.Equal("", "abc".提取中间文本("[", "]"))
+    End Sub
+
     ''' <summary>J25: 24-hour text pads every part; 12-hour text shifts the hour and pads nothing; "年" always pads.</summary>
     <Fact>
     Public Sub DateTextPadsOnlyIn24HourMode()
@@ -9,5 +20,47 @@ Public Class ZenExt1Tests
         Assert.Equal("2024-03-05 14:07:09.007", d.年月日时分秒(包含毫秒部分:=True))
         Assert.Equal("2024-3-5 2:7:9", d.年月日时分秒(使用24小时制:=False))
         Assert.Equal("2024年03月05日", d.年月日("年", False))
+    End Sub
+
+    ''' <summary>J26: DES round trip, CRC16 (0x1021) appended high byte first, and the compressed encrypted form round trip.</summary>
+    <Fact>
+    Public Sub CryptoAndChecksumsRoundTrip()
+        Assert.Equal("abc", DES对称解密(DES对称加密("abc", "12345678", "12345678"), "12345678", "12345678"))
+        Assert.Equal(New Byte() {1, 2, 3, &H61, &H31}, 追加CRC16校验(New Byte() {1, 2, 3}))
+        Dim data As Byte() = {1, 2, 3, 4}
+        Dim sealed = 压缩加密(Of Byte())(data)
+        Assert.NotEqual(&H1F, CInt(sealed(0)))
+        Assert.Equal(data, 解压缩解密(Of Byte())(sealed))
+    End Sub
+
+    ''' <summary>J27: the download extension sends the parameters as the query of the address.</summary>
+    <Fact>
+    Public Sub DownloadSendsParametersAsQuery()
+        Dim port = New Random().Next(20000, 40000)
+        Using server As New HttpListener
+            server.Prefixes.Add($"http://127.0.0.1:{port}/")
+            server.Start()
+            Dim reply = Threading.Tasks.Task.Run(Sub()
+                                                     Dim c = server.GetContext()
+                                                     Dim b = Text.Encoding.UTF8.GetBytes(c.Request.Url.Query)
+                                                     c.Response.OutputStream.Write(b, 0, b.Length)
+                                                     c.Response.Close()
+                                                 End Sub)
+            Assert.Equal("?a=1&b=x+y", $"http://127.0.0.1:{port}/q".从网址下载字符串(New 请求参数("a", "1"), New 请求参数("b", "x y")))
+            reply.Wait(5000)
+        End Using
+    End Sub
+
+    ''' <summary>J28: a value written under an existing key reads back; a missing key is not created.</summary>
+    <Fact>
+    Public Sub RegistryValueRoundTrip()
+        Registry.CurrentUser.CreateSubKey("Software\ZenExt1Test").Close()
+        Try
+            Assert.True(写注册表值(RegistryHive.CurrentUser, "Software\ZenExt1Test", "v", 1))
+            Assert.Equal(1, CInt(读注册表值(RegistryHive.CurrentUser, "Software\ZenExt1Test", "v")))
+            Assert.False(写注册表值(RegistryHive.CurrentUser, "Software\ZenExt1Test\Missing", "v", 1))
+        Finally
+            Registry.CurrentUser.DeleteSubKeyTree("Software\ZenExt1Test")
+        End Try
     End Sub
 End Class
