@@ -29,14 +29,14 @@ Partial Public Class 解析转换
 					Case 0
 						' This is a substring match on the readings, not a prefix match, so "an"
 						' also picks up characters read "huan".
-						Dim fa = PinyinTable.提取(Function(x) x.值.Any(Function(p) p.Contains(拼音文本)))
+						Dim fa = PinyinTable.提取键值(Function(x) x.值.Any(Function(p) p.Contains(拼音文本)))
 						If fa Is Nothing Then Return Nothing
 						fa.遍历(Sub(x) 结果.添加(x.键名称, False))
 					Case Is < 0
 						Throw New Exception("Bytes解析包.变量定义发生参数冲突")
 					Case Else
 						拼音文本 = If(包含拼音长度 >= 拼音文本.Length, 拼音文本, 拼音文本.Substring(0, 包含拼音长度))
-						Dim fa = PinyinTable.提取(Function(x) x.值.Any(Function(p) p.Contains(拼音文本)))
+						Dim fa = PinyinTable.提取键值(Function(x) x.值.Any(Function(p) p.Contains(拼音文本)))
 						If fa Is Nothing Then Return Nothing
 						fa.遍历(Sub(x) 结果.添加(x.键名称, False))
 				End Select

@@ -48,4 +48,53 @@ Public Class ZenRestTests
         Assert.Equal({"a", "b"}, back)
         Assert.Null(s.反序列化(New Byte() {}))
     End Sub
+
+    Public Class Sample
+        Public A As Integer = 1
+        Public D As Date = New Date(2024, 1, 2, 3, 4, 5, DateTimeKind.Utc)
+    End Class
+
+    ''' <summary>J4: readings of a character from the shipped pinyin table, prefix test, and characters by reading.</summary>
+    <Fact>
+    Public Sub PinyinOfCharacterAndCharactersOfPinyin()
+        Assert.Equal({"zhong"}, 解析转换.字符与拼音.字符转拼音("中"c))
+        Assert.True(解析转换.字符与拼音.字符拼音以指定拼音开头("中"c, " ZH "))
+        Assert.Contains("中", 解析转换.字符与拼音.获取包含拼音的字符列表("zhong"))
+    End Sub
+
+    ''' <summary>J6: a parser takes its byte slice and converts it; a parser whose trigger fails reads Nothing for that packet.</summary>
+    <Fact>
+    Public Sub FrameParserSlicesConvertsAndHonoursTrigger()
+        Dim p As New 解析转换.Bytes解析包
+        p.添加解析器("v", 2, 2, Function(b) BitConverter.ToInt16(b, 0))
+        p.添加解析器("t", 0, 1, Function(b) b(0) = 9, Function(b) b(0))
+        p.解析数据(New Byte() {0, 0, 1, 0})
+        Assert.Equal("1", p("v"))
+        Assert.Null(p("t"))
+        Assert.Throws(Of Exception)(Sub() p.添加解析器("v", 0, 1, Function(b) b(0)))
+    End Sub
+
+    ''' <summary>J7: JSON text of an object with its date written as a plain local date with milliseconds.</summary>
+    <Fact>
+    Public Sub JsonWritesPlainDates()
+        Dim d = New Date(2024, 1, 2, 3, 4, 5, DateTimeKind.Utc).ToLocalTime().ToString("yyyy-MM-dd HH:mm:ss.fff")
+        Assert.Equal("{""A"":1,""D"":""" & d & """}", 反射.Json序列化.序列化(New Sample))
+    End Sub
+
+    ''' <summary>J9: the object monitor raises its event when a watched field changes.</summary>
+    <Fact>
+    Public Sub ObjectMonitorReportsChangedField()
+        Dim m As New 反射.对象监视器
+        Dim n As Integer
+        AddHandler m.字段或属性值已更改, Sub() Threading.Interlocked.Increment(n)
+        Dim f As New Sample
+        m.Add(f)
+        Dim 之前 = n
+        f.A = 5
+        Dim t = Date.Now
+        While n = 之前 AndAlso (Date.Now - t).TotalSeconds < 5
+            Threading.Thread.Sleep(20)
+        End While
+        Assert.True(n > 之前)
+    End Sub
 End Class
