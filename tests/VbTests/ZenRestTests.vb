@@ -97,4 +97,19 @@ Public Class ZenRestTests
         End While
         Assert.True(n > 之前)
     End Sub
+
+    ''' <summary>J18: a tree bound to a folder lists its subfolders; expanding one loads its own subfolders in place of the placeholder.</summary>
+    <Fact>
+    Public Sub TreeBoundToFolderLoadsSubfoldersOnExpand()
+        Dim root = IO.Path.Combine(IO.Path.GetTempPath(), "zen_rest_tv_" & Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(IO.Path.Combine(root, "a", "x"))
+        IO.Directory.CreateDirectory(IO.Path.Combine(root, "b"))
+        Dim T As New TreeView With {.PathSeparator = "/"}
+        控件.TreeView控件.将节点绑定到文件系统(T, root, True)
+        Assert.Contains(root & "/b", 控件.TreeView控件.导出TreeView节点(T))
+        控件.TreeView控件.添加路径节点到TreeView(T, root & "/a").Expand()
+        Dim 节点 = 控件.TreeView控件.导出TreeView节点(T)
+        Assert.Contains(root & "/a/x", 节点)
+        Assert.DoesNotContain(root & "/a/", 节点)
+    End Sub
 End Class

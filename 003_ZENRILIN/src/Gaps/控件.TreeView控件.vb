@@ -17,10 +17,14 @@ Partial Public Class 控件
             Return Nothing
         End Function
 
-        ''' <summary>每个文件夹路径按 PathSeparator 分段加成节点 (已有的段沿用)</summary>
+        ''' <summary>
+        ''' 每个文件夹路径按 PathSeparator 分段加成节点 (已有的段沿用)；有子文件夹的节点先挂一个空的占位子节点，
+        ''' 使它可以展开，展开时 (OnNodeBeforeExpand) 占位节点被清除并换成子文件夹
+        ''' </summary>
         Private Shared Sub AddDirectoryNodes(T As TreeView, 文件夹列表 As IEnumerable(Of String))
             For Each 文件夹 In 文件夹列表
-                添加路径节点到TreeView(T, 文件夹)
+                Dim 节点 = 添加路径节点到TreeView(T, 文件夹)
+                If 节点 IsNot Nothing AndAlso 节点.Nodes.Count = 0 AndAlso IO.Directory.EnumerateDirectories(文件夹).Any() Then 节点.Nodes.Add("")
             Next
         End Sub
 
