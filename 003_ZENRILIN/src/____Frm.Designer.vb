@@ -58,7 +58,7 @@ Partial Class 数值编辑Frm
         '
         'Button2
         '
-        Me.Button2.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.Button2.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Button2.Location = New System.Drawing.Point(67, 142)
         Me.Button2.Name = "Button2"
         Me.Button2.Size = New System.Drawing.Size(99, 35)

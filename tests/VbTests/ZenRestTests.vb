@@ -112,4 +112,30 @@ Public Class ZenRestTests
         Assert.Contains(root & "/a/x", 节点)
         Assert.DoesNotContain(root & "/a/", 节点)
     End Sub
+
+    ''' <summary>J17: the number editor dialog, given 7 and confirmed with its OK button, hands back 7.</summary>
+    <Fact>
+    Public Sub NumberEditorReturnsConfirmedValue()
+        Dim 编辑器 As New 神扩展.神扩展.数值编辑器("数量", 0D, 10D)
+        Dim 结果 As DialogResult
+        Using t As New Timer With {.Interval = 100}
+            Dim 开始 = Date.Now
+            AddHandler t.Tick, Sub()
+                                   For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                       Dim 数值框 = f.Controls.Find("NumericUpDown1", True).OfType(Of NumericUpDown)().FirstOrDefault()
+                                       If 数值框 IsNot Nothing Then
+                                           t.Stop()
+                                           数值框.Value = 7
+                                           f.AcceptButton.PerformClick()
+                                       ElseIf (Date.Now - 开始).TotalSeconds > 10 Then
+                                           f.Close()
+                                       End If
+                                   Next
+                               End Sub
+            t.Start()
+            结果 = 编辑器.ShowDialog()
+        End Using
+        Assert.Equal(DialogResult.OK, 结果)
+        Assert.Equal(7D, 编辑器.编辑后的数值)
+    End Sub
 End Class
