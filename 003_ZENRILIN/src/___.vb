@@ -331,6 +331,8 @@ Public Class 遮罩层
             If beforeShow IsNot Nothing Then
                 Await beforeShow.Invoke(Me)
             End If
+            ' Shown modal to the owner: the task ends when the mask is closed.
+            Me.ShowDialog(ownerForm)
         Catch ex As Exception
         End Try
     End Function
@@ -360,6 +362,8 @@ Public Class 遮罩层
             If beforeShow IsNot Nothing Then
                 Await beforeShow.Invoke(Me)
             End If
+            ' Shown modal to the owner: the task ends when the mask is closed.
+            Me.ShowDialog(ownerForm)
         Catch ex As Exception
         End Try
     End Function

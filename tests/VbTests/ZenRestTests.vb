@@ -138,4 +138,31 @@ Public Class ZenRestTests
         Assert.Equal(DialogResult.OK, 结果)
         Assert.Equal(7D, 编辑器.编辑后的数值)
     End Sub
+
+    ''' <summary>J16: the text overlay covers the host's client area with an 80% dark layer, modal to the host, and its task ends when it is closed.</summary>
+    <Fact>
+    Public Sub TextOverlayDimsHostUntilClosed()
+        Dim 所见 As String = Nothing
+        Using 宿主 As New Form With {.Size = New Size(300, 200)}
+            宿主.Show()
+            Using t As New Timer With {.Interval = 200}
+                Dim 开始 = Date.Now
+                AddHandler t.Tick, Sub()
+                                       For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                           If TypeOf f Is 遮罩层 Then
+                                               t.Stop()
+                                               所见 = $"{f.Visible} {f.Owner Is 宿主} {f.ClientSize = 宿主.ClientSize} {CType(f.BackgroundImage, Bitmap).GetPixel(5, 5).ToArgb():X8}"
+                                               f.Close()
+                                           ElseIf f IsNot 宿主 AndAlso (Date.Now - 开始).TotalSeconds > 10 Then
+                                               f.Close()
+                                           End If
+                                       Next
+                                   End Sub
+                t.Start()
+                Dim 任务 = 控件.Form窗体.显示窗体遮罩(宿主, "Loading", Color.White, Color.Black, 宿主.Font)
+                Assert.True(任务.IsCompleted)
+            End Using
+        End Using
+        Assert.Equal("True True True CC000000", 所见)
+    End Sub
 End Class
