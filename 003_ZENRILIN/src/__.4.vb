@@ -137,13 +137,13 @@ Namespace ZENRILIN
                     For i = 0 To ms.Length - 1
                         ms1 = ms(i)
                         m.Add(ms1.Name, ms1.GetValue(vns))
-                        Sleep(50, False)
+                        神扩展.神扩展.延时(50, False)
                     Next
                     bv = vns.GetType.GetProperties((BindingFlags.Static Or BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.IgnoreCase))
                     For i = 0 To bv.Length - 1
                         bv1 = bv(i)
                         m.Add(bv1.Name, bv1.GetValue(vns, Nothing))
-                        Sleep(50, False)
+                        神扩展.神扩展.延时(50, False)
                     Next
                     Return {
                             vns,
@@ -169,7 +169,7 @@ Namespace ZENRILIN
                 Dim i As Integer
                 Try
                     ' Matches by reference, not by value equality.
-                    s = ZENRILIN.神扩展.神扩展.第一个(_inst, Function(de As Object()) de(0) Is vns)
+                    s = ZENRILIN.神扩展.神扩展.第一个(CType(_inst, ICollection(Of Object())), Function(de As Object()) de(0) Is vns)
                     If s Is Nothing Then Return
 
                     m = CType(s(1), Dictionary(Of String, Object))
@@ -177,13 +177,13 @@ Namespace ZENRILIN
                     For i = 0 To ms.Length - 1
                         ms1 = ms(i)
                         m(ms1.Name) = ms1.GetValue(vns)
-                        Sleep(50, False)
+                        神扩展.神扩展.延时(50, False)
                     Next
                     bv = vns.GetType.GetProperties((BindingFlags.Static Or BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.IgnoreCase))
                     For i = 0 To bv.Length - 1
                         bv1 = bv(i)
                         m(bv1.Name) = bv1.GetValue(vns, Nothing)
-                        Sleep(50, False)
+                        神扩展.神扩展.延时(50, False)
                     Next
                 Catch ex As Exception
                 End Try
@@ -196,7 +196,7 @@ Namespace ZENRILIN
             Private Function HasChanges() As Boolean
                 Try
                     Dim found As Boolean = False
-                    ZENRILIN.神扩展.神扩展.遍历(_inst,
+                    ZENRILIN.神扩展.神扩展.遍历(CType(_inst, ICollection(Of Object())),
                         Sub(ib As Object())
                             Dim cur As Object() = CType(CollectMembers(ib(0)), Object())
                             ' An object whose members cannot all be read is never reported.

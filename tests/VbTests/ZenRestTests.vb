@@ -1,0 +1,168 @@
+Imports ZENRILIN
+
+''' <summary>ZENRILIN jobs of the remaining files: amount in words, dynamic compilation, object monitor.</summary>
+Public Class ZenRestTests
+    ''' <summary>J3: 角 and 分 follow the first and second decimal digit; a zero 角 digit is left out.</summary>
+    <Fact>
+    Public Sub AmountInWordsPutsJiaoAndFenOnTheirDigits()
+        Assert.Equal("壹仟贰佰叁拾肆圆伍角陆分", 解析转换.金额转换.数字金额转人民币大写(1234.56D))
+        Assert.Equal("壹佰零伍圆柒分", 解析转换.金额转换.数字金额转人民币大写(105.07D))
+    End Sub
+
+    ''' <summary>J8: C# source compiles to the given file through CodeDom; bad source gives False and one error entry.</summary>
+    <Fact>
+    Public Sub DynamicCompileWritesAssemblyAndReportsErrors()
+        Dim c As New 反射.动态编译 With {.当前代码语言 = 反射.动态编译.代码语言.CSharp}
+        Dim p = IO.Path.Combine(IO.Path.GetTempPath(), "zen_rest_" & Guid.NewGuid().ToString("N") & ".dll")
+        c.编译到文件("public class A{}", p)
+        Assert.True(IO.File.Exists(p))
+        Assert.Empty(c.错误信息)
+        Assert.False(c.编译到文件("public class A{", p))
+        Assert.NotEmpty(c.错误信息)
+    End Sub
+
+    ''' <summary>J15: an edition name converts to its preset, whose code and name read the fields the preset fills.</summary>
+    <Fact>
+    Public Sub EditionNameConvertsToPreset()
+        Dim v As 语言和版本.次版本 = "零售版"
+        Assert.Equal("Retail", v.标识)
+        Assert.Equal("Retail(零售版)", v.ToString())
+    End Sub
+
+    ''' <summary>J14: the OEM maker is written to and read from HKLM\...\services\OEMINFO (Mono keeps the hive in files).</summary>
+    <Fact>
+    Public Sub OemMakerGoesToRegistry()
+        Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SYSTEM\CurrentControlSet\services\OEMINFO").Close()
+        系统信息.OEM信息.制造商 = "TestCo"
+        Using k = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SYSTEM\CurrentControlSet\services\OEMINFO")
+            Assert.Equal("TestCo", k.GetValue("制造商"))
+        End Using
+        Assert.Equal("TestCo", 系统信息.OEM信息.制造商)
+    End Sub
+
+    ''' <summary>J7: bytes from the binary serializer read back through 反序列化(Byte()) (its DS-header check passes plain data on).</summary>
+    <Fact>
+    Public Sub BinaryBytesDeserializeBack()
+        Dim s As New 反射.序列化
+        Dim back = CType(s.反序列化(s.序列化对象(New List(Of String) From {"a", "b"})), List(Of String))
+        Assert.Equal({"a", "b"}, back)
+        Assert.Null(s.反序列化(New Byte() {}))
+    End Sub
+
+    Public Class Sample
+        Public A As Integer = 1
+        Public D As Date = New Date(2024, 1, 2, 3, 4, 5, DateTimeKind.Utc)
+    End Class
+
+    ''' <summary>J4: readings of a character from the shipped pinyin table, prefix test, and characters by reading.</summary>
+    <Fact>
+    Public Sub PinyinOfCharacterAndCharactersOfPinyin()
+        Assert.Equal({"zhong"}, 解析转换.字符与拼音.字符转拼音("中"c))
+        Assert.True(解析转换.字符与拼音.字符拼音以指定拼音开头("中"c, " ZH "))
+        Assert.Contains("中", 解析转换.字符与拼音.获取包含拼音的字符列表("zhong"))
+    End Sub
+
+    ''' <summary>J6: a parser takes its byte slice and converts it; a parser whose trigger fails reads Nothing for that packet.</summary>
+    <Fact>
+    Public Sub FrameParserSlicesConvertsAndHonoursTrigger()
+        Dim p As New 解析转换.Bytes解析包
+        p.添加解析器("v", 2, 2, Function(b) BitConverter.ToInt16(b, 0))
+        p.添加解析器("t", 0, 1, Function(b) b(0) = 9, Function(b) b(0))
+        p.解析数据(New Byte() {0, 0, 1, 0})
+        Assert.Equal("1", p("v"))
+        Assert.Null(p("t"))
+        Assert.Throws(Of Exception)(Sub() p.添加解析器("v", 0, 1, Function(b) b(0)))
+    End Sub
+
+    ''' <summary>J7: JSON text of an object with its date written as a plain local date with milliseconds.</summary>
+    <Fact>
+    Public Sub JsonWritesPlainDates()
+        Dim d = New Date(2024, 1, 2, 3, 4, 5, DateTimeKind.Utc).ToLocalTime().ToString("yyyy-MM-dd HH:mm:ss.fff")
+        Assert.Equal("{""A"":1,""D"":""" & d & """}", 反射.Json序列化.序列化(New Sample))
+    End Sub
+
+    ''' <summary>J9: the object monitor raises its event when a watched field changes.</summary>
+    <Fact>
+    Public Sub ObjectMonitorReportsChangedField()
+        Dim m As New 反射.对象监视器
+        Dim n As Integer
+        AddHandler m.字段或属性值已更改, Sub() Threading.Interlocked.Increment(n)
+        Dim f As New Sample
+        m.Add(f)
+        Dim 之前 = n
+        f.A = 5
+        Dim t = Date.Now
+        While n = 之前 AndAlso (Date.Now - t).TotalSeconds < 5
+            Threading.Thread.Sleep(20)
+        End While
+        Assert.True(n > 之前)
+    End Sub
+
+    ''' <summary>J18: a tree bound to a folder lists its subfolders; expanding one loads its own subfolders in place of the placeholder.</summary>
+    <Fact>
+    Public Sub TreeBoundToFolderLoadsSubfoldersOnExpand()
+        Dim root = IO.Path.Combine(IO.Path.GetTempPath(), "zen_rest_tv_" & Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(IO.Path.Combine(root, "a", "x"))
+        IO.Directory.CreateDirectory(IO.Path.Combine(root, "b"))
+        Dim T As New TreeView With {.PathSeparator = "/"}
+        控件.TreeView控件.将节点绑定到文件系统(T, root, True)
+        Assert.Contains(root & "/b", 控件.TreeView控件.导出TreeView节点(T))
+        控件.TreeView控件.添加路径节点到TreeView(T, root & "/a").Expand()
+        Dim 节点 = 控件.TreeView控件.导出TreeView节点(T)
+        Assert.Contains(root & "/a/x", 节点)
+        Assert.DoesNotContain(root & "/a/", 节点)
+    End Sub
+
+    ''' <summary>J17: the number editor dialog, given 7 and confirmed with its OK button, hands back 7.</summary>
+    <Fact>
+    Public Sub NumberEditorReturnsConfirmedValue()
+        Dim 编辑器 As New 神扩展.神扩展.数值编辑器("数量", 0D, 10D)
+        Dim 结果 As DialogResult
+        Using t As New Timer With {.Interval = 100}
+            Dim 开始 = Date.Now
+            AddHandler t.Tick, Sub()
+                                   For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                       Dim 数值框 = f.Controls.Find("NumericUpDown1", True).OfType(Of NumericUpDown)().FirstOrDefault()
+                                       If 数值框 IsNot Nothing Then
+                                           t.Stop()
+                                           数值框.Value = 7
+                                           f.AcceptButton.PerformClick()
+                                       ElseIf (Date.Now - 开始).TotalSeconds > 10 Then
+                                           f.Close()
+                                       End If
+                                   Next
+                               End Sub
+            t.Start()
+            结果 = 编辑器.ShowDialog()
+        End Using
+        Assert.Equal(DialogResult.OK, 结果)
+        Assert.Equal(7D, 编辑器.编辑后的数值)
+    End Sub
+
+    ''' <summary>J16: the text overlay covers the host's client area with an 80% dark layer, modal to the host, and its task ends when it is closed.</summary>
+    <Fact>
+    Public Sub TextOverlayDimsHostUntilClosed()
+        Dim 所见 As String = Nothing
+        Using 宿主 As New Form With {.Size = New Size(300, 200)}
+            宿主.Show()
+            Using t As New Timer With {.Interval = 200}
+                Dim 开始 = Date.Now
+                AddHandler t.Tick, Sub()
+                                       For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                           If TypeOf f Is 遮罩层 Then
+                                               t.Stop()
+                                               所见 = $"{f.Visible} {f.Owner Is 宿主} {f.ClientSize = 宿主.ClientSize} {CType(f.BackgroundImage, Bitmap).GetPixel(5, 5).ToArgb():X8}"
+                                               f.Close()
+                                           ElseIf f IsNot 宿主 AndAlso (Date.Now - 开始).TotalSeconds > 10 Then
+                                               f.Close()
+                                           End If
+                                       Next
+                                   End Sub
+                t.Start()
+                Dim 任务 = 控件.Form窗体.显示窗体遮罩(宿主, "Loading", Color.White, Color.Black, 宿主.Font)
+                Assert.True(任务.IsCompleted)
+            End Using
+        End Using
+        Assert.Equal("True True True CC000000", 所见)
+    End Sub
+End Class
