@@ -420,11 +420,11 @@ Partial Public Class CalteVia
         Public Sub RemoveFrom(对象名称 As String)
             ' Entries are matched when their 值 equals 对象名称. This is the same predicate as
             ' 移除对象名称的项, so change both together.
-            _items.移除(Function(x As ZENRILIN.神扩展.DORVAZO.键值II(Of String, Object)) x.值 = 对象名称)
+            _items.删除(Function(x As ZENRILIN.神扩展.DORVAZO.键值II(Of String, Object)) x.值 = 对象名称)
         End Sub
 
         Public Sub 移除对象名称的项(对象名称 As String)
-            _items.移除(Function(x As ZENRILIN.神扩展.DORVAZO.键值II(Of String, Object)) x.值 = 对象名称)
+            _items.删除(Function(x As ZENRILIN.神扩展.DORVAZO.键值II(Of String, Object)) x.值 = 对象名称)
         End Sub
 
         ''' <summary>

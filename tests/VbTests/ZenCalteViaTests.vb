@@ -1,0 +1,28 @@
+Imports System.Net.Http
+Imports ZENRILIN
+
+Public Class ZenCalteViaTests
+    ''' <summary>
+    ''' J1: the server listens on its port, lists what it registered and answers a GET over HTTP.
+    ''' The library holds no [WebAPI] class (BuildApiList scans only its own assembly) and the
+    ''' method name sits behind a hidden separator, so the answer is empty.
+    ''' </summary>
+    <Fact>
+    Public Sub ServerStartsAndAnswersOverHttp()
+        Dim s As New CalteVia() With {.绑定端口 = 20931}
+        s.启动服务()
+        Try
+            Assert.True(s.监听状态)
+            Assert.Equal(20931, s.服务端信息.端口)
+            Assert.Equal(0, s.服务端信息.类数量)
+            Using c As New HttpClient()
+                Dim r = c.GetAsync("http://127.0.0.1:20931/Add?a=1&b=2").Result
+                Assert.Equal(200, CInt(r.StatusCode))
+                Assert.Equal("", r.Content.ReadAsStringAsync().Result)
+            End Using
+        Finally
+            s.停止服务()
+        End Try
+        Assert.False(s.监听状态)
+    End Sub
+End Class
