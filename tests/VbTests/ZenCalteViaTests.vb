@@ -9,14 +9,18 @@ Public Class ZenCalteViaTests
     ''' </summary>
     <Fact>
     Public Sub ServerStartsAndAnswersOverHttp()
-        Dim s As New CalteVia() With {.绑定端口 = 20931}
+        Dim free As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        free.Start()
+        Dim port = CType(free.LocalEndpoint, Net.IPEndPoint).Port
+        free.Stop()
+        Dim s As New CalteVia() With {.绑定端口 = port}
         s.启动服务()
         Try
             Assert.True(s.监听状态)
-            Assert.Equal(20931, s.服务端信息.端口)
+            Assert.Equal(port, s.服务端信息.端口)
             Assert.Equal(0, s.服务端信息.类数量)
             Using c As New HttpClient()
-                Dim r = c.GetAsync("http://127.0.0.1:20931/Add?a=1&b=2").Result
+                Dim r = c.GetAsync($"http://127.0.0.1:{port}/Add?a=1&b=2").Result
                 Assert.Equal(200, CInt(r.StatusCode))
                 Assert.Equal("", r.Content.ReadAsStringAsync().Result)
             End Using
