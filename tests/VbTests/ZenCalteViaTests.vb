@@ -29,4 +29,21 @@ Public Class ZenCalteViaTests
         End Try
         Assert.False(s.监听状态)
     End Sub
+
+    ''' <summary>
+    ''' A key token a client sends (key and its MD5) is read back, but passes only once the server
+    ''' has added the key with 添加DS密钥; reading it does not add it.
+    ''' </summary>
+    <Fact>
+    Public Sub KeyTokenPassesOnlyForKeysTheServerAdded()
+        Dim token = "zge-key-7" & 文件.MD5("zge-key-7", 文件.MD5格式.小写32位)
+        Assert.False(CalteVia.令牌系统.DS密钥令牌.解析密钥令牌(token).有效())
+        CalteVia.令牌系统.添加DS密钥("zge-key-7")
+        Try
+            Assert.True(CalteVia.令牌系统.DS密钥令牌.解析密钥令牌(token).有效())
+        Finally
+            CalteVia.令牌系统.删除DS密钥("zge-key-7")
+        End Try
+        Assert.Null(CalteVia.令牌系统.DS密钥令牌.解析密钥令牌("zge-key-7" & New String("0"c, 32)))
+    End Sub
 End Class
