@@ -165,4 +165,30 @@ Public Class ZenRestTests
         End Using
         Assert.Equal("True True True CC000000", 所见)
     End Sub
+
+    ''' <summary>J19: the port chooser lists this machine's serial ports and the "no port" entry; choosing that entry returns it.</summary>
+    <Fact>
+    Public Sub PortChooserOffersPortsAndNoPortEntry()
+        Dim 列表 As String = Nothing
+        Using t As New Timer With {.Interval = 200}
+            Dim 开始 = Date.Now
+            AddHandler t.Tick, Sub()
+                                   For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                       Dim 下拉框 = f.Controls.Find("ComboBox1", True).OfType(Of ComboBox)().FirstOrDefault()
+                                       If 下拉框 IsNot Nothing AndAlso 下拉框.Items.Count > 0 Then
+                                           t.Stop()
+                                           列表 = String.Join("|", 下拉框.Items.Cast(Of String)())
+                                           下拉框.SelectedItem = "无可用串口 "
+                                           f.AcceptButton.PerformClick()
+                                       ElseIf (Date.Now - 开始).TotalSeconds > 10 Then
+                                           f.Close()
+                                       End If
+                                   Next
+                               End Sub
+            t.Start()
+            Assert.Equal("无可用串口 ", 串口选择.SelectPort())
+        End Using
+        Dim 端口 = IO.Ports.SerialPort.GetPortNames().OrderBy(Function(x) x).Select(Function(x) x & ":-未检测")
+        Assert.Equal(String.Join("|", 端口.Concat({"无可用串口 "})), 列表)
+    End Sub
 End Class
