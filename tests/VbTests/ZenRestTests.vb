@@ -191,4 +191,24 @@ Public Class ZenRestTests
         Dim 端口 = IO.Ports.SerialPort.GetPortNames().OrderBy(Function(x) x).Select(Function(x) x & ":-未检测")
         Assert.Equal(String.Join("|", 端口.Concat({"无可用串口 "})), 列表)
     End Sub
+
+    ''' <summary>J5: width conversion both ways; a date the lunar calendar can't take falls back to the English date text.</summary>
+    <Fact>
+    Public Sub WidthConversionAndLunarFallback()
+        Assert.Equal("Ａｂ１", 解析转换.数组输出.半角转全角("Ab1"))
+        Assert.Equal("Ab1", 解析转换.数组输出.全角转半角("Ａｂ１"))
+#Disable Warning BC40000
+        Assert.Equal("Wednesday, January 1, 1800", 解析转换.数组输出.公历转农历(#1800-01-01#))
+#Enable Warning BC40000
+    End Sub
+
+    Public Class WithSecret
+        Private _secret As Integer = 42
+    End Class
+
+    ''' <summary>J10: a private field is read by name.</summary>
+    <Fact>
+    Public Sub PrivateMemberReadByName()
+        Assert.Equal(42, 神扩展.神扩展.获取内部成员值(New WithSecret, "_secret"))
+    End Sub
 End Class
