@@ -1,0 +1,52 @@
+Imports ZENRILIN
+Imports ZENRILIN.神扩展.神扩展
+
+Public Class ZenGraphicsTests
+    ''' <summary>J12: a red picture turned grey has equal red, green and blue.</summary>
+    <Fact>
+    Public Sub GreyPictureHasEqualChannels()
+        Using src As New Bitmap(4, 4)
+            Using g = Graphics.FromImage(src)
+                g.Clear(Color.Red)
+            End Using
+            Using grey = src.灰度()
+                Dim c = grey.GetPixel(2, 2)
+                Assert.True(c.R = c.G AndAlso c.G = c.B AndAlso c.R > 0, c.ToString())
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>J12: 投影 puts a dark, partly transparent shadow at the offset and keeps the picture on top.</summary>
+    <Fact>
+    Public Sub ShadowFallsAtTheOffsetUnderThePicture()
+        Dim bmp As New Bitmap(40, 40)
+        Using g = Graphics.FromImage(bmp)
+            g.FillRectangle(Brushes.Red, 5, 5, 12, 12)
+        End Using
+        图形图像.投影(bmp, 4, 25, New Point(8, 8))
+        Assert.Equal(Color.Red.ToArgb(), bmp.GetPixel(8, 8).ToArgb())
+        Dim shadow = bmp.GetPixel(22, 22)
+        Assert.True(shadow.A > 0 AndAlso shadow.A < 255 AndAlso shadow.R < 60, shadow.ToString())
+        Assert.Equal(0, bmp.GetPixel(38, 2).A)
+        bmp.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' J13's renderer (CT图形图像.彩色文字图像): 绘制到Graphic parses the text, draws it in the given colour
+    ''' and records the size it used.
+    ''' </summary>
+    <Fact>
+    Public Sub ColouredTextDrawsPlainTextInItsColour()
+        Dim img As New CT图形图像.彩色文字图像()
+        Using bmp As New Bitmap(200, 40), g = Graphics.FromImage(bmp)
+            g.Clear(Color.White)
+            img.绘制到Graphic(g, New Rectangle(0, 0, 200, 40), "Hello", Color.Red, True, False)
+            Assert.Equal("Hello", img.显示文本)
+            Assert.Equal(200, img.上次绘制总尺寸.Width)
+            Assert.True(img.上次绘制总尺寸.Height > 0)
+            Dim red = Enumerable.Range(0, 200 * 40).Select(Function(i) bmp.GetPixel(i Mod 200, i \ 200)).
+                Count(Function(c) c.R > 200 AndAlso c.G < 100 AndAlso c.B < 100)
+            Assert.True(red > 10, "no red text drawn")
+        End Using
+    End Sub
+End Class
