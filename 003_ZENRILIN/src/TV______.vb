@@ -81,7 +81,7 @@ Namespace ZENRILIN
 
             ' With an icon, the capture starts icon width + 10 px further left and grows by icon
             ' width + 15, so the icon is included; a 16 px icon gives 26 px left and 31 px wider.
-            If 拖动的TV节点.ImageKey IsNot Nothing OrElse 拖动的TV节点.ImageIndex <> -1 Then
+            If 拖动的TV节点.ImageKey <> "" OrElse 拖动的TV节点.ImageIndex <> -1 Then
                 正在鼠标拖动中鼠标在窗体上的位置 = Point.Subtract(正在鼠标拖动中鼠标在窗体上的位置, New Size(New Point(拖动的TV节点.TreeView.ImageList.ImageSize.Width + 10, 0)))
                 宽度Programmatically = 宽度Programmatically + (拖动的TV节点.TreeView.ImageList.ImageSize.Width + 15)
             End If

@@ -211,4 +211,29 @@ Public Class ZenRestTests
     Public Sub PrivateMemberReadByName()
         Assert.Equal(42, 神扩展.神扩展.获取内部成员值(New WithSecret, "_secret"))
     End Sub
+
+    Private Shared Sub 鼠标(c As Control, 方法 As String, x As Integer, y As Integer)
+        c.GetType().GetMethod(方法, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(c, {New MouseEventArgs(MouseButtons.Left, 1, x, y, 0)})
+    End Sub
+
+    ''' <summary>J18: dragging node A onto node B (a tree without images) raises 节点拖放完毕 and moves A under B.</summary>
+    <Fact>
+    Public Sub DraggedNodeMovesUnderTarget()
+        Using f As New Form With {.Size = New Size(300, 300)}
+            Dim tv As New TreeView With {.Dock = DockStyle.Fill}
+            f.Controls.Add(tv)
+            Dim a = tv.Nodes.Add("A"), b = tv.Nodes.Add("B")
+            f.Show()
+            Dim 拖放 As New TV节点拖放
+            Dim 事件 As String = Nothing
+            AddHandler 拖放.节点拖放完毕, Sub(s, 原节点, 目标, ByRef 移动, ByRef 展开, ByRef 选中) 事件 = 原节点.Text & ">" & 目标.Text
+            拖放.绑定TV(tv)
+            鼠标(tv, "OnMouseDown", a.Bounds.X + 2, a.Bounds.Y + 2)
+            鼠标(tv, "OnMouseMove", b.Bounds.X + 8, b.Bounds.Y + 8)
+            鼠标(tv, "OnMouseUp", b.Bounds.X + 2, b.Bounds.Y + 2)
+            Assert.Equal("A>B", 事件)
+            Assert.Equal({"B"}, tv.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text))
+            Assert.Equal("A", b.Nodes(0).Text)
+        End Using
+    End Sub
 End Class
