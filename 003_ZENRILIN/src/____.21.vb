@@ -37,9 +37,10 @@ Partial Public Class 天气图
         If _bitmapCache.Count = 0 Then
             InitializeCache()
         End If
-        ' Option Compare Text makes this key comparison case-insensitive.
-        Dim 匹配列表 = 神扩展.神扩展.排序(Of KeyValuePair(Of String, Bitmap))(_bitmapCache, Function(x) If(Pattern = x.Key, 0, Len(x.Key)), 神扩展.神扩展.排序顺序.降序) '关键单边匹配
-        If 匹配列表.不存在() OrElse 匹配列表.Count = 0 Then
+        ' The longest key the text contains comes first ("大雨" finds 雨). Option Compare Text makes InStr
+        ' case-insensitive.
+        Dim 匹配列表 = 神扩展.神扩展.排序(Of KeyValuePair(Of String, Bitmap))(_bitmapCache, Function(x) If(InStr(Pattern, x.Key) > 0, Len(x.Key), 0), 神扩展.神扩展.排序顺序.降序) '关键单边匹配
+        If 匹配列表.不存在() OrElse 匹配列表.Count = 0 OrElse InStr(Pattern, 匹配列表(0).Key) = 0 Then
             Call 辅助函数.隐藏提示("没有对应的天气图片哦")
             ' Callers must handle Nothing when no icon matches.
             Return Nothing

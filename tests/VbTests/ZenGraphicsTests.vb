@@ -31,6 +31,14 @@ Public Class ZenGraphicsTests
         bmp.Dispose()
     End Sub
 
+    ''' <summary>J12: 获取天气图像 gives the icon of the longest weather name the text contains, none for other text.</summary>
+    <Fact>
+    Public Sub WeatherIconOfTheNameTheTextContains()
+        Assert.Same(图形图像.天气图.获取天气图像("雨"), 图形图像.天气图.获取天气图像("大雨"))
+        Assert.NotSame(图形图像.天气图.获取天气图像("雨"), 图形图像.天气图.获取天气图像("雨夹雪"))
+        Assert.Null(图形图像.天气图.获取天气图像("xyz"))
+    End Sub
+
     ''' <summary>
     ''' J13's renderer (CT图形图像.彩色文字图像): 绘制到Graphic parses the text, draws it in the given colour
     ''' and records the size it used.
