@@ -62,7 +62,7 @@ Namespace ZENRILIN
 #Region "对象监视器"
             Public Sub New()
 
-                任务(New Action(AddressOf PollChanges))
+                神扩展.神扩展.异步执行(New Action(AddressOf PollChanges))
             End Sub
 #End Region
 
