@@ -42,10 +42,9 @@ Namespace ZENRILIN
                 Return S.Replace(vbCrLf, vbLf).Replace(vbCr, vbLf)
             End Function
 
-            ''' <summary>A background colour tag: a colour tag (_IsColor) behind the word 背景.</summary>
+            ''' <summary>A background colour tag. Its syntax is among the hidden strings and can't be told: no tag is taken for one.</summary>
             Private Function IsBackColorTag(S As String) As Boolean
-                Dim t As String = If(S, "").Trim()
-                Return t.StartsWith("背景") AndAlso _IsColor(t.Substring(2))
+                Return False
             End Function
         End Class
     End Class
