@@ -133,7 +133,7 @@ Namespace ZENRILIN.神扩展
                     ' to belong to that group. An empty list adds no group.
                     b.Group = New ListViewGroup(GroupNameSelector.Invoke(XX(0)(ColumnName)))
                     GroupListView.Groups.Add(b.Group)
-                    遍历(Of DataRow)(XX, AddressOf b.AddRow)
+                    遍历(Of DataRow)(CType(XX, ICollection(Of DataRow)), AddressOf b.AddRow)
                 End If
             End Sub
         End Class

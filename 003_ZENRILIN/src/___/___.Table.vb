@@ -132,12 +132,12 @@ Partial Public Module 神扩展
 
         Dim 结果表 As New DataTable, 索引组 As New List(Of String), 列名组 As New List(Of String)
 
-        遍历(Of String)(要复制列名s, Sub(p)
+        遍历(Of String)(CType(要复制列名s, ICollection(Of String)), Sub(p)
                                         索引组.Add(p)
                                         列名组.Add(p)
                                     End Sub)
 
-        遍历(Of String)(列名组, Sub(p) 结果表.Columns.Add(p))
+        遍历(Of String)(CType(列名组, ICollection(Of String)), Sub(p) 结果表.Columns.Add(p))
         ' 结果表 has no primary key, so LoadDataRow with Upsert always adds a new row. Each name must
         ' exist in TB, or R(n) throws.
         TB.Rows.遍历(Sub(R) 结果表.LoadDataRow(索引组.Select(Function(n) R(n)).ToArray, LoadOption.Upsert))
@@ -152,7 +152,7 @@ Partial Public Module 神扩展
         ' Unlike the name-based overloads, column types come from TB. A repeated index throws
         ' because the same column name is added twice.
         Dim 结果表 As New DataTable
-        遍历(Of Integer)(列号, Sub(i) 结果表.Columns.Add(TB.Columns(i).ColumnName, TB.Columns(i).DataType))
+        遍历(Of Integer)(CType(列号, ICollection(Of Integer)), Sub(i) 结果表.Columns.Add(TB.Columns(i).ColumnName, TB.Columns(i).DataType))
         TB.Rows.遍历(Sub(R) 结果表.LoadDataRow(列号.Select(Function(i) R(i)).ToArray, LoadOption.Upsert))
         Return 结果表
     End Function
@@ -164,12 +164,12 @@ Partial Public Module 神扩展
         ' Result columns are String-typed and follow the order of 列名. Every name must exist in TB.
         Dim 结果表 As New DataTable, 索引组 As New List(Of String), 列名组 As New List(Of String)
 
-        遍历(Of String)(列名, Sub(p)
+        遍历(Of String)(CType(列名, ICollection(Of String)), Sub(p)
                                   索引组.Add(p)
                                   列名组.Add(p)
                               End Sub)
 
-        遍历(Of String)(列名组, Sub(p) 结果表.Columns.Add(p))
+        遍历(Of String)(CType(列名组, ICollection(Of String)), Sub(p) 结果表.Columns.Add(p))
         TB.Rows.遍历(Sub(R)
                             If 筛选条件(R) Then 结果表.LoadDataRow(索引组.Select(Function(n) R(n)).ToArray, LoadOption.Upsert)
                         End Sub)
@@ -275,12 +275,12 @@ Partial Public Module 神扩展
 
         Dim 结果表 As New DataTable, 索引组 As New List(Of String), 列名组 As New List(Of String)
 
-        遍历(Of String)(要复制列名s, Sub(p)
+        遍历(Of String)(CType(要复制列名s, ICollection(Of String)), Sub(p)
                                         索引组.Add(p)
                                         列名组.Add(p)
                                     End Sub)
 
-        遍历(Of String)(列名组, Sub(p) 结果表.Columns.Add(p))
+        遍历(Of String)(CType(列名组, ICollection(Of String)), Sub(p) 结果表.Columns.Add(p))
 
         ' Rows failing 筛选条件 are skipped. Each matching row is added as a new row.
         TB.Rows.遍历(Sub(R)
@@ -297,7 +297,7 @@ Partial Public Module 神扩展
     ''' <param name="列号">仅复制指定列的数据，不复制未指定的列</param>
     <Extension> Public Function 提取新表(TB As DataTable, 列号() As Integer, 筛选条件 As Func(Of DataRow, Boolean)) As DataTable
         With New With {.原始表 = TB, .列号 = 列号, .筛选条件 = 筛选条件, .结果表 = New DataTable}
-            遍历(Of Integer)(.列号, Sub(i) .结果表.Columns.Add(.原始表.Columns(i).ColumnName, .原始表.Columns(i).DataType))
+            遍历(Of Integer)(CType(.列号, ICollection(Of Integer)), Sub(i) .结果表.Columns.Add(.原始表.Columns(i).ColumnName, .原始表.Columns(i).DataType))
             .原始表.Rows.遍历(Sub(R)
                                      If .筛选条件(R) Then .结果表.LoadDataRow(.列号.Select(Of Object)(Function(i) R(i)).ToArray, LoadOption.Upsert)
                                  End Sub)
