@@ -71,7 +71,7 @@ Partial Public Module 神扩展
             值列表.Add("")
         Next
         Dim 行 As New DataGridViewRow
-        遍历(CType(值列表, ICollection(Of String)), Sub(X As String) 行.Cells.Add(New DataGridViewTextBoxCell() With {.Value = X}))
+        遍历(Of String)(CType(值列表, ICollection(Of String)), Sub(X As String) 行.Cells.Add(New DataGridViewTextBoxCell() With {.Value = X}))
         Return 行
     End Function
 
@@ -90,7 +90,7 @@ Partial Public Module 神扩展
     <System.Runtime.CompilerServices.Extension, DisplayName("删除列(列名)")>
     Public Function 删除列(Dt As DataTable, ParamArray 列名() As String) As DataTable
         If 不存在(列名) Then Return Dt
-        遍历(CType(列名, ICollection(Of String)), Sub(X As String)
+        遍历(Of String)(CType(列名, ICollection(Of String)), Sub(X As String)
                        ' Columns.Remove throws for a name the table lacks, and columns removed
                        ' before it stay removed.
                        Dt.Columns.Remove(X)
@@ -107,7 +107,7 @@ Partial Public Module 神扩展
         ' A position out of range throws while the columns are being gathered, before any removal,
         ' so the table is left unchanged.
         If 不存在(列号) Then Return Dt
-        遍历(CType(列号, ICollection(Of Integer)), Sub(X As Integer)
+        遍历(Of Integer)(CType(列号, ICollection(Of Integer)), Sub(X As Integer)
                        多个列.Add(Dt.Columns(X))
                    End Sub)
         列序号 = 多个列.Count - 1

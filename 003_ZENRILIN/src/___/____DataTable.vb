@@ -22,7 +22,7 @@ Partial Public Module 神扩展
                 For c = 0 To 每一数据表.Columns.Count - 1 '循环当前数据表中的每一列
                     ' The column is skipped when its name already exists, so the first table that
                     ' has a name decides its type and expression.
-                    If Not 包含(CType(列s, ICollection(Of DataColumn)), Function(列 As DataColumn) 列.ColumnName = 每一数据表.Columns(c).ColumnName) Then
+                    If Not 包含(Of DataColumn)(CType(列s, ICollection(Of DataColumn)), Function(列 As DataColumn) 列.ColumnName = 每一数据表.Columns(c).ColumnName) Then
                         '合并时需排除名称重复的列名
                         列s.Add(New DataColumn(每一数据表.Columns(c).ColumnName, 每一数据表.Columns(c).DataType, 每一数据表.Columns(c).Expression, 每一数据表.Columns(c).ColumnMapping))
                     End If
@@ -161,7 +161,7 @@ Partial Public Module 神扩展
                                      Dim 分组 As New ListViewGroup(分组文本(分组依据(行s(0)(分组依据列名))), HorizontalAlignment.Left)
                                      L分组.Groups.Add(分组)
 
-                                     遍历(CType(行s, ICollection(Of DataRow)), Sub(每一行 As DataRow)
+                                     遍历(Of DataRow)(CType(行s, ICollection(Of DataRow)), Sub(每一行 As DataRow)
                                                   Dim li As ListViewItem = LV.Items.Add(每一行(0))
                                                   li.Tag = 每一行
                                                   For i = 1 To 每一行.ItemArray.Length - 1
@@ -184,7 +184,7 @@ Partial Public Module 神扩展
         End If
         Dim 列表 = LV
 
-        遍历(CType(要显示的列号, ICollection(Of Integer)), Sub(列号 As Integer)
+        遍历(Of Integer)(CType(要显示的列号, ICollection(Of Integer)), Sub(列号 As Integer)
                               列表.Columns.Add(Dt.Columns(列号).ColumnName)
                           End Sub)
 
