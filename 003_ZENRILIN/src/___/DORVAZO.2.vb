@@ -22,7 +22,7 @@ Partial Public Module DORVAZO
     <Serializable>
     Partial Public NotInheritable Class DualValueEntryCollection(Of 值类型1, 值类型2)
         Implements ICollection(Of 键值II(Of 值类型1, 值类型2))
-        Private ReadOnly _entries As List(Of 键值II(Of 值类型1, 值类型2))
+        Private ReadOnly _entries As New List(Of 键值II(Of 值类型1, 值类型2))
 
         Public Function 生成树结构(Optional 限制到级别 As Integer = -1) As List(Of 神扩展.字典项节点)
             Return 神扩展.生成树结构(Me, 限制到级别)

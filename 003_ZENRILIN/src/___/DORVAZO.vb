@@ -91,12 +91,11 @@ Partial Public Module DORVAZO
             )
 
             If 结尾追加回车换行 Then
-                ' The line break is added as its own list element, so it comes after the last
-                ' entry.
-                SB.添加(vbCrLf)
+                ' An empty last line makes the text end with a line break after the last entry.
+                SB.添加("")
             End If
 
-            Return SB.合并成字符串()
+            Return SB.合并成字符串(vbCrLf)
         End Function
         Public Function 生成INI字符串(Optional 字符串类型使用双引号包裹 As Boolean = True, Optional 结尾追加回车换行 As Boolean = True, Optional 忽略空值项 As Boolean = False, Optional 值为空时返回 As String = "", Optional 日期格式化字符串 As String = "yyyy/MM/dd HH:mm:ss") As String
             Return 生成INI字符串("", 字符串类型使用双引号包裹, 结尾追加回车换行, 忽略空值项, 值为空时返回, 日期格式化字符串)
