@@ -18,6 +18,7 @@ namespace FreeSql
         object _withParms;
         readonly List<Expression<Func<T1, bool>>> _where = new List<Expression<Func<T1, bool>>>();
         readonly List<string> _rawWhere = new List<string>();
+        readonly Dictionary<string, object> _parms = new Dictionary<string, object>();
         readonly List<(LambdaExpression key, bool desc)> _order = new List<(LambdaExpression, bool)>();
         readonly List<LambdaExpression> _include = new List<LambdaExpression>();
         int? _take;
@@ -28,7 +29,7 @@ namespace FreeSql
         public ISelect<T1> WhereIf(bool condition, Expression<Func<T1, bool>> exp) => condition ? Where(exp) : this;
         public ISelect<T1> WhereIf(bool condition, string sql, object parms = null)
         {
-            if (condition && !string.IsNullOrWhiteSpace(sql)) _rawWhere.Add(TSqlTranslator.Translate(sql, parms));
+            if (condition && !string.IsNullOrWhiteSpace(sql)) _rawWhere.Add(TSqlTranslator.Translate(sql, parms, _parms));
             return this;
         }
         public ISelect<T1> OrderBy<TMember>(Expression<Func<T1, TMember>> column) { _order.Add((column, false)); return this; }
@@ -64,10 +65,13 @@ namespace FreeSql
             if (_from != null) return _from(db);
             if (_withSql == null && _rawWhere.Count == 0) return db.GetTable<T1>();
             var table = db.MappingSchema.GetEntityDescriptor(typeof(T1)).Name.Name;
-            var from = _withSql == null ? $"[{table}]" : "(" + TSqlTranslator.Translate(_withSql, _withParms).Replace("{", "{{").Replace("}", "}}") + ")";
+            var from = _withSql == null ? $"[{table}]" : "(" + TSqlTranslator.Translate(_withSql, _withParms, _parms).Replace("{", "{{").Replace("}", "}}") + ")";
             var sql = $"SELECT * FROM {from} AS [a]";
             if (_rawWhere.Count > 0) sql += " WHERE " + string.Join(" AND ", _rawWhere.Select(w => "(" + w.Replace("{", "{{").Replace("}", "}}") + ")"));
-            return db.FromSql<T1>(sql);
+            // Each @name the query's values hold becomes linq2db's {n} placeholder of that value's parameter.
+            var names = _parms.Keys.ToList();
+            sql = System.Text.RegularExpressions.Regex.Replace(sql, @"@(\w+)", m => names.Contains(m.Groups[1].Value) ? "{" + names.IndexOf(m.Groups[1].Value) + "}" : m.Value);
+            return db.FromSql<T1>(sql, names.Select(n => (object)new DataParameter(n, _parms[n])).ToArray());
         }
 
         internal IQueryable<T1> Query(DataConnection db, bool ordered = true)

@@ -23,7 +23,10 @@ namespace FreeSql
         }
 
         /// <summary>The SQLite text for T-SQL; with parms, @names are written in as literals (WithSql, raw WHERE).</summary>
-        public static string Translate(string sql, object parms = null)
+        public static string Translate(string sql) => Translate(sql, null, null);
+
+        /// <summary>The @names that <paramref name="parms"/> holds stay parameters; their values go into <paramref name="values"/>.</summary>
+        public static string Translate(string sql, object parms, IDictionary<string, object> values)
         {
             var all = Tokenize(sql);
             var t = all.Where(x => x.Kind != K.Space).ToList();
@@ -64,25 +67,12 @@ namespace FreeSql
                 if (t[i].Kind == K.Param && parms != null)
                 {
                     var p = parms.GetType().GetProperty(t[i].Text.Substring(1));
-                    if (p != null) t[i].Text = Literal(p.GetValue(parms));
+                    if (p != null) values[p.Name] = p.GetValue(parms);
                 }
             }
             var nonEmpty = t.Where(x => x.Text != "").ToList();
             Concatenation(nonEmpty);
             return string.Concat(all.Select(x => x.Text));
-        }
-
-        static string Literal(object v)
-        {
-            switch (v)
-            {
-                case null: return "NULL";
-                case string s: return "'" + s.Replace("'", "''") + "'";
-                case bool b: return b ? "1" : "0";
-                case DateTime d: return "'" + d.ToString("yyyy-MM-dd HH:mm:ss.fff", CultureInfo.InvariantCulture) + "'";
-                case IFormattable f: return f.ToString(null, CultureInfo.InvariantCulture);
-                default: return "'" + v.ToString().Replace("'", "''") + "'";
-            }
         }
 
         /// <summary>A date and time written in the current culture (as SQL Server would read it) is stored as yyyy-MM-dd HH:mm:ss.</summary>
