@@ -27,11 +27,11 @@ namespace DORVOLIO.Restaurant
         /// <summary>Program-wide options, set by the host program.</summary>
         public static GlobalConfig global { get; set; } = new GlobalConfig();
         /// <summary>Folder of the signed XML files the gateway sent back.</summary>
-        public static string XmlRecievedFolder { get; set; } = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "TicketBAI", "Recieved");
+        static readonly string XmlRecievedFolder = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "TicketBAI", "Recieved");
         /// <summary>Folder of the downloaded invoice QR images.</summary>
-        public static string QRCodeFolder { get; set; } = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "TicketBAI", "QRCode");
+        static readonly string QRCodeFolder = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "TicketBAI", "QRCode");
         /// <summary>Folder the database backups are written to.</summary>
-        public static string BackupFolder { get; set; } = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Backup");
+        static readonly string BackupFolder = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Backup");
 
         private readonly RestService _restService = new RestService();
 

@@ -15,45 +15,29 @@ namespace DORVOLIO.Restaurant
     {
         public static IFreeSql _fsql;
 
-        static readonly object _lock = new object();
-
         public static IFreeSql fsql
         {
             get
             {
-                lock (_lock)
+                if (connstr == null)
                 {
-                    if (connstr == null)
-                    {
-                        GlobalValues gv = GlobalValues.Create("fsql");
-                        var gsettings = GlobalSettings.Create(null, "fsql");
-                        gv.ConnectionString = $"Data Source=db.example\\sqlexpress,1200;Initial Catalog=res_data;Persist Security Info=True;MultipleActiveResultSets=true;User ID=sa;Password={Rservice.PP2011};Connect Timeout=30";
-                        connstr = gv.ConnectionString;
-                    }
-                    // The first access after connstr is set builds one shared instance and runs the
-                    // database upgrade on it; later calls reuse _fsql.
-                    if (_fsql == null)
-                    {
-                        _fsql = getfsql(connstr);
-                        new Rservice().UpdateDB();
-                    }
-                    return _fsql;
+                    GlobalValues gv = GlobalValues.Create("fsql");
+                    var gsettings = GlobalSettings.Create(null, "fsql");
+                    gv.ConnectionString = $"Data Source=db.example\\sqlexpress,1200;Initial Catalog=res_data;Persist Security Info=True;MultipleActiveResultSets=true;User ID=sa;Password={Rservice.PP2011};Connect Timeout=30";
+                    connstr = gv.ConnectionString;
                 }
+                // The first access builds one shared instance and runs the database upgrade on it
+                // (also when connstr was set before); later calls reuse _fsql.
+                if (_fsql == null)
+                {
+                    _fsql = getfsql(connstr);
+                    new Rservice().UpdateDB();
+                }
+                return _fsql;
             }
         }
 
-        static string _connstr;
-
-        /// <summary>The database the library works on; setting another one drops the shared instance.</summary>
-        public static string connstr
-        {
-            get => _connstr;
-            set
-            {
-                if (value != _connstr) _fsql = null;
-                _connstr = value;
-            }
-        }
+        public static string connstr { get; set; }
 
         public static IFreeSql getfsql(string connstr)
         {

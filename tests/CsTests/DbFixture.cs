@@ -19,12 +19,13 @@ namespace CsTests
         protected DbTest()
         {
             Startup.connstr = "Data Source=" + _file;
+            Startup._fsql = null;
             S.loadCfg(true);
         }
 
         public void Dispose()
         {
-            Startup.connstr = null;
+            Startup._fsql = null;
             Microsoft.Data.Sqlite.SqliteConnection.ClearAllPools();
             File.Delete(_file);
         }

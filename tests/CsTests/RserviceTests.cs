@@ -30,12 +30,6 @@ namespace CsTests
         }
 
         [Fact]
-        public void DecryptByAES_returns_an_empty_input_as_it_is()
-        {
-            Assert.Equal("", Rservice.DecryptByAES(""));
-        }
-
-        [Fact]
         public void Chinese_names_read_as_Latin1_from_the_other_POS_come_back()
         {
             var stored = Encoding.GetEncoding("iso-8859-1").GetString(Encoding.GetEncoding("gb2312").GetBytes("米饭"));

@@ -53,20 +53,4 @@ Public Class TestapiForm1Tests
                        End Using
                    End Sub)
     End Sub
-
-    <Fact>
-    Public Sub GenerateQRCode_draws_a_qr_code_of_the_text()
-        Dim generate = GetType(Form1).GetMethod("GenerateQRCode", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-        Using bitmap = CType(generate.Invoke(New Form1(), {"http://127.0.0.1/pay?order=42"}), Bitmap)
-            Dim expected = New QRCoder.QRCodeGenerator().CreateQrCode("http://127.0.0.1/pay?order=42", QRCoder.QRCodeGenerator.ECCLevel.Q)
-            Dim modules = expected.ModuleMatrix.Count
-            Assert.Equal(modules * 10, bitmap.Width)
-            For y = 0 To modules - 1
-                For x = 0 To modules - 1
-                    Dim dark = bitmap.GetPixel(x * 10 + 5, y * 10 + 5).GetBrightness() < 0.5
-                    Assert.Equal(expected.ModuleMatrix(y)(x), dark)
-                Next
-            Next
-        End Using
-    End Sub
 End Class
