@@ -48,15 +48,10 @@ Namespace ZENRILIN.神扩展
         End Function
 
         ''' <summary>
-        ''' The bytes GZip-compressed.
+        ''' The bytes GZip-compressed: CalteVia's name of GZip压缩_Byte数组.
         ''' </summary>
         Public Function 压缩Bytes数组(数据 As Byte()) As Byte()
-            Using 输出 As New MemoryStream
-                Using 压缩 As New GZipStream(输出, CompressionMode.Compress)
-                    压缩.Write(数据, 0, 数据.Length)
-                End Using
-                Return 输出.ToArray()
-            End Using
+            Return GZip压缩_Byte数组(数据)
         End Function
 
     End Module
