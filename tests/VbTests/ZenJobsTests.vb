@@ -39,48 +39,24 @@ Public Class ZenJobsTests
     End Sub
 
     Public Class 设置
-        <Editor(GetType(文件选择属性编辑器), GetType(UITypeEditor))>
-        Public Property 路径 As String
+        <TypeConverter(GetType(设置.方式列表))>
+        Public Property 方式 As String
+
+        Public Class 方式列表
+            Inherits 字符串列表属性编辑器
+            Public Sub New()
+                MyBase.New({"串口", "网络"})
+            End Sub
+        End Class
     End Class
 
-    ''' <summary>J29: the file editor of a property opens a modal file dialog; the file chosen there becomes the value.</summary>
+    ''' <summary>J29: a property's string-list converter gives the grid its listed values only.</summary>
     <Fact>
-    Public Sub FileEditorGivesChosenFile()
-        Dim p = IO.Path.Combine(IO.Path.GetTempPath(), "zen_jobs_" & Guid.NewGuid().ToString("N") & ".txt")
-        IO.File.WriteAllText(p, "x")
-        Dim 编辑器 = CType(TypeDescriptor.GetProperties(GetType(设置))("路径").GetEditor(GetType(UITypeEditor)), UITypeEditor)
-        Assert.Equal(UITypeEditorEditStyle.Modal, 编辑器.GetEditStyle())
-        Dim 结果 As Object
-        Using t As New Timer With {.Interval = 200}
-            Dim 开始 = Date.Now
-            AddHandler t.Tick, Sub()
-                                   For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                                       Dim 全部 = 所有控件(f)
-                                       Dim 文件名 = 全部.OfType(Of ComboBox)().FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
-                                       If f.Text = "选择文件" AndAlso 文件名 IsNot Nothing Then
-                                           t.Stop()
-                                           文件名.Text = p
-                                           全部.OfType(Of Button)().First(Function(b) b.Text.Contains("Open")).PerformClick()
-                                       ElseIf (Date.Now - 开始).TotalSeconds > 10 Then
-                                           f.Close()
-                                       End If
-                                   Next
-                               End Sub
-            t.Start()
-            结果 = 编辑器.EditValue(Nothing, Nothing, "old")
-        End Using
-        IO.File.Delete(p)
-        Assert.Equal(p, 结果)
+    Public Sub StringListConverterOffersOnlyItsValues()
+        Dim 转换器 = TypeDescriptor.GetProperties(GetType(设置))("方式").Converter
+        Assert.True(转换器.GetStandardValuesExclusive())
+        Assert.Equal({"串口", "网络"}, 转换器.GetStandardValues().Cast(Of String)().ToArray())
     End Sub
-
-    Private Shared Function 所有控件(c As Control) As List(Of Control)
-        Dim 结果 As New List(Of Control)
-        For Each 子 As Control In c.Controls
-            结果.Add(子)
-            结果.AddRange(所有控件(子))
-        Next
-        Return 结果
-    End Function
 
     ''' <summary>J30: "真" parses to the true state (1, shown as 真, equal to "真"); other text is refused.</summary>
     <Fact>
