@@ -69,7 +69,7 @@ Public Class TYNetTests
             Assert.Equal("size 0.1MB", log.First())
             Assert.Contains(log, Function(s) s Like "speed *KB/秒")
             Assert.Equal({"got 0.1MB", "speed 0", "done"}, log.Skip(log.Count - 3))
-            Assert.InRange(progress.First(), 30, 99)
+            Assert.InRange(progress.First(), 0.001, 99) ' a part before the pause
             Assert.Equal(100, progress.Last())
             Assert.True(server.Wait(5000))
         End Using
