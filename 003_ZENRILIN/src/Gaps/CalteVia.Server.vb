@@ -223,12 +223,7 @@ Namespace ZENRILIN
         ''' Undoes 神扩展.压缩Bytes数组 (GZip), as 解包 needs.
         ''' </summary>
         Private Shared Function 解压数据(数据 As Byte()) As Byte()
-            Using 输出 As New MemoryStream
-                Using 解压 As New GZipStream(New MemoryStream(数据), CompressionMode.Decompress)
-                    解压.CopyTo(输出)
-                End Using
-                Return 输出.ToArray()
-            End Using
+            Return ZENRILIN.神扩展.神扩展.GZip解压缩_Byte数组(数据)
         End Function
 
         ''' <summary>
