@@ -50,8 +50,6 @@ Partial Public Class CalteVia
                         客户端._context.Response.StatusCode = 403
                         Return 错误信息内容(错误代码.CODE_0032, Nothing)
                     End If
-                Else
-                    已验证 = True
                 End If
             Catch ex As Exception
                 已验证 = False

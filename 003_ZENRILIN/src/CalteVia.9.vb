@@ -26,7 +26,7 @@ Partial Class CalteVia
             ._API类.清空()
         End With
 
-        For Each t As Type In Assembly.GetExecutingAssembly().GetTypes()
+        For Each t As Type In AppDomain.CurrentDomain.GetAssemblies().SelectMany(Function(a) a.GetTypes())
             Dim attrs = t.GetCustomAttributes(GetType(WebAPI), True)
             If attrs Is Nothing OrElse attrs.Length = 0 Then Continue For
 

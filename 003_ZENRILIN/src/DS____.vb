@@ -5,7 +5,7 @@ Namespace ZENRILIN
 
 		Public ReadOnly Property 授权剩余天数 As Integer
 			Get
-				Return 啦_主要信息.可用天数
+				Return 啦_主要信息.剩余天数
 			End Get
 		End Property
 
@@ -197,13 +197,13 @@ Namespace ZENRILIN
 			If Not IsByClick Then
 				Select Case 啦_弹窗频度
 					Case 弹窗频度.仅在少余30天时弹出
-						If 啦_主要信息.可用天数 > 30 Then Exit Sub
+						If 啦_主要信息.剩余天数 > 30 Then Exit Sub
 					Case 弹窗频度.仅在少余20天时弹出
-						If 啦_主要信息.可用天数 > 20 Then Exit Sub
+						If 啦_主要信息.剩余天数 > 20 Then Exit Sub
 					Case 弹窗频度.仅在少余10天时弹出
-						If 啦_主要信息.可用天数 > 10 Then Exit Sub
+						If 啦_主要信息.剩余天数 > 10 Then Exit Sub
 					Case 弹窗频度.仅在剩余0天时弹出
-						If 啦_主要信息.可用天数 <> 0 Then Exit Sub
+						If 啦_主要信息.剩余天数 <> 0 Then Exit Sub
 					Case Else
 				End Select
 			End If
@@ -219,7 +219,7 @@ Namespace ZENRILIN
 				End If
 			End If
 
-			If 啦_主要信息.可用天数 <= 0 Then
+			If 啦_主要信息.剩余天数 <= 0 Then
 				Environment.Exit(0)
 			End If
 

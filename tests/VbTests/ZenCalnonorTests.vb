@@ -21,31 +21,40 @@ Public Class ZenCalnonorTests
         End Using
     End Sub
 
-    ''' <summary>J2: a first run writes the trial record and shows the licence dialog with the trial days.</summary>
+    ''' <summary>
+    ''' J2: a first run writes the trial record and shows the licence dialog: the full allowance is
+    ''' left; a record issued longer ago than its allowance leaves 0 days (the check then ends the program).
+    ''' </summary>
     <Fact>
     Public Sub First_run_writes_the_trial_and_shows_the_licence_dialog()
         Dim 名称 As String = "ZenTrial" & Guid.NewGuid().ToString("N")
         Registry.CurrentUser.CreateSubKey("software").Close()
-        Dim 标题 As String = Nothing, 天数 As Integer = -1, 剩余 As Integer = -1
+        Dim 记录 As DS单机授权验证 = Nothing
+        Dim 标题 As String = Nothing, 天数 As Integer = -1, 剩余 As Integer = -1, 用完 As Integer = -1
         TestapiForm1Tests.OnUiThread(
             Sub()
                 Using 关闭 As New Timer With {.Interval = 200}
                     AddHandler 关闭.Tick, Sub()
                                             For Each f As MainForm In Application.OpenForms.OfType(Of MainForm).ToArray()
                                                 标题 = f.Text
-                                                天数 = CType(f.LicenseData, DS单机授权验证).可用天数
+                                                记录 = CType(f.LicenseData, DS单机授权验证)
+                                                天数 = 记录.可用天数
                                                 f.Close()
                                             Next
                                         End Sub
                     关闭.Start()
-                    剩余 = New DS单机授权(30, "ABC", 名称, "").授权剩余天数
+                    Dim 授权 As New DS单机授权(30, "ABC", 名称, "")
+                    剩余 = 授权.授权剩余天数
+                    记录.授权生成时间 = Now.AddDays(-40)
+                    用完 = 授权.授权剩余天数
                 End Using
             End Sub)
         Assert.Equal("ZENRILIN 正版校验", 标题)
         Assert.Equal(30, 天数)
         Assert.Equal(30, 剩余)
-        Using 记录 = Registry.CurrentUser.OpenSubKey("software\JiHMa\" & 名称)
-            Assert.NotEmpty(CType(记录.GetValue("Date"), Byte()))
+        Assert.Equal(0, 用完)
+        Using 键 = Registry.CurrentUser.OpenSubKey("software\JiHMa\" & 名称)
+            Assert.NotEmpty(CType(键.GetValue("Date"), Byte()))
         End Using
         Registry.CurrentUser.DeleteSubKeyTree("software\JiHMa\" & 名称)
     End Sub

@@ -2,27 +2,40 @@ Imports System.Net.Http
 Imports ZENRILIN
 
 Public Class ZenCalteViaTests
+    <CalteVia.WebAPI>
+    Public Class Calc
+        <CalteVia.CalteVia方法>
+        Public Function Add(a As Integer, b As Integer) As Integer
+            Return a + b
+        End Function
+
+        <CalteVia.CalteVia方法(默认API:=True)>
+        Public Function Hello() As String
+            Return "hi"
+        End Function
+    End Class
+
     ''' <summary>
-    ''' J1: the server listens on its port, lists what it registered and answers a GET over HTTP.
-    ''' The library holds no [WebAPI] class (BuildApiList scans only its own assembly) and the
-    ''' method name sits behind a hidden separator, so the answer is empty.
+    ''' J1: the server lists the [WebAPI] class of its caller (this assembly) and runs its method
+    ''' through 执行方法. Over HTTP the method name sits behind a hidden separator, so a GET runs the
+    ''' class's 默认API method, and a 验证身份 handler that leaves its flag False gets the 403.
     ''' </summary>
     <Fact>
-    Public Sub ServerStartsAndAnswersOverHttp()
+    Public Sub ServerServesTheCallersApi()
         Dim free As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
         free.Start()
         Dim port = CType(free.LocalEndpoint, Net.IPEndPoint).Port
         free.Stop()
         Dim s As New CalteVia() With {.绑定端口 = port}
+        AddHandler s.验证身份, Sub(客户端, ByRef 有效) 有效 = False
         s.启动服务()
         Try
             Assert.True(s.监听状态)
             Assert.Equal(port, s.服务端信息.端口)
-            Assert.Equal(0, s.服务端信息.类数量)
+            Assert.Contains(s.服务端信息.API类, Function(c) c.类名称 = NameOf(Calc))
+            Assert.Equal(3, s.执行方法("Add", "a=1&b=2"))
             Using c As New HttpClient()
-                Dim r = c.GetAsync($"http://127.0.0.1:{port}/Add?a=1&b=2").Result
-                Assert.Equal(200, CInt(r.StatusCode))
-                Assert.Equal("", r.Content.ReadAsStringAsync().Result)
+                Assert.Equal(403, CInt(c.GetAsync($"http://127.0.0.1:{port}/Add?a=1&b=2").Result.StatusCode))
             End Using
         Finally
             s.停止服务()

@@ -100,15 +100,15 @@ Namespace ZENRILIN
         End Class
 
         ''' <summary>
-        ''' The value an auto property API answers: the registered object of that name, or the
-        ''' named property of it; Nothing when there is none.
+        ''' The value an auto property API answers: the [自动WebAPI] property of that name on the
+        ''' object registered under that host name (RegisterWebApis collects them); Nothing when
+        ''' there is none.
         ''' </summary>
         Private NotInheritable Class SpamFilter
             Friend Shared ReadOnly Primary As Func(Of CalteVia, String, String, Object) =
                 Function(s, host, member)
-                    For Each entry In s._autoPropertyApi.Items()
-                        If entry.值 <> host Then Continue For
-                        Return If(String.IsNullOrEmpty(member), entry.值2, CallByName(entry.值2, member, CallType.Get))
+                    For Each api In s.GetAutoWebApis()
+                        If api.宿主对象名称 = host AndAlso api.TargetProperty.Name = member Then Return api.TargetProperty.GetValue(api.HostObject)
                     Next
                     Return Nothing
                 End Function
