@@ -70,6 +70,15 @@ Partial Public Class 控件
         Private _droppedFiles As List(Of String)
         Private _targetControl As Control
 
+        '接收拖放的控件
+        Public Sub New(ByVal 控件 As Control)
+            _droppedFiles = New List(Of String)
+            控件.AllowDrop = True
+            AddHandler 控件.DragEnter, AddressOf CheckDraggedFiles
+            AddHandler 控件.DragDrop, AddressOf RaiseFileDrop
+            AddHandler 控件.DragLeave, AddressOf ResetState
+        End Sub
+
         '检查拖入的文件，将符合类型的文件路径添加到集合中
         Private Sub CheckDraggedFiles(ByVal b As Object, ByVal e As DragEventArgs)
             Try

@@ -106,7 +106,7 @@ Partial Public Class 控件
                 Dim closeList As New List(Of WF.Form)
                 For Each item As WF.Form In WF.Application.OpenForms
                     If TypeOf item Is 遮罩层 Then
-                        If item.Parent Is 宿主窗体 Then
+                        If item.Owner Is 宿主窗体 Then
                             closeList.Add(item)
                         End If
                     End If

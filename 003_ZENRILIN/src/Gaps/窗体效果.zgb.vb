@@ -120,7 +120,7 @@ Namespace ZENRILIN
         ''' </summary>
         Friend Function 有窗体遮罩正在显示(宿主窗体 As Form) As Boolean
             For Each 窗体 As Form In Application.OpenForms
-                If TypeOf 窗体 Is 遮罩层 AndAlso 窗体.Parent Is 宿主窗体 Then Return True
+                If TypeOf 窗体 Is 遮罩层 AndAlso 窗体.Owner Is 宿主窗体 Then Return True
             Next
             Return False
         End Function

@@ -139,5 +139,13 @@ Namespace My.Resources
                 Return CType(ResourceManager.GetObject("图标", resourceCulture), System.Drawing.Bitmap)
             End Get
         End Property
+
+        ' The table of the StrConv stand-in (stubs/VbStrConv/StrConv.vb), My/Resources/简繁字符.txt: line 1 the
+        ' pairs simplified, traditional (Unihan kTraditionalVariant), line 2 traditional, simplified (kSimplifiedVariant).
+        Friend ReadOnly Property 简繁字符() As String
+            Get
+                Return ResourceManager.GetString("简繁字符", resourceCulture)
+            End Get
+        End Property
     End Module
 End Namespace
