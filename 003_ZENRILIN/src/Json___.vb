@@ -137,7 +137,7 @@ Partial Public Class 反射
                 End If
             Next
 
-            ZENRILIN.神扩展.神扩展.遍历(Of String)(CType(S.提取中间文本(",""D"":[", "]", "", False).移除({""",", "["}).Trim(状态.Quote).Trim({"{"c, "}"c}).分割("},{", True), ICollection(Of String)), AddressOf 状态.OnCell)
+            ZENRILIN.神扩展.神扩展.遍历(Of String)(CType(S.提取中间文本(",""D"":[", "]]}", "", False).移除({""",", "["}).Trim(状态.Quote).Trim({"{"c, "}"c}).分割("},{", True), ICollection(Of String)), AddressOf 状态.OnCell)
             Return 状态.Table
         End Function
 

@@ -53,8 +53,8 @@ Partial Public Class 解析转换
             If String.IsNullOrEmpty(大写字串) Then
                 Return Decimal.MinValue
             End If
-            ' 零 is dropped because a zero digit adds nothing. 元, 正 and 人民币 carry no value.
-            BillingArray = 大写字串.Replace("零", "").Replace("元", "").Replace("正", "").Replace("人民币", "").ToCharArray()
+            ' 零 is dropped because a zero digit adds nothing. 元, 圆, 正, 整 and 人民币 carry no value.
+            BillingArray = 大写字串.Replace("零", "").Replace("元", "").Replace("圆", "").Replace("正", "").Replace("整", "").Replace("人民币", "").ToCharArray()
             Money = 0
             单位是万 = False
             单位是亿 = False
@@ -103,6 +103,8 @@ Partial Public Class 解析转换
                     单位是佰 = False
                     单位是仟 = False
                 Else
+                    ' 壹 to 玖 (the digits 转换大写数字 writes) become 1 to 9; Char.GetNumericValue gives -1 for them.
+                    If "壹贰叁肆伍陆柒捌玖".Contains(BillingArray(当前索引)) Then BillingArray(当前索引) = CStr("壹贰叁肆伍陆柒捌玖".IndexOf(BillingArray(当前索引)) + 1)
                     ' 分 and 角 apply to exactly one digit and are cleared after it. 拾, 佰 and 仟 stay
                     ' set until a larger unit replaces them.
                     If 最后单位是分 Then

@@ -29,14 +29,6 @@ Partial Public Class 解析转换
                     ' A failing trigger leaves this parser's result unchanged.
                     If Item._触发条件(Bts) = False Then Exit Sub
                 End If
-                If Item._字典.存在 Then
-                    If Item._字典.键值列表.Count <> 0 Then
-                        Try
-                            Item._字典.键值列表.遍历(Sub(X) If Item._原始字节.到文本 = X.一 Then Item._解析结果 = X.二)
-                        Catch ex As Exception
-                        End Try
-                    End If
-                End If
                 Item._原始字节 = Bts.复制数组(Item._字节起始位, Item._字节长度).数组
                 If Item._解析方法.不存在 Then
                     Item._解析结果 = Item._原始字节
@@ -44,6 +36,15 @@ Partial Public Class 解析转换
                     ' With a conversion, the result is stored as text. Without one, it is the raw
                     ' byte slice.
                     Item._解析结果 = Item._解析方法(Item._原始字节).ToString
+                End If
+                ' A dictionary entry whose 值 is this slice's hex text gives its 值2 as the result.
+                If Item._字典.存在 Then
+                    If Item._字典.键值列表.Count <> 0 Then
+                        Try
+                            Item._字典.键值列表.遍历(Sub(X) If Item._原始字节.到文本 = X.值 Then Item._解析结果 = X.值2)
+                        Catch ex As Exception
+                        End Try
+                    End If
                 End If
             Catch ex As Exception
             End Try
@@ -61,19 +62,19 @@ Partial Public Class 解析转换
                     ' Exit Try jumps straight to Return Item.
                     If Item._触发条件(Bts) = False Then Exit Try
                 End If
-                If Item._字典.存在 Then
-                    If Item._字典.键值列表.Count <> 0 Then
-                        Try
-                            Item._字典.键值列表.遍历(Sub(X) If Item._原始字节.到文本 = X.一 Then Item._解析结果 = X.二)
-                        Catch ex As Exception
-                        End Try
-                    End If
-                End If
                 Item._原始字节 = Bts.复制数组(Item._字节起始位, Item._字节长度).数组
                 If Item._解析方法.不存在 Then
                     Item._解析结果 = Item._原始字节
                 Else
                     Item._解析结果 = Item._解析方法(Item._原始字节).ToString
+                End If
+                If Item._字典.存在 Then
+                    If Item._字典.键值列表.Count <> 0 Then
+                        Try
+                            Item._字典.键值列表.遍历(Sub(X) If Item._原始字节.到文本 = X.值 Then Item._解析结果 = X.值2)
+                        Catch ex As Exception
+                        End Try
+                    End If
                 End If
             Catch ex As Exception
             End Try

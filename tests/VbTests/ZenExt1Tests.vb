@@ -13,6 +13,13 @@ Public Class ZenExt1Tests
         Assert.Equal("", "abc".提取中间文本("[", "]"))
     End Sub
 
+    ''' <summary>J23: the value of an XML node, and every value of that node, without the tag's ">".</summary>
+    <Fact>
+    Public Sub XmlNodeValuesLeaveTheTag()
+        Assert.Equal("5", "<a>5</a>".XML节点值("a"))
+        Assert.Equal({"5", "6"}, "<r><a>5</a><a>6</a></r>".XML节点所有值("a"))
+    End Sub
+
     ''' <summary>J25: 24-hour text pads every part; 12-hour text shifts the hour and pads nothing; "年" always pads.</summary>
     <Fact>
     Public Sub DateTextPadsOnlyIn24HourMode()
@@ -31,6 +38,23 @@ Public Class ZenExt1Tests
         Dim sealed = 压缩加密(Of Byte())(data)
         Assert.NotEqual(&H1F, CInt(sealed(0)))
         Assert.Equal(data, 解压缩解密(Of Byte())(sealed))
+    End Sub
+
+    ''' <summary>J26: the hex-text forms append the check value the byte forms append, after a space unless told not to.</summary>
+    <Fact>
+    Public Sub ChecksumTextFormsAppendCheckValue()
+        Assert.Equal("01 02 03 61 31", 追加CRC16校验("01 02 03"))
+        Assert.Equal("01 02 03 31 61", 追加CRC16_1021校验("01 02 03", True, True))
+        Assert.Equal("01 02 0378", 追加CRC8校验("01 02 03", False))
+    End Sub
+
+    ''' <summary>J26: DS密法 text is not the plain text and reads back with its key, short texts too (their mark is removed).</summary>
+    <Fact>
+    Public Sub DsCipherReadsBackWithItsKey()
+        Dim s = DS密法加密("hello world", "k1")
+        Assert.NotEqual("hello world", s)
+        Assert.Equal("hello world", DS密法解密(s, "k1"))
+        Assert.Equal("ab", DS密法解密(DS密法加密("ab", "k1"), "k1"))
     End Sub
 
     ''' <summary>J27: the download extension sends the parameters as the query of the address.</summary>

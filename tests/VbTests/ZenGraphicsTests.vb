@@ -16,6 +16,20 @@ Public Class ZenGraphicsTests
         End Using
     End Sub
 
+    ''' <summary>J12: the Image forms of 灰度 and 染色 give the changed copy and leave the picture as it was.</summary>
+    <Fact>
+    Public Sub ImageGreyAndTintGiveChangedCopy()
+        Using src As New Bitmap(4, 4)
+            Using g = Graphics.FromImage(src)
+                g.Clear(Color.Red)
+            End Using
+            Dim img As Image = src
+            Assert.Equal(Color.FromArgb(85, 85, 85).ToArgb(), CType(img.灰度(), Bitmap).GetPixel(1, 1).ToArgb())
+            Assert.Equal(Color.Blue.ToArgb(), CType(img.染色(Color.Blue, 图形图像.染色模式.覆盖, 1.0F), Bitmap).GetPixel(1, 1).ToArgb())
+            Assert.Equal(Color.Red.ToArgb(), src.GetPixel(1, 1).ToArgb())
+        End Using
+    End Sub
+
     ''' <summary>J12: 投影 puts a dark, partly transparent shadow at the offset and keeps the picture on top.</summary>
     <Fact>
     Public Sub ShadowFallsAtTheOffsetUnderThePicture()

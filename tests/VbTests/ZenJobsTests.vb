@@ -20,6 +20,15 @@ Public Class ZenJobsTests
         Assert.Equal("k=w,2", c.输出字符串())
     End Sub
 
+    ''' <summary>J11: setting an entry through the dictionary's default property changes its value.</summary>
+    <Fact>
+    Public Sub IniEntrySetThroughDefaultProperty()
+        Dim d As New DORVAZO.IniDictionary(Of Integer)
+        d.添加或设置("b", 1)
+        d("b") = New DORVAZO.键值(Of Integer) With {.键名称 = "b", .值 = 5}
+        Assert.Equal(5, d("b").值)
+    End Sub
+
     ''' <summary>J22: 弹出消息 shows a message box with the library's default title when none is given.</summary>
     <Fact>
     Public Sub MessageShowsInBoxWithDefaultTitle()
@@ -66,5 +75,16 @@ Public Class ZenJobsTests
         Assert.Equal("真", v.ToString())
         Assert.True(v = "真")
         Assert.Throws(Of InvalidCastException)(Sub() 三态值.Parse("x"))
+    End Sub
+
+    ''' <summary>J30: a false value equals "假" and "0" and not another state's text; the unknown value equals "-1".</summary>
+    <Fact>
+    Public Sub TriStateComparesWithEachStatesTexts()
+        Dim f As 三态值 = "假"
+        Assert.True(f = "假")
+        Assert.True(f = "0")
+        Assert.False(f = "真")
+        Assert.True(f <> "1")
+        Assert.True(三态值.Parse("未知") = "-1")
     End Sub
 End Class

@@ -9,6 +9,13 @@ Public Class ZenRestTests
         Assert.Equal("壹佰零伍圆柒分", 解析转换.金额转换.数字金额转人民币大写(105.07D))
     End Sub
 
+    ''' <summary>J3: amount words read back as the number (壹…玖 by their value; 圆 and 整 carry none).</summary>
+    <Fact>
+    Public Sub AmountWordsReadBackAsNumber()
+        Assert.Equal(1234.56D, 解析转换.金额转换.人民币大写转数字金额("壹仟贰佰叁拾肆圆伍角陆分"))
+        Assert.Equal(350D, 解析转换.金额转换.人民币大写转数字金额("叁佰伍拾元整"))
+    End Sub
+
     ''' <summary>J8: C# source compiles to the given file through CodeDom; bad source gives False and one error entry.</summary>
     <Fact>
     Public Sub DynamicCompileWritesAssemblyAndReportsErrors()
@@ -74,11 +81,37 @@ Public Class ZenRestTests
         Assert.Throws(Of Exception)(Sub() p.添加解析器("v", 0, 1, Function(b) b(0)))
     End Sub
 
+    ''' <summary>J6: a parser with a dictionary gives the entry of this packet's bytes ("01" → "ON"), through either parse call.</summary>
+    <Fact>
+    Public Sub FrameParserLooksUpThisPacketInItsDictionary()
+        Dim d As New 神扩展.DORVAZO.TripleEntryCollection(Of Object, Object, Boolean)
+        d.添加("01", "ON", True)
+        d.添加("00", "OFF", True)
+        Dim p As New 解析转换.Bytes解析包
+        p.添加解析器("s", 1, 1, Nothing, Nothing, d)
+        p.解析数据(New Byte() {9, 1})
+        Assert.Equal("ON", p("s"))
+        Assert.Equal("OFF", p.解析数据("s", New Byte() {9, 0}).解析结果)
+    End Sub
+
     ''' <summary>J7: JSON text of an object with its date written as a plain local date with milliseconds.</summary>
     <Fact>
     Public Sub JsonWritesPlainDates()
         Dim d = New Date(2024, 1, 2, 3, 4, 5, DateTimeKind.Utc).ToLocalTime().ToString("yyyy-MM-dd HH:mm:ss.fff")
         Assert.Equal("{""A"":1,""D"":""" & d & """}", 反射.Json序列化.序列化(New Sample))
+    End Sub
+
+    ''' <summary>J7: a 2-row table keeps both rows through its JSON text; the DS2 bytes are the plain header, the mark and a zero byte before the data.</summary>
+    <Fact>
+    Public Sub TableJsonKeepsEveryRowAndDs2BytesCarryMark()
+        Dim dt As New DataTable("A")
+        dt.Columns.Add("x")
+        dt.Rows.Add("1")
+        dt.Rows.Add("2")
+        Dim back = 反射.Json序列化.Datatable反序列化(反射.Json序列化.DataTable序列化(dt))
+        Assert.Equal({"1", "2"}, back.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r(0))).ToArray())
+        Dim b = 神扩展.神扩展.序列化成Bytes数组_DS格式2(New List(Of String), "HDR")
+        Assert.Equal("HEADER_PLAINHDR" & ChrW(0), Text.Encoding.UTF8.GetString(b, 0, 16))
     End Sub
 
     ''' <summary>J9: the object monitor raises its event when a watched field changes.</summary>

@@ -126,6 +126,7 @@ Partial Public Module DORVAZO
             Set(ByVal value As 键值(Of 值类型))
                 For Each Item In _items
                     If Item.键名称 = 键名称 Then
+                        Item.值 = value.值
                     End If
                 Next
             End Set

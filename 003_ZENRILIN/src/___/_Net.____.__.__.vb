@@ -282,7 +282,7 @@ Partial Public Module 神扩展
     <Extension()> Public Function 灰度(要应用灰度特效的图像 As Image) As Image
         ' Works on a clone, so the image passed in keeps its colours.
         Dim N As Bitmap = CType(要应用灰度特效的图像.Clone(), Image)
-        N.灰度()
+        N = N.灰度()
         Return N
     End Function
     ''' <summary>
@@ -297,7 +297,7 @@ Partial Public Module 神扩展
         ' 浓度 is a Single, as the ! type character shows. It is passed through unchanged together
         ' with the mode.
         Dim N As Bitmap = CType(要染色的图像.Clone(), Image)
-        N.染色(要染的颜色, 模式, 浓度)
+        N = N.染色(要染的颜色, 模式, 浓度)
         Return N
     End Function
     ''' <summary>

@@ -86,8 +86,8 @@ Partial Public Module 神扩展
   End Function
 
   Public Function 追加CRC16校验(S As String, Optional 校验字符前插入空格 As Boolean = True) As String
-    Return "打印机.CRC16_1021计算(" & S &
-    If(校验字符前插入空格, "打印机.分隔符", "") & 打印机.CRC16_1021计算(S)
+    Return S &
+    If(校验字符前插入空格, " ", "") & 打印机.CRC16_1021计算(S)
   End Function
 
   Public Function 追加CRC16校验(Bts As Byte(), Optional 校验字符前插入空格 As Boolean = True) As Byte()
@@ -98,8 +98,8 @@ Partial Public Module 神扩展
   End Function
 
   Public Function 追加CRC8校验(S As String, Optional 校验字符前插入空格 As Boolean = True) As String
-    Return "打印机.CRC8_8005计算(" & S &
-    If(校验字符前插入空格, "打印机.分隔符", "") & 打印机.CRC8_8005(打印机.字符串转字节(S))
+    Return S &
+    If(校验字符前插入空格, " ", "") & 打印机.CRC8_8005(打印机.字符串转字节(S)).ToString("X2")
   End Function
 
   Public Function 追加CRC8校验(Bts As Byte(), Optional 校验字符前插入空格 As Boolean = True) As Byte()
@@ -111,7 +111,7 @@ Partial Public Module 神扩展
   End Function
 
   Public Function 追加CRC16_1021校验(S As String, Optional 校验字符前插入空格 As Boolean = True, Optional 反转 As Boolean = False) As String
-    Return "打印机.CRC16_1021计算(" & S & If(校验字符前插入空格, "打印机.分隔符", "") & 打印机.CRC16_1021计算(S, 反转)
+    Return S & If(校验字符前插入空格, " ", "") & 打印机.CRC16_1021计算(S, 反转)
   End Function
 
   Public Function 追加CRC16校_1021验(Bts As Byte(), Optional 校验字符前插入空格 As Boolean = True, Optional 反转 As Boolean = False) As Byte()

@@ -231,7 +231,7 @@ Partial Public Module 神扩展
     Public Function XML节点值(S As String, 节点名称 As String) As String
         ' Both "<name" and "</" must be present, otherwise the result is "".
         If S.不包含($"<{节点名称}", True) = False AndAlso S.不包含($"</", True) = False Then
-            Return S.提取中间文本($"<{节点名称}", $"</", "", False)
+            Return S.提取中间文本($"<{节点名称}>", $"</", "", False)
         End If
         Return ""
     End Function
@@ -247,7 +247,7 @@ Partial Public Module 神扩展
         ' When either marker is absent this returns Nothing, not an empty array, unlike the
         ' single-value version which returns "".
         If S.不包含($"<{节点名称}", True) = False AndAlso S.不包含($"</", True) = False Then
-            Return S.提取所有中间文本($"<{节点名称}", $"</", "", False)
+            Return S.提取所有中间文本($"<{节点名称}>", $"</", "", False)
         End If
         Return Nothing
     End Function

@@ -138,7 +138,7 @@ Partial Public Module 神扩展
     Public Function DS密法解密(S As String, Key As String) As String
         Dim T As String
         T = _cipher.解密(S, Key)
-        If T.包含("#DS2015#") Then T = T.移除前几位(6)
+        If T.包含("#DS15#") Then T = T.移除前几位(6)
         Return T
     End Function
 

@@ -171,15 +171,15 @@ Namespace ZENRILIN.神扩展
         Public Function 序列化到文件_DS格式2(Of T As Class)(D As T, 文件路径 As String, 文件头标识 As String, Optional 启用压缩 As Boolean = False)
             Try
                 Select Case True
-                    ' A header that compares equal to True is rejected here when compression is
+                    ' The header text "True" is rejected here when compression is
                     ' on, and again below whatever the compression setting. Either way the caller
                     ' gets an exception rather than False.
-                    Case 启用压缩 AndAlso 文件头标识 = True
+                    Case 启用压缩 AndAlso 文件头标识 = "True"
                         Throw New Exception("启用压缩的处理器,文件头标识不能为True")
                 End Select
                 Dim 序列化器 As New 反射.序列化
                 Dim LS As New List(Of Byte)
-                If Not (文件头标识 = True) Then
+                If Not (文件头标识 = "True") Then
                     ' The byte layout is a UTF-8 prefix, the UTF-8 header text, one zero byte,
                     ' then the payload. For header "AB" with no compression, that is
                     ' "HEADER_PLAIN" (12 bytes) + "AB" (2) + 0 (1) = 15 bytes before the payload.
@@ -222,12 +222,12 @@ Namespace ZENRILIN.神扩展
         Public Function 序列化成Bytes数组_DS格式2(Of T As Class)(Obj As T, 文件头标识 As String, Optional 启用压缩 As Boolean = False) As Byte()
             Try
                 Select Case True
-                    Case 启用压缩 AndAlso 文件头标识 = True
+                    Case 启用压缩 AndAlso 文件头标识 = "True"
                         Throw New Exception("启用压缩的处理器,文件头标识不能为True")
                 End Select
                 Dim 序列化器 As New 反射.序列化
                 Dim LS As New List(Of Byte)
-                If Not (文件头标识 = True) Then
+                If Not (文件头标识 = "True") Then
                     ' This must match the layout in 序列化到文件_DS格式2, so bytes built here have the
                     ' same layout as the files written there.
                     LS.AddRange(Encoding.UTF8.GetBytes(If(启用压缩, "HEADER_GZIP", "HEADER_PLAIN")))

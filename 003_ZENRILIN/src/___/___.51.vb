@@ -5,7 +5,7 @@ Partial Public Module 神扩展
         Implements IComparable, IComparable(Of 三态值), IEquatable(Of 三态值)
 
         Public Shared Operator =(ByVal B As 三态值, ByVal A As String) As Boolean
-            If “真”“是”.IndexOf(Trim(A)) <> -1 Then
+            If “真假未知”.IndexOf(Trim(A)) <> -1 Then
                 Select Case B._state
                     Case 1
                         Return “真” = Trim(A)
@@ -16,7 +16,7 @@ Partial Public Module 神扩展
                     Case Else
                         Return False
                 End Select
-            ElseIf “假”“否”.IndexOf(A) <> -1 Then
+            ElseIf “10-1”.IndexOf(A) <> -1 Then
                 Select Case B._state
                     Case 1
                         Return "1" = A
@@ -33,7 +33,7 @@ Partial Public Module 神扩展
         End Operator
 
         Public Shared Operator <>(ByVal B As 三态值, ByVal A As String) As Boolean
-            If “真”“是”.IndexOf(Trim(A)) <> -1 Then
+            If “真假未知”.IndexOf(Trim(A)) <> -1 Then
                 Select Case B._state
                     Case 1
                         Return “真” <> Trim(A)
@@ -44,7 +44,7 @@ Partial Public Module 神扩展
                     Case Else
                         Return False
                 End Select
-            ElseIf “假”“否”.IndexOf(A) <> -1 Then
+            ElseIf “10-1”.IndexOf(A) <> -1 Then
                 Select Case B._state
                     Case 1
                         Return "1" <> A
