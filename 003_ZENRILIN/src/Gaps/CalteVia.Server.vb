@@ -269,7 +269,7 @@ Namespace ZENRILIN
 
             ''' <summary>
             ''' The time token's cipher: its key is not in the files, so nothing is decrypted and
-            ''' the call fails, as DS密法's do.
+            ''' the call fails.
             ''' </summary>
             Friend Shared Function 解密数据(密文 As String, 类型 As 加密类型) As Byte()
                 Throw New NotSupportedException(NameOf(解密数据))
