@@ -40,9 +40,9 @@ Public Class PayHelper
     End Function
 
     ''' <summary>
-    ''' Rebuilds the signature from the notification: keys sorted by name, sign and sign_type left
-    ''' out, and the merchant key appended with no separator. For example, {a=1, b=2} with key K
-    ''' hashes "a=1&amp;b=2K".
+    ''' Rebuilds the signature from the notification: keys sorted by name, sign, sign_type and empty
+    ''' values left out as RequestPay does, and the merchant key appended with no separator. For
+    ''' example, {a=1, b=2} with key K hashes "a=1&amp;b=2K".
     ''' </summary>
     Public Function verifyNotify(param As Dictionary(Of String, String)) As Boolean
         Dim keys = param.Keys
@@ -50,7 +50,7 @@ Public Class PayHelper
         Dim bodyBuilder As New System.Text.StringBuilder()
         For i As Integer = 0 To sortedkeys.Length - 1
             Dim key As String = sortedkeys(i)
-            If key = "sign" Or key = "sign_type" Then
+            If key = "sign" Or key = "sign_type" Or String.IsNullOrEmpty(param(key)) Then
                 Continue For
             End If
             If bodyBuilder.Length > 0 Then

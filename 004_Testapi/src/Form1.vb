@@ -113,6 +113,7 @@ Public Class Form1
                          Me.Invoke(Sub()
                                        If status = True Then
                                            TextBox2.Text = Result.Key
+                                           WriteRegistryValue("Software\MyApp", Result.Key)
                                        Else
                                            TextBox2.Text = "支付失败"
                                        End If

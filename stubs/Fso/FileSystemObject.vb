@@ -109,7 +109,7 @@ Public Class TextStream
         End Get
     End Property
 
-    Private ReadOnly Property AtEndOfStream As Boolean
+    Public ReadOnly Property AtEndOfStream As Boolean
         Get
             Return pos >= text.Length
         End Get

@@ -65,4 +65,10 @@ Public Class PayHelperTests
         signLast("b") = "3"
         Assert.False(helper.verifyNotify(signLast))
     End Sub
+
+    <Fact>
+    Public Sub VerifyNotify_leaves_an_empty_field_out_of_the_signed_text_as_RequestPay_does()
+        Dim sign = String.Concat(Security.Cryptography.MD5.Create().ComputeHash(Text.Encoding.UTF8.GetBytes("money=1.00K")).Select(Function(b) b.ToString("x2")))
+        Assert.True(New PayHelper(1004, "K").verifyNotify(New Dictionary(Of String, String) From {{"money", "1.00"}, {"param", ""}, {"sign", sign}}))
+    End Sub
 End Class

@@ -102,6 +102,15 @@ Public Class TYFileTests
     End Sub
 
     <Fact>
+    Public Sub FSO_line_edit_keeps_the_lines_after_an_empty_one()
+        Dim dir = NewTempDir(), p = Path.Combine(dir, "t.txt")
+        File.WriteAllText(p, "a" & vbCrLf & vbCrLf & "b" & vbCrLf & "c" & vbCrLf)
+        删文本指定行(p, 4)
+        Assert.Equal("a" & vbCrLf & vbCrLf & "b" & vbCrLf, File.ReadAllText(p))
+        Directory.Delete(dir, True)
+    End Sub
+
+    <Fact>
     Public Sub WMI_DataFile_search_finds_files_by_name_and_by_extension()
         Dim dir = NewTempDir()
         Directory.CreateDirectory(Path.Combine(dir, "sub"))

@@ -32,13 +32,17 @@ Public Class TYNetTests
         Assert.StartsWith("GET http://www.baidu.com/ ", requestLine)
     End Sub
 
+    Private Shared Function FreePort() As Integer
+        Dim free As New TcpListener(IPAddress.Loopback, 0)
+        free.Start()
+        FreePort = CType(free.LocalEndpoint, IPEndPoint).Port
+        free.Stop()
+    End Function
+
     <Fact>
     Public Sub Downloader_saves_the_file_and_reports_size_speed_progress_and_done()
         Dim data = Enumerable.Range(0, 100000).Select(Function(i) CByte(i Mod 251)).ToArray()
-        Dim free As New TcpListener(IPAddress.Loopback, 0)
-        free.Start()
-        Dim port = CType(free.LocalEndpoint, IPEndPoint).Port
-        free.Stop()
+        Dim port = FreePort()
         Using http As New HttpListener()
             http.Prefixes.Add("http://127.0.0.1:" & port & "/")
             http.Start()
@@ -72,6 +76,36 @@ Public Class TYNetTests
             Assert.InRange(progress.First(), 0.001, 99) ' a part before the pause
             Assert.Equal(100, progress.Last())
             Assert.True(server.Wait(5000))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Downloader_finishes_two_downloads_from_one_host_each_after_a_size_query()
+        Dim data = Enumerable.Range(0, 100000).Select(Function(i) CByte(i Mod 251)).ToArray()
+        Dim url = "http://127.0.0.1:" & FreePort() & "/"
+        Using http As New HttpListener()
+            http.Prefixes.Add(url)
+            http.Start()
+            Dim server = Task.Run(Sub()
+                                      For i = 1 To 4
+                                          Dim ctx = http.GetContext()
+                                          ctx.Response.ContentLength64 = data.Length
+                                          ctx.Response.OutputStream.Write(data, 0, data.Length)
+                                          ctx.Response.Close()
+                                      Next
+                                  End Sub)
+            Dim download As New TYXZ下载 With {.下载连接 = url & "file.bin"}, done = 0, file = IO.Path.GetTempFileName()
+            AddHandler download.下载完成事件, Sub() done += 1
+            Dim twice = Task.Run(Sub()
+                                     For i = 1 To 2
+                                         download.获取目标大小()
+                                         download.开始下载(file)
+                                     Next
+                                 End Sub)
+            Assert.True(twice.Wait(20000), "the second download stalled")
+            Assert.Equal(2, done)
+            Assert.Equal(data, IO.File.ReadAllBytes(file))
+            IO.File.Delete(file)
         End Using
     End Sub
 

@@ -73,15 +73,20 @@ Public Class TestapiPayTests
     End Sub
 
     <Fact>
-    Public Sub Button1_shows_the_key_of_an_order_the_test_marked_paid()
+    Public Sub Button1_shows_the_key_of_an_order_the_test_marked_paid_and_keeps_it_for_the_next_start()
         Dim key As String = Nothing
         Dim created = Sub(t As String) key = Server.MarkPaid(t)
         AddHandler Server.OrderCreated, created
         Try
-            Click(Address, "Button1", Sub(form, texts) Assert.Equal(key, form.Controls("TextBox2").Text))
+            Click(Address, "Button1",
+                  Sub(form, texts)
+                      Assert.Equal(key, form.Controls("TextBox2").Text)
+                      Assert.Equal(key, form.ReadRegistryValue("Software\MyApp")) ' what Form1_Load shows
+                  End Sub)
             Assert.NotEmpty(key)
         Finally
             RemoveHandler Server.OrderCreated, created
+            Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\MyApp", True)?.DeleteValue("EXEKey", False)
         End Try
     End Sub
 

@@ -348,7 +348,7 @@ Public Module TYWJ文件
         Dim 文件内容 As String = ""
         Dim objFSO = CreateObject("Scripting.FileSystemObject")
         Dim objFile1 = objFSO.OpenTextFile(文件名, 1)
-        Do While Not objFile1.AtEndOfLine
+        Do While Not objFile1.AtEndOfStream
             Dim s = objFile1.Readline
             If 删除行号 = objFile1.Line - 1 Or 删除行号 = 0 Then
                 文件内容 = 文件内容
@@ -369,7 +369,7 @@ Public Module TYWJ文件
         Dim 文件内容 As String = ""
         Dim objFSO = CreateObject("Scripting.FileSystemObject")
         Dim objFile1 = objFSO.OpenTextFile(文件名, 1)
-        Do While Not objFile1.AtEndOfLine
+        Do While Not objFile1.AtEndOfStream
             Dim s = objFile1.Readline
             If 替换行号 = objFile1.Line - 1 Or 替换行号 = 0 Then
                 文件内容 = 文件内容 & 替换内容 & vbCrLf
@@ -390,7 +390,7 @@ Public Module TYWJ文件
         Dim 文件内容 As String = ""
         Dim objFSO = CreateObject("Scripting.FileSystemObject")
         Dim objFile1 = objFSO.OpenTextFile(文件名, 1)
-        Do While Not objFile1.AtEndOfLine
+        Do While Not objFile1.AtEndOfStream
             Dim s = objFile1.Readline
             If 写入行号 = objFile1.Line - 1 Or 写入行号 = 0 Then
                 文件内容 = 文件内容 & 写入内容 & vbCrLf & s & vbCrLf

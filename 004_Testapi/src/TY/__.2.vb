@@ -51,6 +51,7 @@ Namespace TY
             Else
                 size_string = size_temp & "MB"
             End If
+            response.Close()
             RaiseEvent 获取目标大小事件(size_string)
         End Sub
 
