@@ -105,6 +105,7 @@ Public Class TYFileTests
     Public Sub FSO_line_edit_keeps_the_lines_after_an_empty_one()
         Dim dir = NewTempDir(), p = Path.Combine(dir, "t.txt")
         File.WriteAllText(p, "a" & vbCrLf & vbCrLf & "b" & vbCrLf & "c" & vbCrLf)
+        Assert.Equal("b", 读文本指定行(p, 3))
         删文本指定行(p, 4)
         Assert.Equal("a" & vbCrLf & vbCrLf & "b" & vbCrLf, File.ReadAllText(p))
         Directory.Delete(dir, True)

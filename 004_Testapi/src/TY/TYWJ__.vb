@@ -331,7 +331,7 @@ Public Module TYWJ文件
             Try
                 Dim objFile1 = objFSO.openTextFile(文件名, 1, False)
                 For i = 1 To 读取行号 - 1
-                    If Not objFile1.AtEndOfLine Then objFile1.SkipLine()
+                    If Not objFile1.AtEndOfStream Then objFile1.SkipLine()
                 Next
                 等于 = objFile1.ReadLine()
                 objFile1.close()
