@@ -1,5 +1,6 @@
-// Stand-in for FreeSql's IAdo (IFreeSql.Ado): runs SQL written for SQL Server (or MySQL) on the SQLite database, carried over
+// Stand-in for FreeSql's IAdo (IFreeSql.Ado): runs SQL written for SQL Server on the SQLite database, carried over
 // by TSqlTranslator; IF [NOT] EXISTS (...) and ALTER TABLE ... ADD DEFAULT ... FOR [c] are worked out here.
+// SQL written for MySQL (DataType.MySql) goes as it is to the MySQL server.
 using System;
 using System.Collections.Generic;
 using System.Data.Common;
@@ -27,11 +28,11 @@ namespace FreeSql
         }
 
         static readonly Regex IfExists = new Regex(@"^\s*IF\s+(NOT\s+)?EXISTS\s*\(", RegexOptions.IgnoreCase);
-        static readonly Regex SetNames = new Regex(@"^\s*SET\s+NAMES\s+\w+\s*;?\s*$", RegexOptions.IgnoreCase);
         static readonly Regex AddDefault = new Regex(@"^\s*ALTER\s+TABLE\s+(\[[^\]]+\]|\S+)\s+ADD\s+DEFAULT\s*(\(.*\))\s*FOR\s*\[?([^\]\s;]+)\]?\s*;?\s*$", RegexOptions.IgnoreCase | RegexOptions.Singleline);
 
-        object Run(SqliteConnection c, string sql, object parms, bool scalar)
+        object Run(DbConnection c, string sql, object parms, bool scalar)
         {
+            if (DataType == DataType.MySql) return Command(c, sql, parms, scalar);
             var m = IfExists.Match(sql);
             if (m.Success)
             {
@@ -40,22 +41,25 @@ namespace FreeSql
                 bool exists = Convert.ToInt64(Command(c, "SELECT EXISTS" + test, parms, true)) != 0;
                 return exists == (m.Groups[1].Length == 0) ? Run(c, sql.Substring(close + 1), parms, scalar) : (scalar ? null : (object)0);
             }
-            // MySQL's SET NAMES picks the connection's character set; SQLite text is always UTF-8.
-            if (SetNames.IsMatch(sql)) return 0;
             var d = AddDefault.Match(sql);
             if (d.Success) return SetColumnDefault(c, d.Groups[1].Value.Trim('[', ']'), d.Groups[3].Value, TSqlTranslator.Translate(d.Groups[2].Value));
             return Command(c, sql, parms, scalar);
         }
 
-        object Command(SqliteConnection c, string sql, object parms, bool scalar)
+        object Command(DbConnection c, string sql, object parms, bool scalar)
         {
-            if (Regex.IsMatch(sql, @"\bsys(objects|columns)\b", RegexOptions.IgnoreCase)) TSqlTranslator.SystemViews(c);
+            if (c is SqliteConnection s && Regex.IsMatch(sql, @"\bsys(objects|columns)\b", RegexOptions.IgnoreCase)) TSqlTranslator.SystemViews(s);
             using (var cmd = c.CreateCommand())
             {
-                cmd.CommandText = TSqlTranslator.Translate(sql);
+                cmd.CommandText = DataType == DataType.MySql ? sql : TSqlTranslator.Translate(sql);
                 if (parms != null)
                     foreach (var p in parms.GetType().GetProperties())
-                        cmd.Parameters.AddWithValue("@" + p.Name, p.GetValue(parms) ?? DBNull.Value);
+                    {
+                        var dp = cmd.CreateParameter();
+                        dp.ParameterName = "@" + p.Name;
+                        dp.Value = p.GetValue(parms) ?? DBNull.Value;
+                        cmd.Parameters.Add(dp);
+                    }
                 _ctx.BeforeCommand(cmd);
                 return scalar ? cmd.ExecuteScalar() : cmd.ExecuteNonQuery();
             }
@@ -65,7 +69,7 @@ namespace FreeSql
         /// SQLite cannot add a default to a column of a table; its CREATE TABLE text is changed instead, which SQLite
         /// allows for defaults since they do not change the stored rows.
         /// </summary>
-        object SetColumnDefault(SqliteConnection c, string table, string column, string value)
+        object SetColumnDefault(DbConnection c, string table, string column, string value)
         {
             var create = (string)Command(c, "SELECT sql FROM sqlite_master WHERE type='table' AND name=@t", new { t = table }, true);
             if (create == null) throw new InvalidOperationException($"no table {table}");

@@ -1,5 +1,6 @@
 // Stand-in for FreeSql's IFreeSql instance. Each call opens a pooled connection to this machine's SQLite database
-// (Microsoft.Data.Sqlite on the system's libsqlite3) and hands LINQ expressions on to linq2db.
+// (Microsoft.Data.Sqlite on the system's libsqlite3), or for DataType.MySql to the MySQL server (MySqlConnector),
+// and hands LINQ expressions on to linq2db.
 using System;
 using System.Collections.Concurrent;
 using System.Collections.Generic;
@@ -8,10 +9,12 @@ using System.Linq.Expressions;
 using System.Reflection;
 using LinqToDB;
 using LinqToDB.Data;
+using LinqToDB.DataProvider.MySql;
 using LinqToDB.DataProvider.SQLite;
 using LinqToDB.Interceptors;
 using LinqToDB.Mapping;
 using Microsoft.Data.Sqlite;
+using MySqlConnector;
 
 namespace FreeSql
 {
@@ -20,7 +23,7 @@ namespace FreeSql
         internal bool JsonMap;
         internal readonly bool NoneParameter;
         internal readonly AopImpl AopEvents = new AopImpl();
-        readonly string _sqliteConnectionString;
+        readonly string _connectionString;
         readonly Action<DbCommand> _monitor;
         readonly DataType _dataType;
         MappingSchema _mappingSchema;
@@ -36,17 +39,17 @@ namespace FreeSql
             _dataType = dataType;
             _monitor = monitor;
             NoneParameter = noneParameter;
-            _sqliteConnectionString = ToSqlite(dataType, connectionString);
+            _connectionString = dataType == DataType.MySql ? connectionString : ToSqlite(dataType, connectionString);
             Ado = new AdoImpl(this);
         }
 
         /// <summary>
-        /// The connection string written for SQL Server (or MySQL) is read for the SQLite file it names (Data Source);
+        /// The connection string written for SQL Server is read for the SQLite file it names (Data Source);
         /// the server-only settings (catalog, login, pool sizes, MARS) have no meaning for it and are dropped.
         /// </summary>
         static string ToSqlite(DataType dataType, string connectionString)
         {
-            if (dataType != DataType.SqlServer && dataType != DataType.MySql && dataType != DataType.Sqlite)
+            if (dataType != DataType.SqlServer && dataType != DataType.Sqlite)
                 throw new NotSupportedException($"FreeSql stand-in: {dataType} has no database on this machine; the back end's database is SQLite.");
             var b = new DbConnectionStringBuilder { ConnectionString = connectionString ?? "" };
             var s = new SqliteConnectionStringBuilder();
@@ -79,10 +82,16 @@ namespace FreeSql
             }
         }
 
-        /// <summary>A new open connection with the T-SQL helpers (GETDATE, DATALENGTH, TSQL_CONVERT) registered.</summary>
-        internal SqliteConnection OpenConnection()
+        /// <summary>A new open connection: MySQL's, or SQLite's with the T-SQL helpers (GETDATE, DATALENGTH, TSQL_CONVERT) registered.</summary>
+        internal DbConnection OpenConnection()
         {
-            var c = new SqliteConnection(_sqliteConnectionString);
+            if (_dataType == DataType.MySql)
+            {
+                var m = new MySqlConnection(_connectionString);
+                m.Open();
+                return m;
+            }
+            var c = new SqliteConnection(_connectionString);
             c.Open();
             TSqlTranslator.Register(c);
             return c;
@@ -91,9 +100,11 @@ namespace FreeSql
         internal DataConnection Open()
         {
             var ms = MappingSchema;
-            var provider = SQLiteTools.GetDataProvider(SQLiteProvider.Microsoft);
+            var provider = _dataType == DataType.MySql ? MySqlTools.GetDataProvider(MySqlVersion.AutoDetect, MySqlProvider.MySqlConnector, _connectionString)
+                : SQLiteTools.GetDataProvider(SQLiteProvider.Microsoft);
+            // SQL Server's (and MySQL's) = and <> never hold for NULL; FreeSql writes IS NULL only for a null value.
             var options = new DataOptions().UseConnection(provider, OpenConnection(), true).UseMappingSchema(ms)
-                .UseInterceptor(new CommandHook(this));
+                .UseCompareNulls(CompareNulls.LikeSqlExceptParameters).UseInterceptor(new CommandHook(this));
             return new DataConnection(options) { InlineParameters = NoneParameter };
         }
 

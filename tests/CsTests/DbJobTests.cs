@@ -68,6 +68,7 @@ namespace CsTests
             var five = S.DeskLoad(new MesasOptions { Search = "5" }).Single();
             Assert.Equal(("Mesa cinco", "u"), (five.CompanyName, five.username));
             Assert.Equal("Terraza", S.GetCusGroupInit().Single().CusGroupname);
+            S.AddCustomer(new ResCustomersLite { CustomerID = "20", CompanyName = "Barra 20" });   // in no group: not listed
             Assert.Equal("2:Terraza", S.CustomerGroupRefresh().Single().CusGroupname);
             Assert.Equal(2, S.GetCusGroup().Count);
             Assert.Equal(1, S.DeleteCustomer("12"));
@@ -200,27 +201,6 @@ namespace CsTests
             var list = new List<TaskList> { new TaskList { ID = 1, Code = "a" }, new TaskList { ID = 2, Code = "b" } };
             var back = S.DataTableToGeneric<TaskList>(S.GenericToDataTable(list));
             Assert.Equal(new[] { "a", "b" }, back.Select(t => t.Code));
-        }
-
-        [Fact]
-        public void Products_of_the_other_pos_are_imported_with_their_chinese_names()
-        {
-            string file = Startup.connstr.Substring(12) + ".bohao";
-            string latin1(string s) => System.Text.Encoding.GetEncoding("iso-8859-1").GetString(System.Text.Encoding.GetEncoding("gb2312").GetBytes(s));
-            using (var c = new Microsoft.Data.Sqlite.SqliteConnection("Data Source=" + file))
-            using (var cmd = c.CreateCommand())
-            {
-                c.Open();
-                cmd.CommandText = "CREATE TABLE categories (ID int PRIMARY KEY, NombreES text); CREATE TABLE products (ID int PRIMARY KEY, CategoryID int, ProductName2 text);"
-                    + "INSERT INTO categories VALUES (1, @c); INSERT INTO products VALUES (1, 1, @p), (2, 1, NULL)";
-                cmd.Parameters.AddWithValue("@c", latin1("主食"));
-                cmd.Parameters.AddWithValue("@p", latin1("米饭"));
-                cmd.ExecuteNonQuery();
-            }
-            var rows = new DORVOLIO.Restaurant.Service.ExternalDatasService().BohaoProdtctRes("Data Source=" + file, "Categories").ToList();
-            Microsoft.Data.Sqlite.SqliteConnection.ClearAllPools();
-            System.IO.File.Delete(file);
-            Assert.Equal(new[] { ("主食", "米饭", 0.10f), ("主食", "", 0.10f) }, rows.Select(r => (r.CategoryName, r.ProductName2, r.Tax)));
         }
 
         static T WaitFor<T>(Func<T> read) where T : class

@@ -149,7 +149,7 @@ namespace CsTests
             int yesterday = ClosedToday(7m);
             Startup.fsql.Update<ResOrders>().Set(a => a.OrderDate, DateTime.Now.AddDays(-1)).Where(a => a.OrderID == yesterday).ExecuteAffrows();
             S.NewOrUpdate(null, "8", "Mesa 8", null);
-            Startup.fsql.Insert(new E_Invoice { OrderID = app, UUID = "T-1", ResponseTbai = new FacturasRespone { ivas = new List<FacturasRespone.Iva> { new FacturasRespone.Iva { tipo_iva = 10, _base = 4.55m, cuota_iva = 0.45m, total = 5m } } } }).ExecuteAffrows();
+            Startup.fsql.Insert(new E_Invoice { OrderID = app, CustomerName = "Cliente", UUID = "T-1", ResponseTbai = new FacturasRespone { ivas = new List<FacturasRespone.Iva> { new FacturasRespone.Iva { tipo_iva = 10, _base = 4.55m, cuota_iva = 0.45m, total = 5m } } } }).ExecuteAffrows();
             var day = S.LoadReport(new Rservice.ReportOptions { Status = "Pagado" });
             Assert.Equal(new[] { today, app }, day.ResReport.Select(r => r.OrderID));
             Assert.Contains("4.55", day.IvaDetalles.Replace(',', '.'));

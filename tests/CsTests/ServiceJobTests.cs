@@ -39,7 +39,8 @@ namespace CsTests
         [Fact]
         public async Task A_kitchen_ticket_goes_to_the_preview_and_its_lines_are_then_printed()
         {
-            var p = Product(1, "1", "Paella", 5m);
+            S.AddCategories(new ResCategories { CategoryName = "Platos", PrintGroup = 1 });   // a product of no category is on no ticket
+            var p = Product(1, "1", "Paella", 5m, 1);
             int id = S.NewOrUpdate(null, "5", "Mesa 5", null).OrderID;
             Line(id, p, 2, action: "Cook");
             string shown = null;
@@ -53,6 +54,7 @@ namespace CsTests
         [Fact]
         public async Task An_order_is_registered_as_a_TicketBAI_invoice()
         {
+            S.AddCustomer(new ResCustomersLite { CustomerID = "5", CompanyName = "Mesa 5" });   // the invoice's CustomerName
             var p = Product(1, "1", "Paella", 5m);
             int id = S.NewOrUpdate(null, "5", "Mesa 5", null).OrderID;
             Line(id, p, 2);
