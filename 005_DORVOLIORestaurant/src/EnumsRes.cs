@@ -43,6 +43,7 @@ namespace DORVOLIO.Restaurant
         public enum ConfigKey
         {
             CloudPrintToken,
+            CloudPrintRelayUrl,
             ADA501AAAA,
             TicketTaxDouble,
             一键清台需记录历史,

@@ -15,6 +15,8 @@ namespace DORVOLIO.Restaurant
         public static string CFG_PrinterCookII = "";
         public static string CFG_PrinterBar = "";
         public static string CFG_PrinterInvoice = "";
+        /// <summary>The two network printers that ListAllPorts offers and 测试网络打印机 prints to (the second).</summary>
+        public static string[] CFG_PrinterNet = { "192.168.1.231", "192.168.1.232" };
         public static bool isReportHistory;
         public static bool isReportMounth;
         public static bool isReportHistoryByDay;

@@ -93,6 +93,7 @@ namespace DORVOLIO.Restaurant
                     _invoice.serie = (res.factura.entorno == "Prueba" ? "Prueba-" : "") + res.factura.serie;
                     _invoice.numero = res.factura.numero.ToString();
                     _invoice.UUID = res.factura.tbai;
+                    _invoice.HuellaInode = res.huella;
                     _invoice.Url = res.factura.qr;
                     _invoice.Error = res.Error;
                     Startup.fsql.Update<DORVOLIO.Models.Entity.E_Invoice>().SetSource(_invoice).ExecuteAffrows();

@@ -48,6 +48,7 @@ namespace DORVOLIO.Restaurant
         {
             await Task.Delay(500);
             if (GetConfig(EnumsRes.ConfigKey.CloudPrintToken).IsNullOrWhiteSpace() == false) {
+                CloudPrintService.DefaultRelayUrl = GetConfig(EnumsRes.ConfigKey.CloudPrintRelayUrl);
                 CloudPrint = new CloudPrintService(null);
             }
 

@@ -1,43 +1,63 @@
+using System;
 using System.IO;
-using System.Net;
-using System.Net.Sockets;
+using System.Linq;
 using System.Text;
+using System.Threading;
 using System.Threading.Tasks;
+using DORVOLIO.Models.Entity;
+using DORVOLIO.Restaurant;
 using DORVOLIO.Services;
 using Xunit;
 
 namespace CsTests
 {
-    public class PrinterTests
+    /// <summary>Printing to the network printer (127.0.0.1:19100) and the cloud relay (127.0.0.1:18951) of stubs/Printers.</summary>
+    public class PrinterTests : DbTest, IDisposable
     {
-        [Fact]
-        public void PrnTicket_sends_the_ticket_to_a_network_printer()
+        readonly string jobs = Path.Combine(Path.GetTempPath(), "cstests-jobs-" + Guid.NewGuid().ToString("N"));
+
+        void IDisposable.Dispose()
         {
-            var printer = new TcpListener(IPAddress.Loopback, 19100);
-            printer.Start();
-            try
-            {
-                var received = Task.Run(() =>
-                {
-                    using (var client = printer.AcceptTcpClient())
-                    using (var data = new MemoryStream())
-                    {
-                        client.GetStream().CopyTo(data);
-                        return Encoding.GetEncoding("GB2312").GetString(data.ToArray());
-                    }
-                });
+            G.CFG_Printer = "";
+            Rservice.CloudPrint = null;
+            if (Directory.Exists(jobs)) Directory.Delete(jobs, true);
+            Dispose();
+        }
 
-                var res = Printer_ESC_POS.PrnTicket(null, null, "Mesa 5", "2 x Paella", null, null, "127.0.0.1:19100");
-
-                Assert.Equal("Print sucess!", res[0]);
-                Assert.True(received.Wait(10000));
-                Assert.StartsWith("\u001b@", received.Result);
-                Assert.Contains("2 x Paella", received.Result);
-            }
-            finally
+        [Fact]
+        public async Task A_bill_printed_to_a_network_printer_holds_the_lines_and_the_total()
+        {
+            S.AddConfig(new configWeb { keyname = "PrnCnfigTotal", kevalue = "TOTAL ", Descr = "x" });
+            S.loadCfg(true);
+            int id = S.NewOrUpdate(null, "5", "Mesa 5", null).OrderID;
+            Line(id, Product(1, "1", "Paella", 12.5m), 2);
+            G.CFG_Printer = "127.0.0.1:19100:48";   // address:port:characters a line
+            using (new Printers.Printer("127.0.0.1:19100", jobs))
             {
-                printer.Stop();
+                await S.打印小票ORDER服务回调(id, EnumsRes.PrintType.AllPrinters, new Rservice.PrintOptions { OrderID = id }, false, (_, _, _) => false);
+                for (int i = 0; i < 100 && !Directory.GetFiles(jobs, "*.prn").Any(); i++) Thread.Sleep(100);
             }
+            var bill = File.ReadAllText(Directory.GetFiles(jobs, "*.prn").Single(), Encoding.GetEncoding("GB2312"));
+            Assert.StartsWith("\u001b@", bill);
+            Assert.Contains("2   Paella", bill);
+            Assert.Contains("12.50 25.00", bill);
+            Assert.Contains("TOTAL 25.00", bill);
+        }
+
+        [Fact]
+        public async Task With_a_cloud_relay_set_the_ticket_goes_to_its_printer_key()
+        {
+            foreach (var (key, value) in new[] { ("CloudPrintToken", "T1"), ("CloudPrintRelayUrl", "http://127.0.0.1:18951/"), ("ADA501AAAA", "P1") })
+                S.AddConfig(new configWeb { keyname = key, kevalue = value, Descr = key });
+            S.loadCfg(true);
+            using (new Printers.CloudRelay("127.0.0.1:18951", jobs))
+            {
+                await S.InitCloudPrintService();
+                Assert.Equal("Print sucess!", Printer_ESC_POS.PrnTicket(S, null, "Mesa 5", "2 x Paella", null, null, "")[0]);
+            }
+            var job = File.ReadAllText(Path.Combine(jobs, "P1.prn"));
+            Assert.StartsWith("\u001b@", job);
+            Assert.Contains("2 x Paella", job);
         }
     }
 }

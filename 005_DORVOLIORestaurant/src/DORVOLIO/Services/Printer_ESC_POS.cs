@@ -524,8 +524,8 @@ namespace DORVOLIO.Services
             LocalPorts.Add("\\\\网络打印机");
             LocalPorts.Add("\\\\127.0.0.1\\x");
             LocalPorts.Add("\\\\127.0.0.1\\LPT1");
-            LocalPorts.Add("192.168.1.231");
-            LocalPorts.Add("192.168.1.232");
+            LocalPorts.Add(G.CFG_PrinterNet[0]);
+            LocalPorts.Add(G.CFG_PrinterNet[1]);
 
             return LocalPorts;
         }
@@ -1133,9 +1133,9 @@ namespace DORVOLIO.Services
             string ads = await System.Threading.Tasks.Task.Run(() =>
             {
                 System.Threading.Thread.Sleep(100);
-                Prn_Beep("192.168.1.232");
+                Prn_Beep(G.CFG_PrinterNet[1]);
                 System.Threading.Thread.Sleep(2000);
-                Prn_txt("Print test", "小票打印测试", "支持西班牙语特殊字符 ñ Ñ á é í ó ú Á É Í Ó Ú", "99.56", "Thank you", "192.168.1.232", "9100", false, false, false, true);
+                Prn_txt("Print test", "小票打印测试", "支持西班牙语特殊字符 ñ Ñ á é í ó ú Á É Í Ó Ú", "99.56", "Thank you", G.CFG_PrinterNet[1], "9100", false, false, false, true);
                 return "-1.测试网络打印机完成";
             });
             Console.WriteLine(ads);
