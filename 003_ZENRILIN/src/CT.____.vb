@@ -16,7 +16,7 @@ Partial Class CT图形图像
         Dim pOfs As Integer
         Dim pRng As Integer
         '定使加载器
-        bmData = b.LockBits(New Rectangle(0, 0, b.Width, b.Height), ImageLockMode.WriteOnly, b.PixelFormat)
+        bmData = b.LockBits(New Rectangle(0, 0, b.Width, b.Height), ImageLockMode.ReadWrite, b.PixelFormat)
         Dim DG(bmData.Stride * bmData.Height - 1) As Byte
         Marshal.Copy(bmData.Scan0, DG, 0, DG.Length)    '将内存数据拷贝字节组
         ' Bytes per pixel come from the row width, e.g. stride 300 over 100 pixels gives 3, stride

@@ -104,7 +104,7 @@ Partial Public Class CalteVia
 
 	End Sub
 
-	Private Sub 处理API请求(ByVal 请求数据 As Byte(), ByVal 客户端标识 As String, 通道编号 As Integer)
+	Private Sub 处理API请求(ByVal 请求数据 As Byte(), ByVal 客户端标识 As String, 通道编号 As Integer) Handles UDP.收到数据
 
 		' Requests that arrive while not listening are dropped without a reply.
 		If Me._isListening = True Then

@@ -34,6 +34,7 @@ Partial Public Class CalteVia
                     ' Writing to a client that has already disconnected does not throw.
                     _httpListener.IgnoreWriteExceptions = True
                     _httpListener.Start()
+                    If UDP服务端口 > 0 Then UDP.开始监听(UDP服务端口)
                     ' Each call accepts one request; the listener itself is passed as the async
                     ' state to MyResult.
                     _httpListener.BeginGetContext(AddressOf MyResult, _httpListener)
@@ -76,6 +77,7 @@ Partial Public Class CalteVia
                     _httpListener.Prefixes.Add(String.Format("http{0}://+:{1}/", If(Me.配置.使用HTTPS前缀, "s", ""), Port))
                     _httpListener.IgnoreWriteExceptions = True
                     _httpListener.Start()
+                    If UDP服务端口 > 0 Then UDP.开始监听(UDP服务端口)
                     _httpListener.BeginGetContext(AddressOf MyResult, _httpListener)
                     _isListening = True
                     RaiseEvent 监听已启动()
@@ -111,6 +113,7 @@ Partial Public Class CalteVia
                     _httpListener.Prefixes.Add(String.Format("http{0}://+:{1}/", If(Me.配置.使用HTTPS前缀, "s", ""), Port))
                     _httpListener.IgnoreWriteExceptions = True
                     _httpListener.Start()
+                    If UDP服务端口 > 0 Then UDP.开始监听(UDP服务端口)
                     _httpListener.BeginGetContext(AddressOf MyResult, _httpListener)
                     RaiseEvent 监听已启动()
                     Task.Factory.StartNew(New Action(AddressOf 处理队列))
@@ -133,6 +136,7 @@ Partial Public Class CalteVia
                 RaiseEvent 遇到错误(ex)
             End Try
         End If
+        UDP.停止监听()
     End Sub
 #End Region
 #Region "解码和编码"

@@ -53,6 +53,10 @@ Partial Public Class 解析转换
             If String.IsNullOrEmpty(大写字串) Then
                 Return Decimal.MinValue
             End If
+            ' A leading 负 makes the amount negative, and a leading 拾 (written without 壹) is one ten.
+            Dim 负数 As Boolean = 大写字串.StartsWith("负")
+            If 负数 Then 大写字串 = 大写字串.Substring(1)
+            If 大写字串.StartsWith("拾") Then 大写字串 = "壹" & 大写字串
             ' 零 is dropped because a zero digit adds nothing. 元, 圆, 正, 整 and 人民币 carry no value.
             BillingArray = 大写字串.Replace("零", "").Replace("元", "").Replace("圆", "").Replace("正", "").Replace("整", "").Replace("人民币", "").ToCharArray()
             Money = 0
@@ -133,7 +137,7 @@ Partial Public Class 解析转换
             Next
             ' Double.ToString gives at most 15 significant digits, which hides small binary errors
             ' such as 0.1 + 0.2, before the value becomes a Decimal.
-            Return CDec(Money.ToString())
+            Return CDec(If(负数, -Money, Money).ToString())
         End Function
     End Class
 End Class

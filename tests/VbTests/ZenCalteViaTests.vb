@@ -43,6 +43,45 @@ Public Class ZenCalteViaTests
         Assert.False(s.监听状态)
     End Sub
 
+    Public Class Station
+        <CalteVia.自动WebAPI>
+        Public Property Name As String = "zen"
+        <CalteVia.自动WebAPI>
+        Public Property Count As Integer = 42
+    End Class
+
+    ''' <summary>
+    ''' J1: the [自动WebAPI] properties of an object registered without a host name answer datagrams
+    ''' naming them on UDP服务端口; an unknown name gets no answer, and 停止服务 frees the port.
+    ''' </summary>
+    <Fact>
+    Public Sub UdpChannelAnswersAutoApis()
+        Dim free As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        free.Start()
+        Dim port = CType(free.LocalEndpoint, Net.IPEndPoint).Port
+        free.Stop()
+        Dim s As New CalteVia() With {.绑定端口 = port, .UDP服务端口 = port}
+        s.自动属性列表.Add(New Station())
+        s.启动服务()
+        Try
+            Using c As New Net.Sockets.UdpClient()
+                c.Client.ReceiveTimeout = 3000
+                Dim ep As New Net.IPEndPoint(Net.IPAddress.Loopback, port)
+                Dim ask = Function(q As String)
+                              c.Send(Text.Encoding.UTF8.GetBytes(q), q.Length, New Net.IPEndPoint(Net.IPAddress.Loopback, port))
+                              Return Text.Encoding.UTF8.GetString(c.Receive(ep))
+                          End Function
+                Assert.Equal("zen", ask("Name"))
+                Assert.Equal("42", ask("Count"))
+                Assert.Throws(Of Net.Sockets.SocketException)(Function() ask("Nope"))
+            End Using
+        Finally
+            s.停止服务()
+        End Try
+        Using again As New Net.Sockets.UdpClient(port)
+        End Using
+    End Sub
+
     ''' <summary>
     ''' A key token a client sends (key and its MD5) is read back, but passes only once the server
     ''' has added the key with 添加DS密钥; reading it does not add it.

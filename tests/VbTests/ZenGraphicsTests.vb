@@ -30,6 +30,17 @@ Public Class ZenGraphicsTests
         End Using
     End Sub
 
+    ''' <summary>J12: 灰度 of a 24-bit picture (as a JPEG loads) reads its colours: (30,59,89) gives 59.</summary>
+    <Fact>
+    Public Sub GreyOf24BitPictureReadsItsColours()
+        Using src As New Bitmap(4, 4, Imaging.PixelFormat.Format24bppRgb)
+            Using g = Graphics.FromImage(src)
+                g.Clear(Color.FromArgb(30, 59, 89))
+            End Using
+            Assert.Equal(Color.FromArgb(59, 59, 59).ToArgb(), CType(CType(src, Image).灰度(), Bitmap).GetPixel(1, 1).ToArgb())
+        End Using
+    End Sub
+
     ''' <summary>J12: 投影 puts a dark, partly transparent shadow at the offset and keeps the picture on top.</summary>
     <Fact>
     Public Sub ShadowFallsAtTheOffsetUnderThePicture()

@@ -16,6 +16,14 @@ Public Class ZenRestTests
         Assert.Equal(350D, 解析转换.金额转换.人民币大写转数字金额("叁佰伍拾元整"))
     End Sub
 
+    ''' <summary>J3: the words 数字金额转人民币大写 writes read back, with a leading 拾 (no 壹) and 负.</summary>
+    <Fact>
+    Public Sub AmountWordsRoundTrip()
+        For Each x In {10D, 12D, 19.5D, 100012D, -12.3D, 1234.56D}
+            Assert.Equal(x, 解析转换.金额转换.人民币大写转数字金额(解析转换.金额转换.数字金额转人民币大写(x)))
+        Next
+    End Sub
+
     ''' <summary>J8: C# source compiles to the given file through CodeDom; bad source gives False and one error entry.</summary>
     <Fact>
     Public Sub DynamicCompileWritesAssemblyAndReportsErrors()

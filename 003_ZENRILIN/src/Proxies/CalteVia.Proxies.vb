@@ -101,14 +101,18 @@ Namespace ZENRILIN
 
         ''' <summary>
         ''' The value an auto property API answers: the [自动WebAPI] property of that name on the
-        ''' object registered under that host name (RegisterWebApis collects them); Nothing when
-        ''' there is none.
+        ''' object registered under that host name (RegisterWebApis collects them), as its text
+        ''' unless it is bytes; Nothing when there is none.
         ''' </summary>
         Private NotInheritable Class SpamFilter
             Friend Shared ReadOnly Primary As Func(Of CalteVia, String, String, Object) =
                 Function(s, host, member)
                     For Each api In s.GetAutoWebApis()
-                        If api.宿主对象名称 = host AndAlso api.TargetProperty.Name = member Then Return api.TargetProperty.GetValue(api.HostObject)
+                        If api.宿主对象名称 = host AndAlso api.TargetProperty.Name = member Then
+                            ' The handler sends text or bytes, so any other value is answered as its text (a guess).
+                            Dim v = api.TargetProperty.GetValue(api.HostObject)
+                            Return If(v Is Nothing OrElse TypeOf v Is Byte(), v, CStr(v))
+                        End If
                     Next
                     Return Nothing
                 End Function
@@ -124,10 +128,9 @@ Namespace ZENRILIN
             End Function
         End Class
 
-        ''' <summary>Sending the answer to a UDP client: can't be told (the client type has no members), so it does nothing.</summary>
+        ''' <summary>Sends the answer back to the UDP client that asked.</summary>
         Private NotInheritable Class nQwIrrToMvoKositMan
-            Friend Shared ReadOnly Slot01 As Action(Of Object, Byte(), String, Integer) = Sub(udp, data, client, channel)
-                                                                                          End Sub
+            Friend Shared ReadOnly Slot01 As Action(Of Object, Byte(), String, Integer) = Sub(udp, data, client, channel) DirectCast(udp, 网络.Socket传输_Udp.客户端).发送(data, client)
             Friend Shared Sub KMPqk3wUM(udp As Object, data As Byte(), client As String, channel As Integer, slot As Action(Of Object, Byte(), String, Integer))
                 slot(udp, data, client, channel)
             End Sub
