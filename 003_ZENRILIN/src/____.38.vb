@@ -56,28 +56,9 @@ Partial Public Class 解析转换
         ''' </summary>
         Public Function 解析数据(解析器名称 As String, Bts As Byte()) As Bytes解析器
             Dim Item = Me.获取解析器(解析器名称)
-            Try
-                If Item.不存在 Then Return Nothing
-                If Item._触发条件.存在 Then
-                    ' Exit Try jumps straight to Return Item.
-                    If Item._触发条件(Bts) = False Then Exit Try
-                End If
-                Item._原始字节 = Bts.复制数组(Item._字节起始位, Item._字节长度).数组
-                If Item._解析方法.不存在 Then
-                    Item._解析结果 = Item._原始字节
-                Else
-                    Item._解析结果 = Item._解析方法(Item._原始字节).ToString
-                End If
-                If Item._字典.存在 Then
-                    If Item._字典.键值列表.Count <> 0 Then
-                        Try
-                            Item._字典.键值列表.遍历(Sub(X) If Item._原始字节.到文本 = X.值 Then Item._解析结果 = X.值2)
-                        Catch ex As Exception
-                        End Try
-                    End If
-                End If
-            Catch ex As Exception
-            End Try
+            If Item.不存在 Then Return Nothing
+            ' The same steps as for a parser given by itself.
+            Me.解析数据(Item, Bts)
             Return Item
         End Function
 
