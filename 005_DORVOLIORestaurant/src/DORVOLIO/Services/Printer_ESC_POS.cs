@@ -441,7 +441,10 @@ namespace DORVOLIO.Services
                                         // Failures are ignored and the search goes on.
                                         handleValue2 = CreateFileW(keys, GENERIC_ALL, 0, IntPtr.Zero, OPEN_EXISTING, FILE_ATTRIBUTE_NORMAL, new SafeFileHandle(IntPtr.Zero, true));
                                         if (!handleValue2.IsInvalid)
+                                        {
+                                            handleValue2.Dispose();
                                             return keys;
+                                        }
                                     }
                                     catch (Exception ex)
                                     {
@@ -489,6 +492,10 @@ namespace DORVOLIO.Services
                     }
                     catch (Exception ex)
                     {
+                    }
+                    finally
+                    {
+                        handleValue?.Dispose();
                     }
                 }
                 return keys;
@@ -615,14 +622,14 @@ namespace DORVOLIO.Services
                 StreamWriter streamWriter = new StreamWriter(stream, Encoding.Default);
 
                 if (buffer != null)
-                    commands = Encoding.UTF8.GetString(buffer) + commands;
+                    stream.Write(buffer, 0, buffer.Length);
                 if(!string.IsNullOrWhiteSpace(commands)) streamWriter.Write(commands);
                 streamWriter.Close();
                 stream.Close();
             }
             catch (Exception ex)
             {
-                return "没有连接打印机," + Environment.NewLine + "ERR: " + ex.Message;
+                return "ERR:没有连接打印机," + Environment.NewLine + ex.Message;
             }
             return "OK";
         }
@@ -893,7 +900,8 @@ namespace DORVOLIO.Services
                 Feed(4);
 
                 Cut(); //'切纸
-                ESC_POS_Write(OutputData, CFG_Printer1);
+                string res = ESC_POS_Write(OutputData, CFG_Printer1);
+                if (res.StartsWith("ERR:")) return "Couldn't print to this printer: " + res + CRLF;
                 return "Print sucess!";
             }
             catch
@@ -912,7 +920,8 @@ namespace DORVOLIO.Services
             try
             {
                 Initialize();
-                ESC_POS_Write(Pulse(), CFG_Printer1);
+                string res = ESC_POS_Write(Pulse(), CFG_Printer1);
+                if (res.StartsWith("ERR:")) return "Couldn't pulse on this printer: " + res + CRLF;
                 return "pulse sucess!";
             }
             catch (Exception ex)
@@ -1113,7 +1122,8 @@ namespace DORVOLIO.Services
             try
             {
                 Initialize();
-                ESC_POS_Write(Beep(), CFG_Printer1);
+                string res = ESC_POS_Write(Beep(), CFG_Printer1);
+                if (res.StartsWith("ERR:")) return "Couldn't Beep on this printer: " + res + CRLF;
                 return "Beep sucess!";
             }
             catch (Exception ex)
