@@ -42,7 +42,7 @@ namespace DORVOLIO.Restaurant
             }
             dy1.ForEach(a => a.ShipCustomerID = string.IsNullOrWhiteSpace(a.ShipCustomerID) ? "" : "* " + a.CompanyName);
             if (_reportOptions.IsSelectCusGroup2)
-                dy1 = dy1.Where(a => a.ShipCustomerID != null).ToList();
+                dy1 = dy1.Where(a => !string.IsNullOrEmpty(a.ShipCustomerID)).ToList();
             if (_reportOptions.OrderbyBusyDesk || (_reportOptions.PageLimit != null && dy1.Count > _reportOptions.PageLimit))
                 dy1 = dy1.OrderByDescending(a => a.Status).ToList();
             int dy1count = dy1.Count();
