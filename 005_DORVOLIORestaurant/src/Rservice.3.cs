@@ -59,7 +59,7 @@ WHERE OrderID in (select max(OrderID) as OrderID from Orders WHERE   (CustomerID
         /// <param name="userCode"></param>
         /// <returns></returns>
         public decimal OrderDetailsQuantityTotal(int orderID, string userCode) => Startup.fsql.Select<ResOrderDetails>().Where(a => a.OrderID == orderID && a.UserCode == userCode).Sum(a => a.Quantity);
-        public decimal OrderDetailsCount(int orderID, string userCode) => Startup.fsql.Select<ResOrderDetails>().Where(a => a.OrderID == orderID).Count();
+        public decimal OrderDetailsCount(int orderID, string userCode) => Startup.fsql.Select<ResOrderDetails>().Where(a => a.OrderID == orderID && a.UserCode == userCode).Count();
         public decimal OrderTotal(int orderID, bool update = true)
         {
             decimal T = 0;
