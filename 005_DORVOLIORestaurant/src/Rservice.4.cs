@@ -464,7 +464,7 @@ namespace DORVOLIO.Restaurant
                         else
                         {
                             Printer_ESC_POS.PrnTicket(this, null, null, null, null,
-                                txtItemTotal + txtItemTotal2 + foot + Remark2, GetConfig(string.Format("PrinterA{0}", back)), "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 1,
+                                txtItemTotal + txtItemTotal2 + foot + Remark2, GetConfigBool(EnumsRes.ConfigKey.kPrintProductGroup) || GetConfigBool(EnumsRes.ConfigKey.kPrintRow102) ? GetConfig(string.Format("PrinterA{0}", back)) : x1, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 1,
                                 PrintType1 + (back == null ? "" : (" [A" + back + "]")));
                         }
                     }
@@ -490,6 +490,7 @@ namespace DORVOLIO.Restaurant
 
                 fileName1 = txtItemTotal + txtItemTotal2 + foot + foot4 + dom;
                 InvoiceValue = txtItemTotal + txtItemTotal2 + foot0 + InvoiceValue + dotted + foot4 + dom + PrintType1 + " ";
+                if (!GetConfigBool(EnumsRes.ConfigKey.kReceiptTape))
                 try
                 {
                     // In area mode the preview shows the combined text followed by the last area
@@ -604,7 +605,7 @@ namespace DORVOLIO.Restaurant
             // further down.
             if (GetConfigBool(EnumsRes.ConfigKey.kMergeNoTax))
             {
-                string sql = string.Format("SELECT FacturaID  FROM Orders_hitory where FacturaID={0} and FacturaID>0 and DATALENGTH(InvoiceLabel)>0",  somethins.OrderID);
+                string sql = string.Format("SELECT FacturaID  FROM Orders_hitory where OrderID={0} and FacturaID>0 and DATALENGTH(InvoiceLabel)>0",  somethins.OrderID);
                 GetFacturaID = SQL_quiry1(sql);
             }
             // The ticket code is processed only when S.TicketBAICode is set. A non-empty
