@@ -118,9 +118,9 @@ namespace DORVOLIO.Restaurant
             char fill = ' ';
             const int w_No = 10;
             // The invoice column takes whatever the date (23) and subtotal (10) columns leave, so
-            // 48 characters per line gives 15 and 32 gives -1. Anything under 33 makes this column
-            // negative.
-            int w_Type = PrinterLineWords - 23 - w_No;
+            // 48 characters per line gives 15 and 32 gives 0. Anything under 33 leaves this column
+            // at zero width.
+            int w_Type = Math.Max(0, PrinterLineWords - 23 - w_No);
 
             Combo1 += "Fecha ".PadRight(23, fill);
             Combo1 += "Factura ".PadRight(w_Type, fill);
