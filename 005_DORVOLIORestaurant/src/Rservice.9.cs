@@ -144,16 +144,23 @@ namespace DORVOLIO.Restaurant
          /// </summary>
          public async void Print(int orderID, EnumsRes.PrintType prntype)
         {
-            int count = await Startup.fsql.Update<DORVOLIO.Models.Restaurant.ResOrders>().Where(a => a.OrderID == orderID)
-            .Set(a => a.IsPrinted, true)
-            .Set(a => a.PrintedTime, DateTime.Now)
-            .ExecuteAffrowsAsync();
-            // When no order row matched, a minimal row with only the print fields is inserted
-            // under that ID.
-            if (count == 0)
+            try
             {
-                int rows = Startup.fsql.Insert<DORVOLIO.Models.Restaurant.ResOrders>().AppendData(new DORVOLIO.Models.Restaurant.ResOrders { OrderID = orderID, IsPrinted = true, PrintedTime = DateTime.Now })
-                   .NoneParameter().ExecuteAffrows();
+                int count = await Startup.fsql.Update<DORVOLIO.Models.Restaurant.ResOrders>().Where(a => a.OrderID == orderID)
+                .Set(a => a.IsPrinted, true)
+                .Set(a => a.PrintedTime, DateTime.Now)
+                .ExecuteAffrowsAsync();
+                // When no order row matched, a minimal row with only the print fields is inserted
+                // under that ID.
+                if (count == 0)
+                {
+                    int rows = Startup.fsql.Insert<DORVOLIO.Models.Restaurant.ResOrders>().AppendData(new DORVOLIO.Models.Restaurant.ResOrders { OrderID = orderID, IsPrinted = true, PrintedTime = DateTime.Now })
+                       .NoneParameter().ExecuteAffrows();
+                }
+            }
+            catch (Exception ex)
+            {
+                Console.WriteLine(ex.Message);
             }
             return;
         }
