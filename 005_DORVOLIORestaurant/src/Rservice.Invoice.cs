@@ -441,7 +441,7 @@ namespace DORVOLIO.Restaurant
                 tipo_iva = a.Key,
                 _base = a.Sum(b => b._base),
                 cuota_iva = a.Sum(b => b.cuota_iva),
-                tipo_re = a.Sum(b => b.tipo_re),
+                tipo_re = a.Max(b => b.tipo_re),
                 cuota_re = a.Sum(b => b.cuota_re),
                 total = a.Sum(b => b.total)
             });
