@@ -17,7 +17,7 @@ namespace DORVOLIO.Restaurant.Service
         {
             // Opens a separate MySQL connection for each call, with parameters inlined into the
             // SQL text and every command echoed to the console.
-            IFreeSql fmysql = new FreeSqlBuilder().UseConnectionString(DataType.MySql, constr)
+            using IFreeSql fmysql = new FreeSqlBuilder().UseConnectionString(DataType.MySql, constr)
                 .UseMonitorCommand(cmd => Console.WriteLine("\r\n SQL==> \r\n" + cmd.CommandText))
                 .UseNoneCommandParameter(true).Build();
             // Forces the session character set so the legacy bytes come back unchanged, for
