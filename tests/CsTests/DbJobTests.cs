@@ -92,6 +92,7 @@ namespace CsTests
             Assert.Equal(18.5m, S.GetTicket(id).SubTotal);
             Assert.Equal(2, S.OrderDetailsCount(id));
             Assert.Equal(4m, S.OrderDetailsQuantityTotal(id, "1"));
+            Assert.Equal(0m, S.OrderDetailsCount(id, "9"));
             Assert.Equal(2, S.RefreshOrderDetalis(id).Count);
             Assert.Equal(3m, S.RefreshOrderDetalis(id, "Cook").Single().Quantity);
             Assert.Equal(new[] { "Cook" }, S.GetTicketActions(id));

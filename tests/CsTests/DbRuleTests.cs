@@ -126,6 +126,7 @@ namespace CsTests
             Assert.Equal("2", S.DeskLoad(new MesasOptions { Search = "60" }).Single().CustomerID);
             Startup.fsql.Update<ResOrders>().Set(a => a.ShipCustomerID, "600").Where(a => a.OrderID == order).ExecuteAffrows();
             Assert.Equal("Mesa 2", S.GetCustomerInfo(order).CompanyName);
+            Assert.Equal("3", S.DeskInit(new MesasOptions { IsSelectCusGroup2 = true }).DeskList.Single().CustomerID);
         }
 
         [Fact]
@@ -157,6 +158,9 @@ namespace CsTests
             Assert.Equal((app, "T-1"), (apps.Single().OrderID, uuids.Single()));
             var month = S.LoadReportDay(out _, new Rservice.ReportOptions { Status = "已结账", OrderDate1 = DateTime.Today, IsReportMounth = true });
             Assert.Equal(DateTime.Today.Day > 1 ? 3 : 2, month.Count);
+            G.CFG_Printer = "P:32";   // a printer of 32 characters a line
+            try { Assert.Contains("Subtotal", S.PrintDayReport(EnumsRes.PrintType.打印当日报表, new Rservice.PrintOptions(), DateTime.Today, (_, _, _) => true)); }
+            finally { G.CFG_Printer = ""; }
         }
 
         [Fact]

@@ -5,6 +5,7 @@ using System.Text;
 using System.Threading;
 using System.Threading.Tasks;
 using DORVOLIO.Models.Entity;
+using DORVOLIO.Models.Restaurant;
 using DORVOLIO.Restaurant;
 using DORVOLIO.Services;
 using Xunit;
@@ -42,6 +43,30 @@ namespace CsTests
             Assert.Contains("2   Paella", bill);
             Assert.Contains("12.50 25.00", bill);
             Assert.Contains("TOTAL 25.00", bill);
+        }
+
+        [Fact]
+        public async Task With_receipt_tape_on_the_bill_is_printed_and_not_only_shown()
+        {
+            S.AddConfig(new configWeb { keyname = "kReceiptTape", kevalue = "1", Descr = "x" });
+            S.loadCfg(true);
+            S.AddCategories(new ResCategories { CategoryName = "Platos", PrintGroup = 1 });
+            int id = S.NewOrUpdate(null, "5", "Mesa 5", null).OrderID;
+            var bill = EnumsRes.PrintType.打印账单211ESC_POS文本生成;
+            Line(id, Product(1, "1", "Paella", 12.5m, 1), 2, action: bill.ToString());   // the lines of a ticket carry its type
+            G.CFG_Printer = "127.0.0.1:19100:48";
+            using (new Printers.Printer("127.0.0.1:19100", jobs))
+            {
+                await S.PrintIt(bill, id, null, (_, _, _) => false, null);
+                for (int i = 0; i < 100 && !Directory.GetFiles(jobs, "*.prn").Any(); i++) Thread.Sleep(100);
+            }
+            Assert.Contains("Paella", File.ReadAllText(Directory.GetFiles(jobs, "*.prn").Single()));
+        }
+
+        [Fact]
+        public void A_ticket_for_a_printer_that_does_not_open_reports_the_error()
+        {
+            Assert.StartsWith("ERR:", Printer_ESC_POS.PrnTicket(S, null, "Mesa 5", "2 x Paella", null, null, "LPT9")[0]);
         }
 
         [Fact]
