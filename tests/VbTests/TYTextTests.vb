@@ -37,7 +37,7 @@ Public Class TYTextTests
         Finally
             Console.SetOut(console0)
         End Try
-        Dim m = Regex.Match(out.ToString(), "调试输出 TY__\.vb 第 \d+ 行：(\S+)")
+        Dim m = Regex.Match(out.ToString(), "调试输出 TYSJSF时间算法\.vb 第 \d+ 行：(\S+)")
         Assert.True(m.Success, out.ToString())
         Assert.InRange(TimeSpan.Parse(m.Groups(1).Value).TotalMilliseconds, 150, 10000)
     End Sub
