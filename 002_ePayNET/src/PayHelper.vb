@@ -6,7 +6,7 @@ Public Class PayHelper
     Private Const PayUrl As String = "mapi.php"
     Private Const QueryUrl As String = "api.php?act=order&"
     Private Const QuerysUrl As String = "api.php?act=orders&"
-    Private Const QuerySettle As String = "api.php?act=settle&"
+    Private Const SettleUrl As String = "api.php?act=settle&"
 
     ''' <summary>
     ''' One client is kept per instance and reused by every call.
@@ -166,7 +166,7 @@ Public Class PayHelper
 
     Public Async Function settle() As Task(Of String)
         Try
-            Dim url As String = $"{QuerySettle}pid={MerchantId}&key={MerchantKey}"
+            Dim url As String = $"{SettleUrl}pid={MerchantId}&key={MerchantKey}"
             Dim response = Await HC.GetAsync(url)
             response.EnsureSuccessStatusCode()
             Dim str = Await response.Content.ReadAsStringAsync()
