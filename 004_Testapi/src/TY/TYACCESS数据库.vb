@@ -104,11 +104,11 @@ Public Module TYAccess数据库
         Dim MyCommand As New OleDbCommand("select " & 被查字段名 & " from " & 表名 & " where " & 查询条件)
         MyCommand.Connection = mycon
         MyCommand.CommandTimeout = 15
-        Dim Mt As Object = MyCommand.ExecuteScalar() '要返回字符型model纯值请使用该语句
-        If TypeName(Mt) = "Nothing" Then
+        Dim 查询结果 As Object = MyCommand.ExecuteScalar() '要返回字符型model纯值请使用该语句
+        If TypeName(查询结果) = "Nothing" Then
             查询 = ""
         Else
-            查询 = Mt
+            查询 = 查询结果
         End If
     End Function
 

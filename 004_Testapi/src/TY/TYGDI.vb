@@ -5,8 +5,8 @@ Imports System.Drawing.Text
 Namespace TY
 Public Module TYGDI
     Function 计算字符串所需大小(画布 As Graphics, 字体字号 As Font, 内容 As String) As String
-        Dim FontSize As Drawing.SizeF = 画布.MeasureString(内容, 字体字号)
-        Return FontSize.Width & "," & FontSize.Height
+        Dim 文字尺寸 As Drawing.SizeF = 画布.MeasureString(内容, 字体字号)
+        Return 文字尺寸.Width & "," & 文字尺寸.Height
     End Function
 
     Public Class 绘制表格

@@ -36,8 +36,8 @@ Public Module TYQDQ驱动器
     '传入参数:路径 比如:C:\windows    返回:类型 可填写 Fixed Removable CDRom 
     Public Function 获取分区类型(ByVal 路径 As String) As String
         Try
-            Dim d2FileWriteAllText As New DriveInfo(路径)
-            Return d2FileWriteAllText.DriveType.ToString
+            Dim d2 As New DriveInfo(路径)
+            Return d2.DriveType.ToString
         Catch ex As Exception
 
             Return ""

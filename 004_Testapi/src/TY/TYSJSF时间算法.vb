@@ -9,15 +9,15 @@ Public Module TYSJSF时间算法
         Ex时间 = ""
 
         '如果获取到年份小于10 则取下一个地址
-        Dim xh As Object
-        xh = CreateObject("Msxml2.ServerXMLHTTP")
-        If Not IsReference(xh) Then
-            xh = CreateObject("Msxml2.XMLHTTP")
-            If Not IsReference(xh) Then
-                xh = CreateObject("Microsoft.XMLHTTP")
-                If Not IsReference(xh) Then
-                    xh = CreateObject("WinHttp.WinHttpRequest.5.1")
-                    If Not IsReference(xh) Then Return ""
+        Dim xmlHttp As Object
+        xmlHttp = CreateObject("Msxml2.ServerXMLHTTP")
+        If Not IsReference(xmlHttp) Then
+            xmlHttp = CreateObject("Msxml2.XMLHTTP")
+            If Not IsReference(xmlHttp) Then
+                xmlHttp = CreateObject("Microsoft.XMLHTTP")
+                If Not IsReference(xmlHttp) Then
+                    xmlHttp = CreateObject("WinHttp.WinHttpRequest.5.1")
+                    If Not IsReference(xmlHttp) Then Return ""
                 End If
             End If
         End If
@@ -26,10 +26,10 @@ Public Module TYSJSF时间算法
         sURLList(2) = "http://www.163.com"
 
         For N = 0 To 2
-            xh.Open("Get", sURLList(N), False)
-            xh.Send
+            xmlHttp.Open("Get", sURLList(N), False)
+            xmlHttp.Send
 
-            Ex时间 = DateAdd("h", 8, CDate(Mid(xh.getResponseHeader("Date"), 5, 21))) '取返回时间
+            Ex时间 = DateAdd("h", 8, CDate(Mid(xmlHttp.getResponseHeader("Date"), 5, 21))) '取返回时间
             If Len(Ex时间) > 10 Then Exit For
         Next
         Return Ex时间.ToString()
@@ -43,7 +43,7 @@ Public Module TYSJSF时间算法
     ''' <param name="日"></param>
     ''' <returns></returns>
     Public Function 显示农历(ByVal 年 As Integer, ByVal 月 As Integer, ByVal 日 As Integer) As String
-        Dim obj As New System.Globalization.ChineseLunisolarCalendar
+        Dim 农历 As New System.Globalization.ChineseLunisolarCalendar
         Dim d As New DateTime(年, 月, 日)
         '年:天干地支纪年法
         Dim yearLunar As String
@@ -53,18 +53,18 @@ Public Module TYSJSF时间算法
         Dim monthLunar As String
         '日期
         Dim dayLunar As String
-        Dim a As Integer = obj.GetYear(d)
-        Dim b As Integer = obj.GetMonth(d)
-        Dim c As Integer = obj.GetDayOfMonth(d)
-        Dim k As Integer = obj.GetLeapMonth(a)
+        Dim 农历年 As Integer = 农历.GetYear(d)
+        Dim 农历月 As Integer = 农历.GetMonth(d)
+        Dim 农历日 As Integer = 农历.GetDayOfMonth(d)
+        Dim 闰月 As Integer = 农历.GetLeapMonth(农历年)
 
         '农历与公历之间存在月份对应问题，必须先判断闰月，然后调整闰月后面的月份
         '下面代码是调整月份(要仔细考虑一下　不然很容易出错)
-        If k > 0 Then
-            If k = b Then
-                b -= 1
-            ElseIf b > k Then
-                b -= 1
+        If 闰月 > 0 Then
+            If 闰月 = 农历月 Then
+                农历月 -= 1
+            ElseIf 农历月 > 闰月 Then
+                农历月 -= 1
             End If
         End If
 
@@ -74,7 +74,7 @@ Public Module TYSJSF时间算法
         dayLunar = ""
 
 
-        Select Case a Mod 10
+        Select Case 农历年 Mod 10
             Case 6
                 yearLunar = "丙"
             Case 7
@@ -97,7 +97,7 @@ Public Module TYSJSF时间算法
                 yearLunar = "乙"
         End Select
 
-        Select Case a Mod 12
+        Select Case 农历年 Mod 12
             Case 0
                 animals = "申(猴)年"
             Case 1
@@ -124,7 +124,7 @@ Public Module TYSJSF时间算法
                 animals = "未(羊)年"
         End Select
 
-        Select Case b
+        Select Case 农历月
             Case 1
                 monthLunar = "正月"
             Case 2
@@ -151,7 +151,7 @@ Public Module TYSJSF时间算法
                 monthLunar = "腊月"
         End Select
 
-        Select Case c
+        Select Case 农历日
             Case 1
                 dayLunar = "初一"
             Case 2

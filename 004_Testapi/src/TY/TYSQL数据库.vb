@@ -84,11 +84,11 @@ Public Module TYSQL数据库
         Dim MyCommand As New SqlCommand("select " & 被查字段名 & " from " & 表名 & " where " & 查询条件)
         MyCommand.Connection = mySQL
         MyCommand.CommandTimeout = 15
-        Dim Mt As Object = MyCommand.ExecuteScalar() '要返回字符型model纯值请使用该语句
-        If TypeName(Mt) = "Nothing" Then
+        Dim 查询结果 As Object = MyCommand.ExecuteScalar() '要返回字符型model纯值请使用该语句
+        If TypeName(查询结果) = "Nothing" Then
             Return ""
         Else
-            Return Mt
+            Return 查询结果
         End If
     End Function
 

@@ -143,7 +143,7 @@ Public Module TYTS图色
         Try
             ' Only a Bitmap can be scanned. Any other Image throws the cast exception, which leads
             ' to False.
-            Dim bits2 As Bitmap = 图片
+            Dim bmp As Bitmap = 图片
             Dim bytes() As Byte = 十六进制转RGB(色值)
 
             Dim lngR As Integer
@@ -157,9 +157,9 @@ Public Module TYTS图色
             lngG = Mid(偏色, 3, 2)
             lngB = Mid(偏色, 5, 2)
 
-            For y As Integer = 0 To bits2.Height - 1
-                For x As Integer = 0 To bits2.Width - 1
-                    Dim col As Color = bits2.GetPixel(x, y)
+            For y As Integer = 0 To bmp.Height - 1
+                For x As Integer = 0 To bmp.Width - 1
+                    Dim col As Color = bmp.GetPixel(x, y)
 
                     ' bytes(0), the last two digits, is compared with red, following the BBGGRR
                     ' order.
@@ -186,8 +186,8 @@ Public Module TYTS图色
         ' Coordinates outside the picture, or a non-Bitmap image, return False and leave the
         ' outputs unchanged.
         Try
-            Dim bits2 As Bitmap = 图片
-            Dim col As Color = bits2.GetPixel(X, Y)
+            Dim bmp As Bitmap = 图片
+            Dim col As Color = bmp.GetPixel(X, Y)
             返回R = col.R
             返回G = col.G
             返回B = col.B
@@ -264,14 +264,14 @@ Public Module TYTS图色
         Dim lngB_Position As Integer
         Dim lngA_Position As Integer
         Dim I_bmpA_Width As Integer
-        Dim I_bmpA_Height As Integer
+        Dim I_bmpB_Width As Integer
 
         Dim W_PositionA As Integer
         Dim W_PositionA_Start As Integer
         Dim W_PositionA_Width As Integer
-        Dim I_Color As Integer
+        Dim I_LastX As Integer
         Dim W_PositionB As Integer
-        Dim cc As Integer
+        Dim 失败数 As Integer
 
         Dim W_ChildX As Integer
         Dim W_ChildY As Integer
@@ -279,7 +279,7 @@ Public Module TYTS图色
         Dim W_ChildH As Integer
 
         Dim b_result As Boolean = False '我们的标志变量,用于在完成效果时跳出循环
-        Dim T_Color As Integer
+        Dim 允许失败数 As Integer
 
         返回X = -1
         返回Y = -1
@@ -335,11 +335,11 @@ Public Module TYTS图色
                                                     bmpB.Height), _
                                                     ImageLockMode.ReadOnly, _
                                                     PixelFormat.Format24bppRgb)
-                I_bmpA_Height = bmpDataB.Stride
+                I_bmpB_Width = bmpDataB.Stride
 
                 Dim bmpStartB As IntPtr = bmpDataB.Scan0
                 Dim lngB_Last As Integer = bmpB.Height * _
-                                            I_bmpA_Height - 1
+                                            I_bmpB_Width - 1
                 ReDim arrTempB(lngB_Last)
                 System.Runtime.InteropServices.Marshal.Copy _
                             (bmpStartB, _
@@ -386,7 +386,7 @@ Public Module TYTS图色
 
                 For lngB_Height = 0 To bmpB.Height - 1
 
-                    W_PositionA_Start = lngB_Height * I_bmpA_Height
+                    W_PositionA_Start = lngB_Height * I_bmpB_Width
                     '宏图行起始地址
                     W_PositionA_Width = lngB_Height * bmpB.Width
                     '宏图行起始地址
@@ -404,7 +404,7 @@ Public Module TYTS图色
                 Next
 
                 If 透明色标记 Then
-                    T_Color = 0 '计算小图计算允许失败的次数
+                    允许失败数 = 0 '计算小图计算允许失败的次数
                     ' The loop names are swapped: lngB_Width walks template rows and lngB_Height
                     ' walks columns, so arrData_B(c, lngB_Height, lngB_Width) is pixel (x, y).
                     ' Both stop at size - 2, so the last row and last column of the template are
@@ -417,30 +417,30 @@ Public Module TYTS图色
                                Math.Abs(Int(arrData_B(1, lngB_Height, lngB_Width)) - g) <= 容差 And _
                                Math.Abs(Int(arrData_B(0, lngB_Height, lngB_Width)) - b) <= 容差 Then
                             Else
-                                T_Color += 1
+                                允许失败数 += 1
                             End If
                         Next
                     Next
                     ' Only template pixels that differ from the transparent colour count toward
                     ' the budget. For example, 261 such pixels at similarity 0.95 give Int(13.05)
                     ' = 13 allowed failures.
-                    T_Color = Int(T_Color * (1 - 相似度))
+                    允许失败数 = Int(允许失败数 * (1 - 相似度))
                 Else
                     ' Without a transparent colour the budget comes from lngB_Last, which is the
                     ' template's byte count (stride padding included) minus one, not a pixel
                     ' count. For a 20×20 template the stride is 60, so the budget is Int(1199 ×
                     ' 0.05) = 59 failures out of the 19×19 = 361 pixels compared.
-                    T_Color = Int(lngB_Last * (1 - 相似度))
+                    允许失败数 = Int(lngB_Last * (1 - 相似度))
                 End If
 
                 W_ChildW = bmpA.Height
                 W_ChildH = bmpB.Height
-                I_Color = bmpA.Width
+                I_LastX = bmpA.Width
                 lngB_Position = bmpB.Width
                 W_ChildX = 0 '记录大图起始坐标
                 W_ChildY = 0
                 W_ChildW -= W_ChildH '记录末坐标
-                I_Color -= lngB_Position
+                I_LastX -= lngB_Position
                 ' The offsets run over every place the template fits. For a 100×50 region and a
                 ' 20×20 template, y runs 0..30 and x runs 0..80.
                 For lngA_Position = W_ChildY To W_ChildW
@@ -451,8 +451,8 @@ Public Module TYTS图色
                         Exit For
                     End If
 
-                    For W_PositionA = W_ChildX To I_Color
-                        cc = 0
+                    For W_PositionA = W_ChildX To I_LastX
+                        失败数 = 0
                         If b_result = True Then '根据效果跳出以上两层循环
                             Exit For
                         End If
@@ -463,7 +463,7 @@ Public Module TYTS图色
 
                                 ' Strict mode, used when similarity is 1 or the budget rounds to
                                 ' 0: the first channel that differs rejects this offset at once.
-                                If 相似度 = 1 Or T_Color = 0 Then
+                                If 相似度 = 1 Or 允许失败数 = 0 Then
                                     If 透明色标记 Then
                                         If Math.Abs(Int(arrData_B(2, lngB_Height, lngB_Width)) - r) <= 容差 And _
                                            Math.Abs(Int(arrData_B(1, lngB_Height, lngB_Width)) - g) <= 容差 And _
@@ -565,7 +565,7 @@ Public Module TYTS图色
                                                Math.Abs(Int(arrData_A(0, (W_PositionA + lngB_Height),
                                                                         (lngA_Position + lngB_Width))) -
                                                         Int(arrData_B(0, lngB_Height, lngB_Width))) >= 容差 Then
-                                                cc += 1
+                                                失败数 += 1
                                             End If
                                         End If
                                     Else
@@ -579,14 +579,14 @@ Public Module TYTS图色
                                             Math.Abs(Int(arrData_A(0, (W_PositionA + lngB_Height),
                                                                     (lngA_Position + lngB_Width))) -
                                                     Int(arrData_B(0, lngB_Height, lngB_Width))) >= 容差 Then
-                                            cc += 1
+                                            失败数 += 1
                                         End If
 
                                     End If
 
                                     ' The offset is abandoned only when failures exceed the
-                                    ' budget, so exactly T_Color failures still match.
-                                    If cc > T_Color Then '效果图错误点大于图T_Color时,跳出以下两层循环
+                                    ' budget, so exactly 允许失败数 failures still match.
+                                    If 失败数 > 允许失败数 Then '效果图错误点大于图允许失败数时,跳出以下两层循环
                                         GoTo NextPosition
                                     End If
                                 End If

@@ -12,7 +12,7 @@ Public Module TYUDP
         ''' <summary>
         ''' One thread per instance: a second Start throws, and 开始监听 then returns False.
         ''' </summary>
-        Dim TT As New Threading.Thread(AddressOf 线程)
+        Dim 监听线程 As New Threading.Thread(AddressOf 线程)
         Public Sub New()
             publisher.Client.ReceiveTimeout = 100
             publisher.Client.Blocking = False
@@ -22,8 +22,8 @@ Public Module TYUDP
             '监听传入的UDPclient
             '如果成功此时会保持执行状态直到被停止
             Try
-                TT.IsBackground = True
-                TT.Start()
+                监听线程.IsBackground = True
+                监听线程.Start()
                 Return True
             Catch ex As Exception
                 Return False
@@ -62,7 +62,7 @@ Public Module TYUDP
         Public Function 断开UDP连接() As Boolean
             Try
                 publisher.Close()
-                TT.Abort()
+                监听线程.Abort()
                 Return True
             Catch ex As Exception
                 Return False

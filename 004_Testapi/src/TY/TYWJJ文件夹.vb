@@ -28,13 +28,13 @@ Public Module TYWJJ文件夹
             ' Only direct subfolders are listed, as bare names. An empty folder gives a
             ' zero-length array; on failure 返回数组 is left unchanged.
             Dim 子目录集合 As DirectoryInfo() = 目录信息.GetDirectories()
-            Dim 临时变量(子目录集合.Length - 1) As String
-            Dim 循环变量 As Integer
-            For 循环变量 = 0 To 子目录集合.Length - 1
+            Dim 文件夹名(子目录集合.Length - 1) As String
+            Dim 序号 As Integer
+            For 序号 = 0 To 子目录集合.Length - 1
 
-                临时变量(循环变量) = 子目录集合(循环变量).Name
+                文件夹名(序号) = 子目录集合(序号).Name
             Next
-            返回数组 = 临时变量
+            返回数组 = 文件夹名
             Return True
         Catch ex As Exception
 

@@ -20,17 +20,17 @@ Public Module TYWJ文件
     Public Function 读取指定行内容(ByVal 文件路径 As String, ByVal 要读取的行数 As Integer, ByVal 编码类型 As Encoding) As String
         If 要读取的行数 < 1 Then Return ""
         Dim fs As New FileStream(文件路径, FileMode.Open)
-        Dim 辅助计数器 As Integer = -1
+        Dim 当前字节 As Integer = -1
         Dim 当前行数 As Integer = 1
         Dim tmpBackData As New List(Of Byte)
         Do
-            辅助计数器 = fs.ReadByte()
-            If 辅助计数器 > -1 Then
-                If 辅助计数器 = 10 Then
+            当前字节 = fs.ReadByte()
+            If 当前字节 > -1 Then
+                If 当前字节 = 10 Then
                     当前行数 += 1
                 End If
                 If 当前行数 = 要读取的行数 Then
-                    tmpBackData.Add(CByte(辅助计数器))
+                    tmpBackData.Add(CByte(当前字节))
                 ElseIf 当前行数 > 要读取的行数 Then
                     If 要读取的行数 > 1 Then
                         tmpBackData.RemoveAt(0)
@@ -172,12 +172,12 @@ Public Module TYWJ文件
     ''' </summary>
     Public Function 读取文件总行数(ByVal 文件路径 As String) As Integer
         Dim fs As New FileStream(文件路径, FileMode.Open)
-        Dim 辅助计数器 As Integer = -1
+        Dim 当前字节 As Integer = -1
         Dim 当前行数 As Integer = 1
         Do
-            辅助计数器 = fs.ReadByte()
-            If 辅助计数器 > -1 Then
-                If 辅助计数器 = 13 Then
+            当前字节 = fs.ReadByte()
+            If 当前字节 > -1 Then
+                If 当前字节 = 13 Then
                     当前行数 += 1
                 End If
             Else
@@ -275,11 +275,11 @@ Public Module TYWJ文件
             If TYWJJ文件夹.创建文件夹(TYWJ文件.返回文件路径目录(路径)) = False Then Return False
         End If
         Try
-            Dim massage As New StreamWriter(路径, False)
+            Dim writer As New StreamWriter(路径, False)
             ' WriteLine adds a line break after 内容, and False replaces any existing file.
-            massage.WriteLine(内容)
-            massage.Flush()
-            massage.Close()
+            writer.WriteLine(内容)
+            writer.Flush()
+            writer.Close()
             Return True
         Catch
 
@@ -324,7 +324,7 @@ Public Module TYWJ文件
     ''' caught, so "" is returned.
     ''' </summary>
     Public Function 读文本指定行(ByVal 文件名 As String, ByVal 读取行号 As Integer) As String
-        Dim 等于 As String = ""
+        Dim 行内容 As String = ""
         Dim i As Object
         Dim objFSO = CreateObject("Scripting.FileSystemObject")
         If objFSO.FileExists(文件名) Then
@@ -333,12 +333,12 @@ Public Module TYWJ文件
                 For i = 1 To 读取行号 - 1
                     If Not objFile1.AtEndOfStream Then objFile1.SkipLine()
                 Next
-                等于 = objFile1.ReadLine()
+                行内容 = objFile1.ReadLine()
                 objFile1.close()
             Catch
             End Try
         End If
-        Return 等于
+        Return 行内容
     End Function
     ''' <summary>
     ''' After ReadLine, Line already points to the next line, so Line - 1 is the line just read. A
@@ -529,20 +529,20 @@ Public Module TYWJ文件
         Dim ts = fso.opentextfile(路径, 1, True)
         Dim c = ts.readall
         Dim cs As Object = Split(c, vbCrLf)
-        Dim xj As Object = ""
+        Dim 小节名 As Object = ""
         Dim 判断 As Object = 1
         Dim i As Object
         For i = 0 To UBound(cs)
             ' Only lines that start with "[" and end with "]" exactly count as sections, with no
             ' trimming. "[a]\r\nk=1\r\n[b]" gives "a|#b|#", and a file with no sections gives "".
             If Left(cs(i), 1) = "[" And Right(cs(i), 1) = "]" And 判断 = 1 Then
-                xj = Mid(cs(i), 2, Len(cs(i)) - 2) & "|#"
+                小节名 = Mid(cs(i), 2, Len(cs(i)) - 2) & "|#"
                 判断 = 2
             ElseIf Left(cs(i), 1) = "[" And Right(cs(i), 1) = "]" And 判断 > 1 Then
-                xj = xj & Mid(cs(i), 2, Len(cs(i)) - 2) & "|#"
+                小节名 = 小节名 & Mid(cs(i), 2, Len(cs(i)) - 2) & "|#"
             End If
         Next
-        遍历ini小节名 = xj
+        遍历ini小节名 = 小节名
     End Function
 
     ''' <summary>

@@ -76,21 +76,21 @@ Namespace TY
                     size_string = size_temp & "MB"
                 End If
                 Dim responseStream As Stream = downloadResponse.GetResponseStream
-                Dim stream2 As New FileStream(保存路径, FileMode.Create)
-                Dim dqgxdx As Integer
+                Dim 文件流 As New FileStream(保存路径, FileMode.Create)
+                Dim 经过秒数 As Integer
                 Dim downloadSize As Long = 0
                 Dim 本秒下载的队列大小 As Long = 0
                 ' VB array bounds are inclusive, so this buffer holds 513 bytes.
                 Dim Bytes() As Byte = New Byte(512) {}
                 Dim count As Long = responseStream.Read(Bytes, 0, Bytes.Length)
                 Do While (count > 0)
-                    stream2.Write(Bytes, 0, count)
+                    文件流.Write(Bytes, 0, count)
                     ' DateDiff counts whole seconds, so the statistics below fire at most about
                     ' once per second.
-                    dqgxdx = DateDiff(DateInterval.Second, write_time, Now)
+                    经过秒数 = DateDiff(DateInterval.Second, write_time, Now)
                     downloadSize += count
                     本秒下载的队列大小 += count
-                    If dqgxdx >= 1 Then
+                    If 经过秒数 >= 1 Then
                         Dim size_Downloaded_temp = Math.Round((downloadSize / 1024) / 1024, 2)
 
                         If size_Downloaded_temp > 1024 Then
@@ -102,10 +102,10 @@ Namespace TY
                         ' Speed is the bytes since the last report divided by the elapsed seconds.
                         ' For example, 3145728 bytes in 1 s is 3072 KB/s, which is reported as
                         ' 3MB/秒.
-                        Dim sedu_temp = Math.Round(((本秒下载的队列大小 / dqgxdx) / 1024), 2)
+                        Dim sedu_temp = Math.Round(((本秒下载的队列大小 / 经过秒数) / 1024), 2)
 
                         If sedu_temp > 1024 Then
-                            RaiseEvent 下载速度事件(Math.Round((本秒下载的队列大小 / dqgxdx) / 1024 / 1024, 2) & "MB/秒")
+                            RaiseEvent 下载速度事件(Math.Round((本秒下载的队列大小 / 经过秒数) / 1024 / 1024, 2) & "MB/秒")
                         Else
                             RaiseEvent 下载速度事件(sedu_temp & "KB/秒")
                         End If
@@ -129,7 +129,7 @@ Namespace TY
                 RaiseEvent 下载完成事件()
 
                 ' Completion handlers run before the file is closed.
-                stream2.Close()
+                文件流.Close()
                 responseStream.Close()
             Catch ex As Exception
                 RaiseEvent 异常事件(ex)

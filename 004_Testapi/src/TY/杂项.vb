@@ -41,12 +41,12 @@ Namespace TY
         ''' </summary>
         ''' <param name="内容">输出的文本</param>
         Public Sub 调试输出(ByVal 内容 As Object)
-            Dim stackFrame1 As New StackTrace(True)
+            Dim 调用栈 As New StackTrace(True)
             ' Frame 1 is the caller of this Sub, so the file name and line are those of the call
             ' site. StackTrace(True) is what gathers the file and line data.
-            Dim fi As System.IO.FileInfo = New System.IO.FileInfo(stackFrame1.GetFrame(1).GetFileName)
+            Dim fi As System.IO.FileInfo = New System.IO.FileInfo(调用栈.GetFrame(1).GetFileName)
 
-            System.Console.WriteLine("调试输出 " & fi.Name & " 第 " & CType(stackFrame1.GetFrame(1).GetFileLineNumber, String) & " 行：" & 内容)
+            System.Console.WriteLine("调试输出 " & fi.Name & " 第 " & CType(调用栈.GetFrame(1).GetFileLineNumber, String) & " 行：" & 内容)
         End Sub
 
 #End Region
