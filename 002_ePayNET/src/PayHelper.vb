@@ -91,9 +91,8 @@ Public Class PayHelper
     Public Async Function RequestPay(payInfo As PayInfo) As Task(Of String)
         ' Any caller-supplied pid is always overwritten with this instance's merchant id.
         payInfo.pid = MerchantId
-        Dim payObj = GetType(PayInfo)
         Dim param = New Dictionary(Of String, String)
-        For Each prop As System.Reflection.PropertyInfo In payObj.GetProperties
+        For Each prop As System.Reflection.PropertyInfo In GetType(PayInfo).GetProperties
             Dim val = prop.GetValue(payInfo)?.ToString()
             ' Null or empty properties are left out of both the signed string and the body.
             If Not String.IsNullOrEmpty(val) Then
@@ -123,8 +122,7 @@ Public Class PayHelper
             ' starting with "pay error:". Other exceptions, such as a timeout, propagate.
             Dim response = Await HC.PostAsync(PayUrl, httpContent)
             response.EnsureSuccessStatusCode()
-            Dim str = Await response.Content.ReadAsStringAsync()
-            Return str
+            Return Await response.Content.ReadAsStringAsync()
         Catch ex As System.Net.Http.HttpRequestException
             Return $"pay error: {ex.Message}"
         End Try
@@ -140,8 +138,7 @@ Public Class PayHelper
             Dim url = $"{QueryUrl}pid={MerchantId}&key={MerchantKey}&trade_no={trade_no}"
             Dim response = Await HC.GetAsync(url)
             response.EnsureSuccessStatusCode()
-            Dim str = Await response.Content.ReadAsStringAsync()
-            Return str
+            Return Await response.Content.ReadAsStringAsync()
         Catch ex As HttpRequestException
             Return $"query error: {ex.Message}"
         End Try
@@ -157,8 +154,7 @@ Public Class PayHelper
             Dim url = $"{QuerysUrl}pid={MerchantId}&key={MerchantKey}&limit={limit}&page={page}"
             Dim response = Await HC.GetAsync(url)
             response.EnsureSuccessStatusCode()
-            Dim str = Await response.Content.ReadAsStringAsync()
-            Return str
+            Return Await response.Content.ReadAsStringAsync()
         Catch ex As HttpRequestException
             Return $"query error: {ex.Message}"
         End Try
@@ -169,8 +165,7 @@ Public Class PayHelper
             Dim url As String = $"{SettleUrl}pid={MerchantId}&key={MerchantKey}"
             Dim response = Await HC.GetAsync(url)
             response.EnsureSuccessStatusCode()
-            Dim str = Await response.Content.ReadAsStringAsync()
-            Return str
+            Return Await response.Content.ReadAsStringAsync()
         Catch ex As HttpRequestException
             Return $"settle error: {ex.Message}"
         End Try
