@@ -110,7 +110,7 @@ Namespace TY
                             RaiseEvent 下载速度事件(sedu_temp & "KB/秒")
                         End If
 
-                        RaiseEvent 下载进度事件(Math.Round((downloadSize / CDbl(size)) * 100, 2))
+                        RaiseEvent 下载进度事件(Math.Round((downloadSize / size) * 100, 2))
                         ' Resetting the window makes the next speed cover only bytes read after
                         ' this report.
                         write_time = Now

@@ -46,7 +46,7 @@ Namespace TY
             ' site. StackTrace(True) is what gathers the file and line data.
             Dim fi As System.IO.FileInfo = New System.IO.FileInfo(调用栈.GetFrame(1).GetFileName)
 
-            System.Console.WriteLine("调试输出 " & fi.Name & " 第 " & CType(调用栈.GetFrame(1).GetFileLineNumber, String) & " 行：" & 内容)
+            System.Console.WriteLine("调试输出 " & fi.Name & " 第 " & 调用栈.GetFrame(1).GetFileLineNumber & " 行：" & 内容)
         End Sub
 
 #End Region
