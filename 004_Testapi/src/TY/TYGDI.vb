@@ -184,9 +184,7 @@ Public Module TYGDI
     End Function
 
     Function 十六进制色值转Color(十六进制色值 As String) As System.Drawing.Color
-        Dim 颜色 As System.Drawing.Color
-        颜色 = System.Drawing.ColorTranslator.FromHtml("#" & 十六进制色值)
-        Return 颜色
+        Return System.Drawing.ColorTranslator.FromHtml("#" & 十六进制色值)
     End Function
 
     ''' <summary>

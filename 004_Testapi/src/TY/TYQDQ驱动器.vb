@@ -75,11 +75,9 @@ Public Module TYQDQ驱动器
     '任意路径均可 
     '返回 可用空间 单位G
     Public Function 获取分区可用空间大小G(ByVal 分区名 As String) As Single
-        Dim 计算 As Single
         Try
             Dim 盘符 As New DriveInfo(分区名)
-            计算 = System.Math.Round(盘符.TotalFreeSpace / (1024 * 1024 * 1024), 2)
-            Return 计算
+            Return System.Math.Round(盘符.TotalFreeSpace / (1024 * 1024 * 1024), 2)
         Catch ex As Exception
 
             ' -1 keeps a failure distinct from a full disk reporting 0.
@@ -91,11 +89,9 @@ Public Module TYQDQ驱动器
     '任意路径均可 
     '返回 总空间 单位G 
     Public Function 获取分区总空间大小G(ByVal 分区名 As String) As Single
-        Dim 计算 As Single
         Try
             Dim 盘符 As New DriveInfo(分区名)
-            计算 = System.Math.Round(盘符.TotalSize / (1024 * 1024 * 1024), 2)
-            Return 计算
+            Return System.Math.Round(盘符.TotalSize / (1024 * 1024 * 1024), 2)
         Catch ex As Exception
 
             Return -1

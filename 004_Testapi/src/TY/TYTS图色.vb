@@ -198,11 +198,9 @@ Public Module TYTS图色
     End Function
 
     Public Function 整数转字节(ByVal i As Integer) As Byte
-        Dim b As Byte()
         ' The first byte on a little-endian platform is the low byte, so 300 (&H12C) gives 44
         ' (&H2C).
-        b = BitConverter.GetBytes(i)
-        Return b(0)
+        Return BitConverter.GetBytes(i)(0)
     End Function
 
 
@@ -237,8 +235,7 @@ Public Module TYTS图色
     End Function
     Public Function 读取图片(ByVal 路径 As String) As Bitmap
         ' GDI+ keeps the file open until the bitmap is disposed.
-        Dim b1 As New Bitmap(路径)
-        Return b1
+        Return New Bitmap(路径)
     End Function
 
     Public Function 区域找图(ByVal X1 As Integer,
@@ -769,14 +766,10 @@ NextPosition:
                ByVal 下坐标 As Integer,
                ByVal 图片路径 As String,
                ByVal 相似度 As Double) As Integer
-        Dim x0 As Integer = 左坐标
-        Dim y1 As Integer = 上坐标
-        Dim x1 As Integer = 右坐标
-        Dim y0 As Integer = 下坐标
-        Dim px3 As Integer = x0
-        Dim py3 As Integer = y1
-        Dim px4 As Integer = x1
-        Dim py4 As Integer = y0
+        Dim px3 As Integer = 左坐标
+        Dim py3 As Integer = 上坐标
+        Dim px4 As Integer = 右坐标
+        Dim py4 As Integer = 下坐标
         Dim X As Integer
         Dim Y As Integer
         Dim 总数 As Integer = 0
@@ -787,9 +780,9 @@ NextPosition:
             区域找图(px3, py3, px4, py4, 图片路径, X, Y, 相似度)
             ' This reduces to: a hit is counted only if it lies on the top row of the search area
             ' or the area spans the full width.
-            If (X >= 0 And Y >= 0 And Y = py3 And px3 = x0) _
-                Or (X >= 0 And Y >= 0 And Y = py3 And px3 <> x0) _
-                Or (X >= 0 And Y >= 0 And px3 = x0 And Y <> py3) Then
+            If (X >= 0 And Y >= 0 And Y = py3 And px3 = 左坐标) _
+                Or (X >= 0 And Y >= 0 And Y = py3 And px3 <> 左坐标) _
+                Or (X >= 0 And Y >= 0 And px3 = 左坐标 And Y <> py3) Then
                 总数 += 1
                 Y2 = Y
                 ' The next search starts 3 pixels to the right on the same row, so a match
@@ -797,8 +790,8 @@ NextPosition:
                 px3 = X + 3
                 py3 = Y
             Else
-                If px3 > x0 Then
-                    px3 = x0
+                If px3 > 左坐标 Then
+                    px3 = 左坐标
                     ' A miss in a narrowed area restarts at full width from the row after the last
                     ' counted hit. A hit skipped on a lower row is found again this way, along
                     ' with anything to its left. A miss at full width ends the count.

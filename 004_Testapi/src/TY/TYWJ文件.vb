@@ -289,8 +289,7 @@ Public Module TYWJ文件
     Public Function 读文本内容(ByVal 路径 As String) As String
         If 判断文件是否存在(路径) Then
             Try
-                Dim 文本内容 As String = File.ReadAllText(路径)
-                Return 文本内容
+                Return File.ReadAllText(路径)
             Catch ex As Exception
                 Return ""
             End Try
@@ -301,8 +300,7 @@ Public Module TYWJ文件
     Public Function 读文本内容(ByVal 路径 As String, ByVal 指定编码 As Encoding) As String
         If 判断文件是否存在(路径) Then
             Try
-                Dim 文本内容 As String = File.ReadAllText(路径, 指定编码)
-                Return 文本内容
+                Return File.ReadAllText(路径, 指定编码)
             Catch ex As Exception
                 Return ""
             End Try
