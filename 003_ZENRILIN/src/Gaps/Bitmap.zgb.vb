@@ -6,7 +6,7 @@ Partial Public Module 神扩展
 
     ''' <summary>
     ''' 图像透明度: a new 32-bit image of 原图 drawn with the given opacity (0 clear … 1 as is),
-    ''' the frame the fade runners (___.59.vb) show for each percent.
+    ''' the frame the fade runners (神扩展.59.vb) show for each percent.
     ''' </summary>
     Public Function 图像透明度(原图 As Bitmap, 不透明度 As Single) As Bitmap
         Dim 结果 As New Bitmap(原图.Width, 原图.Height, PixelFormat.Format32bppArgb)
@@ -20,7 +20,7 @@ Partial Public Module 神扩展
 
     ''' <summary>
     ''' 应用透明度: makes the image itself more transparent, 透明度 from 0 (unchanged) to 1 (clear),
-    ''' the step 透明 (___/_______.vb) runs on its copy.
+    ''' the step 透明 (神扩展/_______.vb) runs on its copy.
     ''' </summary>
     <Extension>
     Public Sub 应用透明度(图像 As Bitmap, 透明度 As Single)
@@ -59,7 +59,7 @@ Partial Public Module 神扩展
 
     ''' <summary>
     ''' 改变透明度: a copy of the image with every pixel's alpha set to 透明度 (0 … 255, clamped), the
-    ''' frames of the fade animations (___.47.vb).
+    ''' frames of the fade animations (神扩展.47.vb).
     ''' </summary>
     <Extension>
     Public Function 改变透明度(图像 As Bitmap, 透明度 As Integer) As Bitmap
@@ -77,7 +77,7 @@ Partial Public Module 神扩展
     End Function
 
     ''' <summary>
-    ''' SetOpacity: multiplies the image's alpha by 不透明度 (0 … 1) in place (___.35/___.36.vb).
+    ''' SetOpacity: multiplies the image's alpha by 不透明度 (0 … 1) in place (神扩展.35/神扩展.36.vb).
     ''' </summary>
     Friend Sub SetOpacity(图像 As Bitmap, 不透明度 As Single)
         图像.应用透明度(1 - 不透明度)

@@ -3,7 +3,7 @@ Partial Public Module 神扩展
 
     Partial Friend NotInheritable Class ColumnItemBinder
         ''' <summary>
-        ''' Called for each column of the row (GroupBuilder.AddRow, ___.55.vb): the first column is the
+        ''' Called for each column of the row (GroupBuilder.AddRow, 神扩展.55.vb): the first column is the
         ''' item's text already, every later one is added as a sub-item, as ItemBuilder.AppendCell does.
         ''' </summary>
         Friend Sub OnColumnChanged(x As DataColumn)

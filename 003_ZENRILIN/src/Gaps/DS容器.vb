@@ -1,6 +1,6 @@
 Namespace ZENRILIN
 
-    ''' <summary>The two picture steps DS容器's face (DS__.vb) applies after drawing: zoom and grey when disabled.</summary>
+    ''' <summary>The two picture steps DS容器's face (DS容器.vb) applies after drawing: zoom and grey when disabled.</summary>
     Partial Friend Class DS容器
 
         ''' <summary>图像内容按 倍数 缩放后居中画回同样大小的图像</summary>

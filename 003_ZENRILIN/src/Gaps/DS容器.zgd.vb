@@ -1,4 +1,4 @@
-' Members of DS容器 (DS__.vb) that MainForm's designer sets but no file declares; the container draws
+' Members of DS容器 (DS容器.vb) that MainForm's designer sets but no file declares; the container draws
 ' square corners, a one-pixel border and its gradient from GradientColor, so these only keep the values.
 Namespace ZENRILIN
     Partial Friend Class DS容器

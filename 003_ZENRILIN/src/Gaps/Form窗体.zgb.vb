@@ -6,7 +6,7 @@ Partial Public Class 控件
         ''' <summary>
         ''' Registers (or, with 取消, removes) a form that follows its host: it keeps its present
         ''' distance to the host's 锚定方向 corner while the host moves or is resized, shows and hides
-        ''' with it and is let go when the host closes (the handlers of __.7.vb).
+        ''' with it and is let go when the host closes (the handlers of 控件.7.vb).
         ''' </summary>
         Friend Shared Sub 设置跟随(跟随窗体 As Form, 宿主 As Form, 方向 As 锚定方向, 取消 As Boolean)
             If _followInfos Is Nothing Then _followInfos = New List(Of 窗体跟随信息)

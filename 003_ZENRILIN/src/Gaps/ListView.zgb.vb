@@ -4,7 +4,7 @@ Imports System.Runtime.InteropServices
 Namespace ZENRILIN.神扩展
 Partial Public Module 神扩展
 
-    ' ListView and ListViewGroup settings the helpers of ___/____.vb call. Sorting uses the library's
+    ' ListView and ListViewGroup settings the helpers of 神扩展/____.vb call. Sorting uses the library's
     ' ColumnSorter; the group and theme settings are comctl32 messages (Windows-only).
 
     <StructLayout(LayoutKind.Sequential, CharSet:=CharSet.Unicode)>

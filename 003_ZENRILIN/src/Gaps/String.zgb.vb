@@ -4,7 +4,7 @@ Namespace ZENRILIN.神扩展
 Partial Public Module 神扩展
 
     ''' <summary>
-    ''' 截取: the text from 起始位置 (0-based) to the end, as the 提取…之后/之前 routines of ___.___.vb use it.
+    ''' 截取: the text from 起始位置 (0-based) to the end, as the 提取…之后/之前 routines of 神扩展.神扩展.vb use it.
     ''' </summary>
     <Extension>
     Public Function 截取(S As String, 起始位置 As Integer) As String

@@ -3,8 +3,8 @@ Imports System.Drawing.Drawing2D
 Namespace ZENRILIN
 
     ''' <summary>
-    ''' The drag picture of TV节点拖放 (TV____.vb): the settings the binder hands on as properties, and the
-    ''' two pictures CreateDragImage (TV______.vb) composes: a rounded highlight and the shadowed copy.
+    ''' The drag picture of TV节点拖放 (TV节点拖放.vb): the settings the binder hands on as properties, and the
+    ''' two pictures CreateDragImage (TV节点拖动窗体.vb) composes: a rounded highlight and the shadowed copy.
     ''' </summary>
     Partial Friend Class TV节点拖动窗体
 

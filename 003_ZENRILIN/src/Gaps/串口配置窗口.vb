@@ -4,7 +4,7 @@ Namespace ZENRILIN
 
     ''' <summary>
     ''' 串口配置窗口: edits a 串口通讯.配置信息 in the property grid Info; OK keeps the edit
-    ''' (打开串口配置窗口, ___/___.11.vb).
+    ''' (打开串口配置窗口, 神扩展/神扩展.11.vb).
     ''' </summary>
     Public Class 串口配置窗口
         Inherits Form

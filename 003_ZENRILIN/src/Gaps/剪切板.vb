@@ -1,6 +1,6 @@
 Namespace ZENRILIN
 
-    ''' <summary>剪切板: the text on the clipboard (TextBox 输入限制, ___/___.4.vb)</summary>
+    ''' <summary>剪切板: the text on the clipboard (TextBox 输入限制, 神扩展/神扩展.4.vb)</summary>
     Public Module 剪切板
 
         ''' <summary>the clipboard text; "" when it holds none</summary>
@@ -15,7 +15,7 @@ Namespace ZENRILIN
 
     End Module
 
-    ''' <summary>核心: where the 输出 extension writes (___/___.27.vb)</summary>
+    ''' <summary>核心: where the 输出 extension writes (神扩展/神扩展.27.vb)</summary>
     Public Module 核心
 
         ''' <summary>writes the text as one line to the console</summary>

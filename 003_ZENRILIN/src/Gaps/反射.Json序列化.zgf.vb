@@ -4,7 +4,7 @@ Namespace ZENRILIN
 Partial Public Class 反射
 
     ''' <summary>
-    ''' Date rewriting of 反射.Json序列化.序列化 (__.vb): the matches of the serializer's date text and the
+    ''' Date rewriting of 反射.Json序列化.序列化 (反射.vb): the matches of the serializer's date text and the
     ''' replacement of each by a plain date.
     ''' </summary>
     Partial Public Class Json序列化

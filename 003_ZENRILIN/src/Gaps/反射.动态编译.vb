@@ -4,7 +4,7 @@ Namespace ZENRILIN
 Partial Public Class 反射
 
     ''' <summary>
-    ''' The state the two compile routines of 动态编译 read (__.2.vb 编译到文件, __.__.vb CompileAndInvoke):
+    ''' The state the two compile routines of 动态编译 read (反射.2.vb 编译到文件, 反射.动态编译.vb CompileAndInvoke):
     ''' language, compiler settings, the error list, the constructor argument and the method to call.
     ''' </summary>
     Partial Public Class 动态编译

@@ -1,4 +1,4 @@
-' 反射.序列化.序列化对象: the counterpart of 反序列化(Byte()) (_____.vb), which CalteVia.打包 calls.
+' 反射.序列化.序列化对象: the counterpart of 反序列化(Byte()) (反射.序列化.vb), which CalteVia.打包 calls.
 Namespace ZENRILIN
     Partial Public Class 反射
         Partial Public Class 序列化

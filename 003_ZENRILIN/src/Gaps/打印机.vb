@@ -1,7 +1,7 @@
 Namespace ZENRILIN
 
     ''' <summary>
-    ''' 打印机: the checksums of the device frames (追加CRC16校验/追加CRC8校验, ___/___.15.vb; CRC16校验).
+    ''' 打印机: the checksums of the device frames (追加CRC16校验/追加CRC8校验, 神扩展/神扩展.15.vb; CRC16校验).
     ''' Hex text is bytes as two hex digits each, separated by spaces.
     ''' </summary>
     Public Module 打印机

@@ -3,8 +3,8 @@ Partial Public Module 神扩展
 
     Partial Friend Structure 排序因子
         ''' <summary>
-        ''' The item's position in the input and its sort key, as the 排序 routines (___.33.vb,
-        ''' ___.34.vb) make one.
+        ''' The item's position in the input and its sort key, as the 排序 routines (神扩展.33.vb,
+        ''' 神扩展.34.vb) make one.
         ''' </summary>
         Public Sub New(序号 As Integer, 数值 As Decimal)
             Me.序号 = 序号

@@ -2,7 +2,7 @@ Namespace ZENRILIN
 Partial Public Class 控件
 
     ''' <summary>
-    ''' The node helpers TreeView控件 calls (TreeView__.vb, __.6.vb): find by full path, add folders as
+    ''' The node helpers TreeView控件 calls (TreeView控件.vb, 控件.6.vb): find by full path, add folders as
     ''' path nodes, clear a folder node's children, list all paths.
     ''' </summary>
     Partial Public Class TreeView控件

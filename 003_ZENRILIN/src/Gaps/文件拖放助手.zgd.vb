@@ -1,4 +1,4 @@
-' The member of 控件.文件拖放助手 (__.10.vb) its drag check reads but no file declares.
+' The member of 控件.文件拖放助手 (控件.10.vb) its drag check reads but no file declares.
 Namespace ZENRILIN
     Partial Public Class 控件
         Partial Public Class 文件拖放助手

@@ -1,6 +1,6 @@
 Namespace ZENRILIN
     ''' <summary>
-    ''' The dialog 文本编辑器 (___/___.UI.vb) shows: a description, a text box for typing and a drop-down of
+    ''' The dialog 文本编辑器 (神扩展/神扩展.UI.vb) shows: a description, a text box for typing and a drop-down of
     ''' choices (候选项), with a check box that switches between them, and OK/Cancel.
     ''' </summary>
     Friend Class 文本编辑Frm

@@ -3,7 +3,7 @@ Imports System.Text.RegularExpressions
 Namespace ZENRILIN.ㄖ神__硬件
 
     ''' <summary>
-    ''' 正则表达式: the text extraction behind the 神扩展 string extensions (___/___.24.vb).
+    ''' 正则表达式: the text extraction behind the 神扩展 string extensions (神扩展/神扩展.24.vb).
     ''' Markers are taken literally; a marker that is not found gives "" (one value) or an empty array.
     ''' </summary>
     Public Module 正则表达式
@@ -101,7 +101,7 @@ End Namespace
 
 Namespace ZENRILIN
 
-    ''' <summary>字串提取: counts of a text (___/___.24.vb 字数和行数)</summary>
+    ''' <summary>字串提取: counts of a text (神扩展/神扩展.24.vb 字数和行数)</summary>
     Public Module 字串提取
 
         Public Function 字数和行数(字符串 As String, Optional 去除空格 As Boolean = True, Optional 去除空行 As Boolean = True) As 字数行数

@@ -10,7 +10,7 @@ Namespace ZENRILIN
             Public 设备名称 As String
         End Class
 
-        ''' <summary>本机的串口，按端口名排序 (串口选择窗口 ____.26.vb 列出它们)</summary>
+        ''' <summary>本机的串口，按端口名排序 (串口选择窗口 串口选择.26.vb 列出它们)</summary>
         Public ReadOnly Property 串口设备列表 As List(Of 串口设备)
             Get
                 Dim 名称表 As New Dictionary(Of String, String)

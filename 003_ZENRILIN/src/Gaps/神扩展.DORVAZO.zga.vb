@@ -1,5 +1,5 @@
-' Members of module 神扩展 that ___/___.3.vb calls and no file holds; they use the DORVAZO collections
-' and the column editing of ___/___.8.vb.
+' Members of module 神扩展 that 神扩展/神扩展.3.vb calls and no file holds; they use the DORVAZO collections
+' and the column editing of 神扩展/神扩展.8.vb.
 Imports System.Drawing
 Imports System.Runtime.CompilerServices
 Imports ZENRILIN.神扩展.DORVAZO

@@ -1,5 +1,5 @@
-' Members of module 神扩展 that the files of ___/___.vb, ___/___.2–30.vb, ___/ZENRILIN*.vb, ___/Dt.vb,
-' ___/__.vb and ___/____String.vb call and no file holds.
+' Members of module 神扩展 that the files of 神扩展/神扩展.vb, 神扩展/神扩展.2–30.vb, 神扩展/ZENRILIN*.vb, 神扩展/Dt.vb,
+' 神扩展/__.vb and 神扩展/____String.vb call and no file holds.
 Imports System.IO
 Imports System.IO.Compression
 Imports System.Net

@@ -5,7 +5,7 @@ Partial Public Module 神扩展
 
     ''' <summary>
     ''' 生成树结构: the 键名称 of every entry of a DORVAZO collection ("A\B\C") as a tree of
-    ''' 字典项节点, built by AddPathsToTree (___.7.vb). 限制到级别 below 0 builds every level.
+    ''' 字典项节点, built by AddPathsToTree (神扩展.7.vb). 限制到级别 below 0 builds every level.
     ''' </summary>
     <Extension>
     Public Function 生成树结构(集合 As IEnumerable, Optional 限制到级别 As Integer = -1) As List(Of 字典项节点)
@@ -20,7 +20,7 @@ Partial Public Module 神扩展
 
     ''' <summary>
     ''' 异步循环: runs 循环 (起始点 to 结束点 by 步进, 循环间隔延时 ms between calls) on a background
-    ''' thread and returns at once, as the fade runners (___.59.vb) start their frames.
+    ''' thread and returns at once, as the fade runners (神扩展.59.vb) start their frames.
     ''' </summary>
     Public Sub 异步循环(循环起始点 As Integer, 循环结束点 As Integer, 步进 As Integer, 循环间隔延时 As Integer, 每次循环调用 As Action(Of Integer))
         Dim 线程 As New Threading.Thread(Sub() 循环(循环起始点, 循环结束点, 步进, 循环间隔延时, 每次循环调用)) With {.IsBackground = True}
@@ -50,7 +50,7 @@ Partial Public Module 神扩展
     End Function
 
     ''' <summary>
-    ''' HasUnmatchedItem: the ListView twin of HasUnmatchedRow (___.43.vb): True when an item already
+    ''' HasUnmatchedItem: the ListView twin of HasUnmatchedRow (神扩展.43.vb): True when an item already
     ''' kept has the same text, trimmed and case-insensitive, in every listed column.
     ''' </summary>
     Private Function HasUnmatchedItem(LV As ListView, 已检查重复项 As List(Of ListViewItem), 项 As ListViewItem, 判断依据列号 As Integer()) As Boolean
@@ -72,7 +72,7 @@ Partial Public Module 神扩展
     End Function
 
     ''' <summary>
-    ''' CheckTypeCanConvertDecimal: whether a sort key (___.34.vb) can be turned into a Decimal: a
+    ''' CheckTypeCanConvertDecimal: whether a sort key (神扩展.34.vb) can be turned into a Decimal: a
     ''' number, a date, or text that reads as a number.
     ''' </summary>
     Private Function CheckTypeCanConvertDecimal(值 As Object) As Boolean
@@ -83,14 +83,14 @@ Partial Public Module 神扩展
     End Function
 
     ''' <summary>
-    ''' OutExceptionInf: writes a caught exception to the debug output (the fade animations, ___.47.vb).
+    ''' OutExceptionInf: writes a caught exception to the debug output (the fade animations, 神扩展.47.vb).
     ''' </summary>
     Friend Sub OutExceptionInf(ex As Exception)
         Debug.WriteLine(ex.ToString())
     End Sub
 
     ''' <summary>
-    ''' Warn: a usage warning to the debug output (给内部成员赋值, ___.38.vb).
+    ''' Warn: a usage warning to the debug output (给内部成员赋值, 神扩展.38.vb).
     ''' </summary>
     Friend Sub Warn(消息 As String)
         Debug.WriteLine(消息)
@@ -98,7 +98,7 @@ Partial Public Module 神扩展
 
     ''' <summary>
     ''' 移除项: the items without those equal to 要移除的项; with 全部移除 False only the first such item
-    ''' goes (从CSV字符串创建DataTable drops the empty lines with it, ___.45.vb).
+    ''' goes (从CSV字符串创建DataTable drops the empty lines with it, 神扩展.45.vb).
     ''' </summary>
     Friend Function 移除项(Of T)(项 As T(), 要移除的项 As T, Optional 全部移除 As Boolean = True) As T()
         Dim 结果 As New List(Of T)(项)

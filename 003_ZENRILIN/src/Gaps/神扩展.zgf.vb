@@ -4,7 +4,7 @@ Namespace ZENRILIN.神扩展
 
     ''' <summary>
     ''' Members of 神扩展 called by 解析转换 (Bytes解析包, 字符与拼音), 反射.序列化
-    ''' (files ____.37/38.vb, _____.vb) and 数值编辑Frm (____Frm.vb) and written nowhere else.
+    ''' (files 解析转换.37/38.vb, 反射.序列化.vb) and 数值编辑Frm (数值编辑Frm.vb) and written nowhere else.
     ''' </summary>
     Partial Public Module 神扩展
 

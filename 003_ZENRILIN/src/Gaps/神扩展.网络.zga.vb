@@ -1,4 +1,4 @@
-' Members of module 神扩展 that the download extensions (___/___.24–26.vb) call and no file holds.
+' Members of module 神扩展 that the download extensions (神扩展/神扩展.24–26.vb) call and no file holds.
 Imports System.Net
 Imports System.Runtime.CompilerServices
 

@@ -2,7 +2,7 @@ Imports System.Runtime.InteropServices
 
 Namespace ZENRILIN
     ''' <summary>
-    ''' 窗体效果: the form behaviours the Form extensions of ___/___.42.vb hand on to: dragging and
+    ''' 窗体效果: the form behaviours the Form extensions of 神扩展/神扩展.42.vb hand on to: dragging and
     ''' resizing with the mouse, click-through, the Windows 7 glass frame, the edge shadow (窗体投影),
     ''' masks (遮罩层) and window animation. Click-through, glass and animation are user32/dwmapi calls
     ''' (Windows-only).

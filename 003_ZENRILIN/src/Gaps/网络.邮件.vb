@@ -3,7 +3,7 @@ Imports System.Net.Mail
 
 Namespace ZENRILIN.网络
 
-    ''' <summary>a mail to send (发送电子邮件, ___/___.22.vb)</summary>
+    ''' <summary>a mail to send (发送电子邮件, 神扩展/神扩展.22.vb)</summary>
     Public Class 邮件信息
         Public 主题 As String
         Public 内容 As String

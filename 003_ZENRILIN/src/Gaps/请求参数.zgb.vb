@@ -7,7 +7,7 @@ Partial Public Module 神扩展
         End Sub
 
         ''' <summary>
-        ''' A parameter with name and value, as the conversions of ___.53.vb make it.
+        ''' A parameter with name and value, as the conversions of 神扩展.53.vb make it.
         ''' </summary>
         Public Sub New(名称 As String, 值 As String)
             _Name = 名称

@@ -1,6 +1,6 @@
 Namespace ZENRILIN
 
-    ''' <summary>调试: debug output of the library's error paths (_____.vb)</summary>
+    ''' <summary>调试: debug output of the library's error paths (反射.序列化.vb)</summary>
     Partial Public Module 调试
 
         ''' <summary>把消息写到调试输出 (DebugView 等可见)，标题和分类在前</summary>

@@ -1,4 +1,4 @@
-' Module 辅助函数, named by 图形图像.天气图 (____.21.vb) and declared nowhere.
+' Module 辅助函数, named by 图形图像.天气图 (图形图像.21.vb) and declared nowhere.
 Namespace ZENRILIN
     Friend Module 辅助函数
         ''' <summary>A message for the developer, not the user: it goes to the trace listeners only.</summary>

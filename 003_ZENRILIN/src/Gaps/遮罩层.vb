@@ -2,7 +2,7 @@ Namespace ZENRILIN
 
     Partial Public Class 遮罩层
 
-        ''' <summary>遮罩放在 DrawMask 算出的位置上；鼠标点击、关闭、显隐和销毁交给 ___.vb 中的处理程序</summary>
+        ''' <summary>遮罩放在 DrawMask 算出的位置上；鼠标点击、关闭、显隐和销毁交给 遮罩层.vb 中的处理程序</summary>
         Public Sub New()
             InitializeComponent()
             StartPosition = FormStartPosition.Manual

@@ -1,6 +1,6 @@
 Namespace ZENRILIN
 
-    ''' <summary>颜色处理: colour arithmetic the controls' gradients use (DS__.vb)</summary>
+    ''' <summary>颜色处理: colour arithmetic the controls' gradients use (DS容器.vb)</summary>
     Public Module 颜色处理
 
         ''' <summary>R、G、B 各减少 比例 (0-1) 的颜色，透明度不变；0.1 使 (200,100,50) 成为 (180,90,45)</summary>

@@ -1,10 +1,10 @@
-' Closure classes of the other version of 图形图像.彩色文字图像 (_________.vb, __.__.2.vb), which stays out of
+' Closure classes of the other version of 图形图像.彩色文字图像 (图形图像.彩色文字图像.vb, 图形图像.彩色文字图像.2.vb), which stays out of
 ' the build with those files (README "Left out of the build").
 Namespace ZENRILIN
     Partial Public Class 图形图像
         Partial Public Class 彩色文字图像
 
-            ''' <summary>The text piece being laid out (_________.vb); a block matches when the piece's tag names it.</summary>
+            ''' <summary>The text piece being laid out (图形图像.彩色文字图像.vb); a block matches when the piece's tag names it.</summary>
             Friend NotInheritable Class PageFilterScope
                 Public Item As StringItem
                 Public Filter As Func(Of 文本块, Boolean)
@@ -16,7 +16,7 @@ Namespace ZENRILIN
                 End Function
             End Class
 
-            ''' <summary>A block of the same name as the new one (__.__.2.vb).</summary>
+            ''' <summary>A block of the same name as the new one (图形图像.彩色文字图像.2.vb).</summary>
             Friend NotInheritable Class BlockMatcher
                 Public Target As 文本块
                 Friend Function IsSameName(b As 文本块) As Boolean
