@@ -477,8 +477,8 @@ namespace DORVOLIO.Restaurant
             if (!GetConfigBool(EnumsRes.ConfigKey.kPrintSingleProduct))
             {
                 // At this point InvoiceValue holds only the rows flushed per area plus the
-                // remaining rows; the header and remark are wrapped around it on the line 429
-                // assignment.
+                // remaining rows; the header and remark are wrapped around it where InvoiceValue
+                // is assigned again below.
                 InvoiceValue = InvoiceValue + foot + $" [A{back}]" + Environment.NewLine;
 
                 foot = foot0 + foot + dotted;
