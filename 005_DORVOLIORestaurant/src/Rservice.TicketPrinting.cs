@@ -16,12 +16,12 @@ namespace DORVOLIO.Restaurant
         {
             string InvoiceValue = "";
             string PrintType1 = "";
-            string x1 = G.CFG_Printer;
-            int columms = 48;
-            选择打印机(prntype, false, ref PrintType1, ref x1, ref columms);
+            string printerName = G.CFG_Printer;
+            int columns = 48;
+            选择打印机(prntype, false, ref PrintType1, ref printerName, ref columns);
 
-            string eqs1 = "=".PadRight(columms, '=') + Environment.NewLine;
-            string dotted = "-".PadRight(columms, '-') + Environment.NewLine;
+            string eqs1 = "=".PadRight(columns, '=') + Environment.NewLine;
+            string dotted = "-".PadRight(columns, '-') + Environment.NewLine;
 
             string Head = GetConfig(EnumsRes.ConfigKey.kHead1) + somethins?.OrderID + Environment.NewLine;
 
@@ -32,21 +32,21 @@ namespace DORVOLIO.Restaurant
 
             // Linea de identificación
 
-            string Transfechaesen = DateTime.Now.ToString("HH:mm:ss");
-            string TransXPainput02 = GetConfig(EnumsRes.ConfigKey.kDateLabel) + Transfechaesen;
-            TransXPainput02 = TransXPainput02.PadRight(columms, ' ') + Environment.NewLine;
+            string dateText = DateTime.Now.ToString("HH:mm:ss");
+            string dateLine = GetConfig(EnumsRes.ConfigKey.kDateLabel) + dateText;
+            dateLine = dateLine.PadRight(columns, ' ') + Environment.NewLine;
 
             int? back = null;
             string txtItemTotal = Head;
             string txtItemTotal2 = eqs1;
-            txtItemTotal2 = txtItemTotal2 + Head1 + TransXPainput02 + Environment.NewLine;
+            txtItemTotal2 = txtItemTotal2 + Head1 + dateLine + Environment.NewLine;
 
 
-            string foot0 = ""; string foot = ""; string foot2 = "";
+            string foot0 = ""; string foot = ""; string lastPrintGroup = "";
             char chr = ' ';
             foot0 += dotted;
 
-            string most = ""; string fileName1 ;
+            string previewText = ""; string ticketText ;
 
 
             int QtyCount = 0;
@@ -57,14 +57,14 @@ namespace DORVOLIO.Restaurant
             foreach (TicketCookDetails detail in loadDetails)
             {
                 // A blank line is inserted whenever PrintGroup changes between consecutive rows.
-                // foot2 starts empty, so the first row never gets one, and rows with a null
+                // lastPrintGroup starts empty, so the first row never gets one, and rows with a null
                 // PrintGroup compare as "".
-                if (foot2.Length > 0 && detail.PrintGroup?.ToString() != foot2)
+                if (lastPrintGroup.Length > 0 && detail.PrintGroup?.ToString() != lastPrintGroup)
                 {
                     // PrintGroup 第一个空行
                     foot += "   " + Environment.NewLine;
                 }
-                foot2 = detail.PrintGroup?.ToString() ?? "";
+                lastPrintGroup = detail.PrintGroup?.ToString() ?? "";
 
                 if (GetConfigBool(EnumsRes.ConfigKey.kPrintRow102) && detail.Option2 != null)
                 {
@@ -81,20 +81,20 @@ namespace DORVOLIO.Restaurant
                         foot = foot0 + foot + dotted;
                         string Remark2 = somethins.Remark + System.Environment.NewLine;
 
-                        fileName1 = txtItemTotal + txtItemTotal2 + foot + Remark2;
+                        ticketText = txtItemTotal + txtItemTotal2 + foot + Remark2;
                         try
                         {
                             // With kReceiptTape off, nothing is sent to a printer here; the ticket
                             // is only appended to the preview text.
                             if (!GetConfigBool(EnumsRes.ConfigKey.kReceiptTape))
                             {
-                                most += fileName1 + PrintType1 + (back == 0 ? "" : $" [A{back}]") + Environment.NewLine + Environment.NewLine;
+                                previewText += ticketText + PrintType1 + (back == 0 ? "" : $" [A{back}]") + Environment.NewLine + Environment.NewLine;
                             }
                             else
                             {
-                                // Area 0 uses the type's own printer (x1). Any other area N reads
+                                // Area 0 uses the type's own printer (printerName). Any other area N reads
                                 // its printer name from the config key "PrinterAN".
-                                string printerA = back == 0 ? x1 : GetConfig(string.Format("PrinterA{0}", back));
+                                string printerA = back == 0 ? printerName : GetConfig(string.Format("PrinterA{0}", back));
                                 Printer_ESC_POS.PrnTicket(this, null, null, null, null,
                                 txtItemTotal + txtItemTotal2 + foot + Remark2, printerA, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 1,
                                     PrintType1 + (back == 0 ? "" : (" [A" + back + "]")));
@@ -159,22 +159,22 @@ namespace DORVOLIO.Restaurant
                     foot = foot0 + foot + dotted;
                     string Remark2 = somethins.Remark + Environment.NewLine;
 
-                    fileName1 = txtItemTotal + txtItemTotal2 + foot + Remark2;
+                    ticketText = txtItemTotal + txtItemTotal2 + foot + Remark2;
                     try
                     {
                         if (!GetConfigBool(EnumsRes.ConfigKey.kReceiptTape))
                         {
-                            most += fileName1;
+                            previewText += ticketText;
                         }
                         else
                         {
                             Printer_ESC_POS.PrnTicket(this, null, null, null, null,
-                                txtItemTotal + txtItemTotal2 + foot + Remark2, x1, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 1,
+                                txtItemTotal + txtItemTotal2 + foot + Remark2, printerName, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 1,
                                 PrintType1);
                         }
                     }
                     catch { }
-                    InvoiceValue += fileName1;
+                    InvoiceValue += ticketText;
                     foot = "";
                 }
 
@@ -189,14 +189,14 @@ namespace DORVOLIO.Restaurant
                 foot = foot0 + foot + dotted;
 
                 string foot4 = "";
-                string dom = somethins.Remark;
+                string remarkLine = somethins.Remark;
                 string BodyValue = SQL_quiry1($"SELECT [Body]  FROM [Orders] where [OrderID]={somethins.OrderID}");
                 // The diner count is appended only when the Body column holds a number. An empty
                 // or non-numeric value adds nothing.
-                if (IsNumeric(BodyValue)) dom += "人数：" + BodyValue;
+                if (IsNumeric(BodyValue)) remarkLine += "人数：" + BodyValue;
 
-                fileName1 = txtItemTotal + txtItemTotal2 + foot + foot4 + dom;
-                InvoiceValue = txtItemTotal + txtItemTotal2 + foot0 + InvoiceValue + dotted + foot4 + dom + PrintType1 + " ";
+                ticketText = txtItemTotal + txtItemTotal2 + foot + foot4 + remarkLine;
+                InvoiceValue = txtItemTotal + txtItemTotal2 + foot0 + InvoiceValue + dotted + foot4 + remarkLine + PrintType1 + " ";
 
 
                 try
@@ -207,25 +207,25 @@ namespace DORVOLIO.Restaurant
                         // method returns before any of the physical printing or duplicating below.
                         if (GetConfigBool(EnumsRes.ConfigKey.kPrintRow102))
                         {
-                            most = most + fileName1 + PrintType1 + $" [A{back}]" + Environment.NewLine + Environment.NewLine;
-                            // In area mode the preview gets every area ticket gathered in most,
+                            previewText = previewText + ticketText + PrintType1 + $" [A{back}]" + Environment.NewLine + Environment.NewLine;
+                            // In area mode the preview gets every area ticket gathered in previewText,
                             // followed by the final one.
-                            打印预览(most,null,"-厨单END-");
+                            打印预览(previewText,null,"-厨单END-");
                             return InvoiceValue;
                         }
-                        else if (GetConfigBool(EnumsRes.ConfigKey.kPrintCook2) && x1== G.CFG_PrinterCook)
+                        else if (GetConfigBool(EnumsRes.ConfigKey.kPrintCook2) && printerName== G.CFG_PrinterCook)
                         {
                             // When a second kitchen copy is configured and this ticket targets the
                             // main kitchen printer, the preview shows the ticket twice to mirror
                             // the duplicate.
-                            打印预览(fileName1 + System.Environment.NewLine + PrintType1 + "-厨单复制打印到厨单打印机II-" + System.Environment.NewLine + fileName1, null, null);
+                            打印预览(ticketText + System.Environment.NewLine + PrintType1 + "-厨单复制打印到厨单打印机II-" + System.Environment.NewLine + ticketText, null, null);
 
                         }
                         else
                         {
-                            打印预览(fileName1 + System.Environment.NewLine + PrintType1, null, null);
+                            打印预览(ticketText + System.Environment.NewLine + PrintType1, null, null);
                         }
-                        return $"{txtItemTotal}{txtItemTotal2}{InvoiceValue}{foot}{foot4}{dom}{PrintType1} [A{back}]";
+                        return $"{txtItemTotal}{txtItemTotal2}{InvoiceValue}{foot}{foot4}{remarkLine}{PrintType1} [A{back}]";
                     }
                 }
                 catch { }
@@ -234,16 +234,16 @@ namespace DORVOLIO.Restaurant
                 // areas flushed inside the loop.
                 if (GetConfigBool(EnumsRes.ConfigKey.kPrintRow102))
                 {
-                    string printerA = back == 0 ? x1 : GetConfig(string.Format("PrinterA{0}", back));
+                    string printerA = back == 0 ? printerName : GetConfig(string.Format("PrinterA{0}", back));
                     Printer_ESC_POS.PrnTicket(this, null, null, null, null,
-                        txtItemTotal + txtItemTotal2 + foot + foot4 + dom, printerA, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 1,
+                        txtItemTotal + txtItemTotal2 + foot + foot4 + remarkLine, printerA, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 1,
                         PrintType1 + (back == 0 ? "" : (" [A" + back + "]")));
                     if (GetConfigInt(EnumsRes.ConfigKey.kPrintCopies, 0) > 1)
                     {
                         for (int i = 0; i < GetConfigInt(EnumsRes.ConfigKey.kPrintCopies, 0) - 1; i++)
                         {
                             Printer_ESC_POS.PrnTicket(this, null, null, null, null,
-                        txtItemTotal + txtItemTotal2 + foot + foot4 + dom, printerA, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 1,
+                        txtItemTotal + txtItemTotal2 + foot + foot4 + remarkLine, printerA, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 1,
                         PrintType1 + (back == 0 ? "" : (" [A" + back + "]")) + " <Copia>");
                         }
                     }
@@ -254,14 +254,14 @@ namespace DORVOLIO.Restaurant
                 {
      
                         Printer_ESC_POS.PrnTicket(this, null, null, null, null,
-                        txtItemTotal + txtItemTotal2 + foot + foot4 + dom, x1, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 1,
+                        txtItemTotal + txtItemTotal2 + foot + foot4 + remarkLine, printerName, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 1,
                         PrintType1);
                         if (GetConfigInt(EnumsRes.ConfigKey.kPrintCopies, 0) > 1)
                         {
                             for (int i = 0; i < GetConfigInt(EnumsRes.ConfigKey.kPrintCopies, 0) - 1; i++)
                             {
                                 Printer_ESC_POS.PrnTicket(this, null, null, null, null,
-                            txtItemTotal + txtItemTotal2 + foot + foot4 + dom, x1, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 1,
+                            txtItemTotal + txtItemTotal2 + foot + foot4 + remarkLine, printerName, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 1,
                             PrintType1 + " <Copia>");
                             }
                         }
@@ -276,25 +276,25 @@ namespace DORVOLIO.Restaurant
                 {
                     if (!GetConfigBool(EnumsRes.ConfigKey.kKitchenOnly) ||
                     G.CFG_PrinterCook != G.CFG_PrinterCookII)
-                        Printer_ESC_POS.PrnTicket(this, null, null, null, null, txtItemTotal + txtItemTotal2 + foot + foot4 + dom, G.CFG_PrinterCookII, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 3, "厨单复制到厨单II");
+                        Printer_ESC_POS.PrnTicket(this, null, null, null, null, txtItemTotal + txtItemTotal2 + foot + foot4 + remarkLine, G.CFG_PrinterCookII, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 3, "厨单复制到厨单II");
                 }
                 if (GetConfigBool(EnumsRes.ConfigKey.kPrintCook1) && prntype == EnumsRes.PrintType.Cook)
                 {
                     if (!GetConfigBool(EnumsRes.ConfigKey.kKitchenOnly) ||
                     G.CFG_PrinterCook != G.CFG_Printer)
-                        Printer_ESC_POS.PrnTicket(this, null, null, null, null, txtItemTotal + txtItemTotal2 + foot + foot4 + dom, G.CFG_Printer, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 2, "厨单复制到收银台");
+                        Printer_ESC_POS.PrnTicket(this, null, null, null, null, txtItemTotal + txtItemTotal2 + foot + foot4 + remarkLine, G.CFG_Printer, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 2, "厨单复制到收银台");
                 }
                 if (GetConfigBool(EnumsRes.ConfigKey.kPrintCook3) && prntype == EnumsRes.PrintType.Cook2) // 厨单II复制到收银台
                 {
                     if (!GetConfigBool(EnumsRes.ConfigKey.kKitchenOnly) ||
                     G.CFG_PrinterCookII != G.CFG_Printer)
-                        Printer_ESC_POS.PrnTicket(this, null, null, null, null, txtItemTotal + txtItemTotal2 + foot + foot4 + dom, G.CFG_Printer, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 2, "厨单II复制到收银台");
+                        Printer_ESC_POS.PrnTicket(this, null, null, null, null, txtItemTotal + txtItemTotal2 + foot + foot4 + remarkLine, G.CFG_Printer, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 2, "厨单II复制到收银台");
                 }
                 if (GetConfigBool(EnumsRes.ConfigKey.kPrintBar1) && prntype == EnumsRes.PrintType.Bar) // 酒吧单复制到收银台
                 {
                     if (!GetConfigBool(EnumsRes.ConfigKey.kKitchenOnly) ||
                      G.CFG_PrinterBar != G.CFG_Printer)
-                        Printer_ESC_POS.PrnTicket(this, null, null, null, null, txtItemTotal + txtItemTotal2 + foot + foot4 + dom, G.CFG_Printer, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 2, "酒吧单复制到收银台");
+                        Printer_ESC_POS.PrnTicket(this, null, null, null, null, txtItemTotal + txtItemTotal2 + foot + foot4 + remarkLine, G.CFG_Printer, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 2, "酒吧单复制到收银台");
                 }
 
             }
@@ -302,7 +302,7 @@ namespace DORVOLIO.Restaurant
             {
                 // In single-product mode every ticket was already printed inside the loop, so only
                 // the preview remains.
-                if (打印预览(most, null, null)) { return most; }
+                if (打印预览(previewText, null, null)) { return previewText; }
             }
 
             return InvoiceValue;
@@ -335,13 +335,13 @@ namespace DORVOLIO.Restaurant
         {
             string InvoiceValue = "";//小票打印全部内容
             string PrintType1 = "";
-            string fileName = "";
-            string x1 = G.CFG_Printer;
-            int columms = 48;
-            选择打印机(prntype, false, ref PrintType1, ref x1, ref columms);
+            string previewText = "";
+            string printerName = G.CFG_Printer;
+            int columns = 48;
+            选择打印机(prntype, false, ref PrintType1, ref printerName, ref columns);
 
-            string eqs1 = "=".PadRight(columms, '=') + Environment.NewLine;
-            string dotted = "-".PadRight(columms, '-') + Environment.NewLine;
+            string eqs1 = "=".PadRight(columns, '=') + Environment.NewLine;
+            string dotted = "-".PadRight(columns, '-') + Environment.NewLine;
 
             string Head = GetConfig(EnumsRes.ConfigKey.kHead1) + somethins.OrderID + Environment.NewLine;
 
@@ -352,33 +352,33 @@ namespace DORVOLIO.Restaurant
             
             // Linea de identificación
 
-            string Transfechaesen = DateTime.Now.ToString("HH:mm:ss");
-            string TransXPainput02 = GetConfig(EnumsRes.ConfigKey.kDateLabel) + Transfechaesen;
-            TransXPainput02 = TransXPainput02.PadRight(columms, ' ') + Environment.NewLine;
+            string dateText = DateTime.Now.ToString("HH:mm:ss");
+            string dateLine = GetConfig(EnumsRes.ConfigKey.kDateLabel) + dateText;
+            dateLine = dateLine.PadRight(columns, ' ') + Environment.NewLine;
 
             int? back = null;
             string txtItemTotal = Head;
             string txtItemTotal2 = eqs1;
-            txtItemTotal2 = txtItemTotal2 + Head1 + TransXPainput02 + Environment.NewLine;
+            txtItemTotal2 = txtItemTotal2 + Head1 + dateLine + Environment.NewLine;
 
 
-            string foot0 = ""; string foot = ""; string foot2 = "";
+            string foot0 = ""; string foot = ""; string lastPrintGroup = "";
             char chr = ' ';
             foot0 += dotted;
 
-            string fileName1 ;
+            string ticketText ;
 
 
             int QtyCount = 0;
             var loadDetails = GetTicketCookDetails(somethins.OrderID, prntype, GetConfigBool(EnumsRes.ConfigKey.kPrintRow102));
             foreach (TicketCookDetails detail in loadDetails)
             {
-                if (foot2.Length > 0 && detail.PrintGroup?.ToString() != foot2)
+                if (lastPrintGroup.Length > 0 && detail.PrintGroup?.ToString() != lastPrintGroup)
                 {
                     // PrintGroup 第一个空行
                     foot += "   " + Environment.NewLine;
                 }
-                foot2 = detail.PrintGroup?.ToString() ?? "";
+                lastPrintGroup = detail.PrintGroup?.ToString() ?? "";
 
                 // When neither flag is set, back stays null for the whole order.
                 if (GetConfigBool(EnumsRes.ConfigKey.kPrintProductGroup) || GetConfigBool(EnumsRes.ConfigKey.kPrintRow102))
@@ -392,12 +392,12 @@ namespace DORVOLIO.Restaurant
                             foot = foot0 + foot + dotted;
                             string Remark2 = somethins.Remark + System.Environment.NewLine;
 
-                            fileName1 = txtItemTotal + txtItemTotal2 + foot + Remark2;
+                            ticketText = txtItemTotal + txtItemTotal2 + foot + Remark2;
                             try
                             {
                                 if (!GetConfigBool(EnumsRes.ConfigKey.kReceiptTape))
                                 {
-                                    fileName += fileName1;
+                                    previewText += ticketText;
                                 }
                                 else
                                 {
@@ -454,22 +454,22 @@ namespace DORVOLIO.Restaurant
                     foot = foot0 + foot + dotted;
                     string Remark2 = somethins.Remark + System.Environment.NewLine;
 
-                    fileName1 = txtItemTotal + txtItemTotal2 + foot + Remark2;
+                    ticketText = txtItemTotal + txtItemTotal2 + foot + Remark2;
                     try
                     {
                         if (!GetConfigBool(EnumsRes.ConfigKey.kReceiptTape))
                         {
-                            fileName += fileName1;
+                            previewText += ticketText;
                         }
                         else
                         {
                             Printer_ESC_POS.PrnTicket(this, null, null, null, null,
-                                txtItemTotal + txtItemTotal2 + foot + Remark2, GetConfigBool(EnumsRes.ConfigKey.kPrintProductGroup) || GetConfigBool(EnumsRes.ConfigKey.kPrintRow102) ? GetConfig(string.Format("PrinterA{0}", back)) : x1, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 1,
+                                txtItemTotal + txtItemTotal2 + foot + Remark2, GetConfigBool(EnumsRes.ConfigKey.kPrintProductGroup) || GetConfigBool(EnumsRes.ConfigKey.kPrintRow102) ? GetConfig(string.Format("PrinterA{0}", back)) : printerName, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 1,
                                 PrintType1 + (back == null ? "" : (" [A" + back + "]")));
                         }
                     }
                     catch { }
-                    InvoiceValue += fileName1;
+                    InvoiceValue += ticketText;
                     foot = "";
                 }
 
@@ -484,12 +484,12 @@ namespace DORVOLIO.Restaurant
                 foot = foot0 + foot + dotted;
 
                 string foot4 = "";
-                string dom = somethins.Remark;
+                string remarkLine = somethins.Remark;
                 string BodyValue = SQL_quiry1($"SELECT [Body]  FROM [Orders] where [OrderID]={somethins.OrderID}");
-                if (IsNumeric(BodyValue)) dom += $"{Lang.Resource.Print_NumberPeople}：" + BodyValue;
+                if (IsNumeric(BodyValue)) remarkLine += $"{Lang.Resource.Print_NumberPeople}：" + BodyValue;
 
-                fileName1 = txtItemTotal + txtItemTotal2 + foot + foot4 + dom;
-                InvoiceValue = txtItemTotal + txtItemTotal2 + foot0 + InvoiceValue + dotted + foot4 + dom + PrintType1 + " ";
+                ticketText = txtItemTotal + txtItemTotal2 + foot + foot4 + remarkLine;
+                InvoiceValue = txtItemTotal + txtItemTotal2 + foot0 + InvoiceValue + dotted + foot4 + remarkLine + PrintType1 + " ";
                 if (!GetConfigBool(EnumsRes.ConfigKey.kReceiptTape))
                 try
                 {
@@ -497,22 +497,22 @@ namespace DORVOLIO.Restaurant
                     // ticket, and returns without printing anything.
                     if (GetConfigBool(EnumsRes.ConfigKey.kPrintRow102))
                     {
-                        InvoiceValue = InvoiceValue + fileName1 + PrintType1 + $" [A{back}]" + Environment.NewLine + Environment.NewLine;
+                        InvoiceValue = InvoiceValue + ticketText + PrintType1 + $" [A{back}]" + Environment.NewLine + Environment.NewLine;
                         打印预览(InvoiceValue, null, null);
                         return InvoiceValue;
                     }
-                    else if (GetConfigBool(EnumsRes.ConfigKey.kPrintCook2) && x1==G.CFG_PrinterCook)
+                    else if (GetConfigBool(EnumsRes.ConfigKey.kPrintCook2) && printerName==G.CFG_PrinterCook)
                     {
                         // Here the second argument passes the final ticket body alone, next to the
                         // combined preview text.
-                        打印预览(InvoiceValue + System.Environment.NewLine + PrintType1 +  "-厨单复制打印到厨单打印机II-" + System.Environment.NewLine + InvoiceValue, fileName1, null);
+                        打印预览(InvoiceValue + System.Environment.NewLine + PrintType1 +  "-厨单复制打印到厨单打印机II-" + System.Environment.NewLine + InvoiceValue, ticketText, null);
 
                     }
                     else
                     {
-                        打印预览(InvoiceValue + System.Environment.NewLine + PrintType1, fileName, null);
+                        打印预览(InvoiceValue + System.Environment.NewLine + PrintType1, previewText, null);
                     }
-                    return $"{txtItemTotal}{txtItemTotal2}{InvoiceValue}{foot}{foot4}{dom}{PrintType1} [A{back}]";
+                    return $"{txtItemTotal}{txtItemTotal2}{InvoiceValue}{foot}{foot4}{remarkLine}{PrintType1} [A{back}]";
                 }
                 catch { }
 
@@ -520,16 +520,16 @@ namespace DORVOLIO.Restaurant
                 {
                     // Both branches produce the same key, "PrinterA" followed by back. When back
                     // is null the key is just "PrinterA".
-                    string codePar = GetConfigBool(EnumsRes.ConfigKey.kPrintRow102) ? GetConfig(string.Format("PrinterA{0}", back)) : GetConfig($"PrinterA{back}");
+                    string printerA = GetConfigBool(EnumsRes.ConfigKey.kPrintRow102) ? GetConfig(string.Format("PrinterA{0}", back)) : GetConfig($"PrinterA{back}");
                     Printer_ESC_POS.PrnTicket(this, null, null, null, null,
-                        txtItemTotal + txtItemTotal2 + foot + foot4 + dom, codePar, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 1,
+                        txtItemTotal + txtItemTotal2 + foot + foot4 + remarkLine, printerA, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 1,
                         PrintType1 + (back == null ? "" : (" [A" + back + "]")));
                     if (GetConfigInt(EnumsRes.ConfigKey.kPrintCopies, 0) > 1)
                     {
                         for (int i = 0; i < GetConfigInt(EnumsRes.ConfigKey.kPrintCopies, 0) - 1; i++)
                         {
                             Printer_ESC_POS.PrnTicket(this, null, null, null, null,
-                        txtItemTotal + txtItemTotal2 + foot + foot4 + dom, codePar, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 1,
+                        txtItemTotal + txtItemTotal2 + foot + foot4 + remarkLine, printerA, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 1,
                         PrintType1 + (back == null ? "" : (" [A" + back + "]")) + " <Copia>");
                         }
                     }
@@ -540,14 +540,14 @@ namespace DORVOLIO.Restaurant
                 {
     
                         Printer_ESC_POS.PrnTicket(this, null, null, null, null,
-                        txtItemTotal + txtItemTotal2 + foot + foot4 + dom, x1, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 1,
+                        txtItemTotal + txtItemTotal2 + foot + foot4 + remarkLine, printerName, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 1,
                         PrintType1);
                         if (GetConfigInt(EnumsRes.ConfigKey.kPrintCopies, 0) > 1)
                         {
                             for (int i = 0; i < GetConfigInt(EnumsRes.ConfigKey.kPrintCopies, 0) - 1; i++)
                             {
                                 Printer_ESC_POS.PrnTicket(this, null, null, null, null,
-                            txtItemTotal + txtItemTotal2 + foot + foot4 + dom, x1, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 1,
+                            txtItemTotal + txtItemTotal2 + foot + foot4 + remarkLine, printerName, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 1,
                             PrintType1 + " <Copia>");
                             }
                         }
@@ -559,25 +559,25 @@ namespace DORVOLIO.Restaurant
                 {
                     if (!GetConfigBool(EnumsRes.ConfigKey.kKitchenOnly) ||
                     G.CFG_PrinterCook != G.CFG_PrinterCookII)
-                        Printer_ESC_POS.PrnTicket(this, null, null, null, null, txtItemTotal + txtItemTotal2 + foot + foot4 + dom, G.CFG_PrinterCookII, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 3, "厨单复制到厨单II");
+                        Printer_ESC_POS.PrnTicket(this, null, null, null, null, txtItemTotal + txtItemTotal2 + foot + foot4 + remarkLine, G.CFG_PrinterCookII, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 3, "厨单复制到厨单II");
                 }
                 if (GetConfigBool(EnumsRes.ConfigKey.kPrintCook1) && prntype == EnumsRes.PrintType.Cook)
                 {
                     if (!GetConfigBool(EnumsRes.ConfigKey.kKitchenOnly) ||
                     G.CFG_PrinterCook != G.CFG_Printer)
-                        Printer_ESC_POS.PrnTicket(this, null, null, null, null, txtItemTotal + txtItemTotal2 + foot + foot4 + dom, G.CFG_Printer, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 2, "厨单复制到收银台");
+                        Printer_ESC_POS.PrnTicket(this, null, null, null, null, txtItemTotal + txtItemTotal2 + foot + foot4 + remarkLine, G.CFG_Printer, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 2, "厨单复制到收银台");
                 }
                 if (GetConfigBool(EnumsRes.ConfigKey.kPrintCook3) && prntype == EnumsRes.PrintType.Cook2) // 厨单II复制到收银台
                 {
                     if (!GetConfigBool(EnumsRes.ConfigKey.kKitchenOnly) ||
                     G.CFG_PrinterCookII != G.CFG_Printer)
-                        Printer_ESC_POS.PrnTicket(this, null, null, null, null, txtItemTotal + txtItemTotal2 + foot + foot4 + dom, G.CFG_Printer, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 2, "厨单II复制到收银台");
+                        Printer_ESC_POS.PrnTicket(this, null, null, null, null, txtItemTotal + txtItemTotal2 + foot + foot4 + remarkLine, G.CFG_Printer, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 2, "厨单II复制到收银台");
                 }
                 if (GetConfigBool(EnumsRes.ConfigKey.kPrintBar1) && prntype == EnumsRes.PrintType.Bar) // 酒吧单复制到收银台
                 {
                     if (!GetConfigBool(EnumsRes.ConfigKey.kKitchenOnly) ||
                      G.CFG_PrinterBar != G.CFG_Printer)
-                        Printer_ESC_POS.PrnTicket(this, null, null, null, null, txtItemTotal + txtItemTotal2 + foot + foot4 + dom, G.CFG_Printer, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 2, "酒吧单复制到收银台");
+                        Printer_ESC_POS.PrnTicket(this, null, null, null, null, txtItemTotal + txtItemTotal2 + foot + foot4 + remarkLine, G.CFG_Printer, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 2, "酒吧单复制到收银台");
                 }
 
             }
@@ -597,34 +597,34 @@ namespace DORVOLIO.Restaurant
         public string PrintoneHistory(int orderID, EnumsRes.PrintType prntype, PrintOptions somethins, bool forceEInvoice,Func<string, string, string, bool> 打印预览)
         {
             var Orders_ = GetTicketHitory(somethins.OrderID);
-            string c1 = Orders_.FacturaID == null ? "" : Orders_.FacturaID.ToString();
-            string GetFacturaID = "";
-            string Guid = "", CompanyName = "", Head2 = "";
-            // With kMergeNoTax, GetFacturaID is non-empty only when the history row carries both a
+            string facturaID = Orders_.FacturaID == null ? "" : Orders_.FacturaID.ToString();
+            string labelledFacturaID = "";
+            string tickBaiOrderPrintMsg = "", qrText = "", qrRest = "";
+            // With kMergeNoTax, labelledFacturaID is non-empty only when the history row carries both a
             // positive FacturaID and an invoice label. That selects the simplified-invoice label
             // further down.
             if (GetConfigBool(EnumsRes.ConfigKey.kMergeNoTax))
             {
                 string sql = string.Format("SELECT FacturaID  FROM Orders_hitory where OrderID={0} and FacturaID>0 and DATALENGTH(InvoiceLabel)>0",  somethins.OrderID);
-                GetFacturaID = SQL_quiry1(sql);
+                labelledFacturaID = SQL_quiry1(sql);
             }
             // The ticket code is processed only when S.TicketBAICode is set. A non-empty
-            // CompanyName produced here later replaces the normal footer with a QR code.
+            // qrText produced here later replaces the normal footer with a QR code.
             if (!string.IsNullOrEmpty(S.TicketBAICode))
             {
-                处理票号(ref Guid, somethins.OrderID, ref CompanyName, ref Head2, null);
+                处理票号(ref tickBaiOrderPrintMsg, somethins.OrderID, ref qrText, ref qrRest, null);
             }
 
             string InvoiceValue = "";
             string PrintType1 = "";
-            string x1 = G.CFG_Printer;
-            int columms = 48;
+            string printerName = G.CFG_Printer;
+            int columns = 48;
             // The invoice printer is chosen only when the bill has a FacturaID and an invoice
             // printer name is configured.
-            选择打印机(prntype, c1.Length > 0 && G.CFG_PrinterInvoice.Length>0, ref PrintType1, ref x1, ref columms);
+            选择打印机(prntype, facturaID.Length > 0 && G.CFG_PrinterInvoice.Length>0, ref PrintType1, ref printerName, ref columns);
 
-            string eqs1 = "=".PadRight(columms, '=') + Environment.NewLine;
-            string dotted = "-".PadRight(columms, '-') + Environment.NewLine;
+            string eqs1 = "=".PadRight(columns, '=') + Environment.NewLine;
+            string dotted = "-".PadRight(columns, '-') + Environment.NewLine;
 
             string Head0 = "";
 
@@ -653,13 +653,13 @@ namespace DORVOLIO.Restaurant
             catch { }
 
             if (Head3 == null) Head3 = "";
-            Head3 = Head3.PadRight(columms, ' ') + Environment.NewLine + Environment.NewLine;
+            Head3 = Head3.PadRight(columns, ' ') + Environment.NewLine + Environment.NewLine;
 
             // Linea de identificación
 
-            string Transfechaesen = Orders_.OrderDate.Value.ToString("dd/MM/yyyy");
-            string TransXPainput02 = GetConfig(EnumsRes.ConfigKey.kDateLabel) +  Transfechaesen;
-            TransXPainput02 = TransXPainput02.PadRight(columms, ' ') + Environment.NewLine;
+            string dateText = Orders_.OrderDate.Value.ToString("dd/MM/yyyy");
+            string dateLine = GetConfig(EnumsRes.ConfigKey.kDateLabel) +  dateText;
+            dateLine = dateLine.PadRight(columns, ' ') + Environment.NewLine;
 
 
             // The bill label is picked in priority order: the caller's explicit head, then an
@@ -670,24 +670,24 @@ namespace DORVOLIO.Restaurant
                 Head4 = somethins.Head;
 
             }
-            else if (CompanyName != null && CompanyName.Length > 0)
+            else if (qrText != null && qrText.Length > 0)
             {
-                TransXPainput02 = "";
+                dateLine = "";
                 Head4 = "";
             }
-            else if (GetFacturaID.Length > 0 || (somethins.InvoiceInfo != null && string.IsNullOrWhiteSpace(somethins.InvoiceInfo)))
+            else if (labelledFacturaID.Length > 0 || (somethins.InvoiceInfo != null && string.IsNullOrWhiteSpace(somethins.InvoiceInfo)))
             {
-                Head4 = GetConfig(EnumsRes.ConfigKey.kFacturaSimpLabel) + c1;
+                Head4 = GetConfig(EnumsRes.ConfigKey.kFacturaSimpLabel) + facturaID;
             }
-            else if (c1.Length > 0)
+            else if (facturaID.Length > 0)
             {
-                Head4 = GetConfig(EnumsRes.ConfigKey.kFacturaLabel) + c1;
+                Head4 = GetConfig(EnumsRes.ConfigKey.kFacturaLabel) + facturaID;
             }else
             {
                 Head4 = GetConfig(EnumsRes.ConfigKey.kHead1) + somethins.OrderID.ToString();
             }
 
-            Head4 = Head4?.PadRight(columms, ' ') + Environment.NewLine;
+            Head4 = Head4?.PadRight(columns, ' ') + Environment.NewLine;
 
 
             string headH = Head0;
@@ -698,7 +698,7 @@ namespace DORVOLIO.Restaurant
                 headH = "";
                 Head3 = "";
             }
-            string headT = eqs1 + Head3 + TransXPainput02 + Head4;
+            string headT = eqs1 + Head3 + dateLine + Head4;
             if (!string.IsNullOrWhiteSpace(somethins.InvoiceInfo))
             {
                 headT = headT + dotted + somethins.InvoiceInfo + dotted + Environment.NewLine;
@@ -710,7 +710,7 @@ namespace DORVOLIO.Restaurant
             char chr = ' ';
             // Product column width is the total width minus 4 for quantity, 6 for price and 6 for
             // total. At 48 columns that gives 32.
-            int fill = columms - 4 - 6 - 6;
+            int fill = columns - 4 - 6 - 6;
             push += GetConfig(EnumsRes.ConfigKey.kColQuantity).PadRight(4, chr);
             push += GetConfig(EnumsRes.ConfigKey.kColProduct).PadRight(fill, chr);
             push += GetConfig(EnumsRes.ConfigKey.kColPrice).PadRight(5, chr);
@@ -743,32 +743,32 @@ namespace DORVOLIO.Restaurant
                 // Width is measured in bytes of the system ANSI code page, so a double-byte
                 // character takes two columns. For example, "鱼" counts as 2 under a double-byte
                 // code page.
-                int chinese = Encoding.Default.GetByteCount(detail.ProductName);
-                if (chinese > fill)
+                int byteCount = Encoding.Default.GetByteCount(detail.ProductName);
+                if (byteCount > fill)
                 {
                     // Truncating to fill bytes can split a double-byte character. Any '?' in the
                     // decoded result is blanked, which also replaces any '?' that was in the name.
-                    char[] chart = Encoding.Default.GetChars(Encoding.Default.GetBytes(detail.ProductName), 0, fill);
-                    detail.ProductName = (new string(chart)).Replace("?", " ");
+                    char[] chars = Encoding.Default.GetChars(Encoding.Default.GetBytes(detail.ProductName), 0, fill);
+                    detail.ProductName = (new string(chars)).Replace("?", " ");
                 }
                 else
                 {
-                    string chtrz = " ";
+                    string padding = " ";
                     try
                     {
                         // The pad starts from one space and only widens when fill minus the byte
                         // count is above 1, so a name one byte short of fill still gets one space.
-                        chtrz = chtrz.PadRight(fill - chinese, chr);
+                        padding = padding.PadRight(fill - byteCount, chr);
                     }
                     catch
                     {
                         try
                         {
-                            chtrz = chtrz.PadRight(fill - chinese);
+                            padding = padding.PadRight(fill - byteCount);
                         }
                         catch { }
                     }
-                    detail.ProductName = detail.ProductName + chtrz;
+                    detail.ProductName = detail.ProductName + padding;
                 }
                 push += detail.ProductName;
 
@@ -785,15 +785,15 @@ namespace DORVOLIO.Restaurant
             
             try
             {
-                if (!string.IsNullOrEmpty(CompanyName))
+                if (!string.IsNullOrEmpty(qrText))
                 {
-                    Guid = Guid + Head2 + "\r\n";
-                    // The QR code carries CompanyName, and the text above it holds the Guid and
-                    // Head2 lines. This replaces the print-type footer.
-                    Guid = Guid + Printer_ESC_POS.QrCode(CompanyName, (5 + 2), (int)Printer_ESC_POS.MODEL_ENUM.ECSINGLE.GS_DISABLE, (int)Printer_ESC_POS.QR_ERROR.QR_MODE__M) + "\r\n\r\n";
-                    foot2 = Guid;
+                    tickBaiOrderPrintMsg = tickBaiOrderPrintMsg + qrRest + "\r\n";
+                    // The QR code carries qrText, and the text above it holds the invoice lines and
+                    // qrRest. This replaces the print-type footer.
+                    tickBaiOrderPrintMsg = tickBaiOrderPrintMsg + Printer_ESC_POS.QrCode(qrText, (5 + 2), (int)Printer_ESC_POS.MODEL_ENUM.ECSINGLE.GS_DISABLE, (int)Printer_ESC_POS.QR_ERROR.QR_MODE__M) + "\r\n\r\n";
+                    foot2 = tickBaiOrderPrintMsg;
                 }
-                else if (GetConfigBool(EnumsRes.ConfigKey.kShowTaxRate) || c1.Length > 0)
+                else if (GetConfigBool(EnumsRes.ConfigKey.kShowTaxRate) || facturaID.Length > 0)
                 {
                     foot2 = 单据税率(LoadDetails);
                 }
@@ -804,20 +804,20 @@ namespace DORVOLIO.Restaurant
 
             string maxString2 = "";
 
-            decimal c2 = Orders_.SubTotal.GetValueOrDefault();
-            string foot = $"{maxString2}{GetConfig(EnumsRes.ConfigKey.kSubTotalLabel)}{c2:N2}{Environment.NewLine}";
+            decimal subTotal = Orders_.SubTotal.GetValueOrDefault();
+            string foot = $"{maxString2}{GetConfig(EnumsRes.ConfigKey.kSubTotalLabel)}{subTotal:N2}{Environment.NewLine}";
             if (GetConfigBool(EnumsRes.ConfigKey.kPrintCallNoInitialing))
             {
                 // The call number is the last three characters of the order ID, so order 12345
                 // shows "345" and IDs of three characters or fewer print whole.
-                string z1=somethins!=null? somethins.OrderID.ToString():null;
+                string tickOrderId=somethins!=null? somethins.OrderID.ToString():null;
                 try
                 {
-                    foot += Environment.NewLine + GetConfig(EnumsRes.ConfigKey.kCallNoInitialing) + " : " + ( z1.Length>3? z1.Substring(z1.Length - 3, 3) : z1) + Environment.NewLine;   
+                    foot += Environment.NewLine + GetConfig(EnumsRes.ConfigKey.kCallNoInitialing) + " : " + ( tickOrderId.Length>3? tickOrderId.Substring(tickOrderId.Length - 3, 3) : tickOrderId) + Environment.NewLine;   
                 }
                 catch
                 {
-                    foot += Environment.NewLine + GetConfig(EnumsRes.ConfigKey.kCallNoInitialing) + " : " + z1 + Environment.NewLine;
+                    foot += Environment.NewLine + GetConfig(EnumsRes.ConfigKey.kCallNoInitialing) + " : " + tickOrderId + Environment.NewLine;
                 }              
 
             }
@@ -829,7 +829,7 @@ namespace DORVOLIO.Restaurant
 
             // Sections are passed separately so the printer call can lay each one out itself.
             // Cutting is disabled here, and copies are not applied.
-            Printer_ESC_POS.PrnTicket(this, headH, headT, push, foot, foot2, x1, "9100", true, true, false, 0, null);
+            Printer_ESC_POS.PrnTicket(this, headH, headT, push, foot, foot2, printerName, "9100", true, true, false, 0, null);
 
             return InvoiceValue;
         }
@@ -839,37 +839,37 @@ namespace DORVOLIO.Restaurant
         /// callers assign the result back. This only happens when a customer company name is set,
         /// and the method fills ShipType when that is empty.
         /// </summary>
-        private string 抬头客户资料(PrintOptions somethins, string input2, ref string head2, bool Orders_hitory = false)
+        private string 抬头客户资料(PrintOptions options, string separator, ref string head2, bool Orders_hitory = false)
         {
-            if (somethins.CustomerInfo?.CompanyName != null && somethins.CustomerInfo.CompanyName.Length > 0)
+            if (options.CustomerInfo?.CompanyName != null && options.CustomerInfo.CompanyName.Length > 0)
             {
                 // A NULL ShipCustomerID reads as "0", which never counts as takeaway.
-                string receiptShear = string.Format("SELECT case when ShipCustomerID is null then '0' else ShipCustomerID end  FROM {0} where OrderID={1}", Orders_hitory ? "Orders_hitory" : "Orders", somethins.OrderID);
-                receiptShear = SQL_quiry1(receiptShear);
+                string shipCustomerID = string.Format("SELECT case when ShipCustomerID is null then '0' else ShipCustomerID end  FROM {0} where OrderID={1}", Orders_hitory ? "Orders_hitory" : "Orders", options.OrderID);
+                shipCustomerID = SQL_quiry1(shipCustomerID);
 
                 // Takeaway is recognized either by the phone length matching kTakeawayVer2Length
                 // while kTakeawayVer2 is on, or by a "Forma:" takeaway marker in the remark. The
                 // remark must not be null.
-                bool pacer = GetConfigBool(EnumsRes.ConfigKey.kTakeawayVer2) &&
-                             somethins.CustomerInfo?.Phone?.Length == GetConfigInt(EnumsRes.ConfigKey.kTakeawayVer2Length, 0);
-                bool pacer2 = (somethins.Remark.Contains("Forma: 外 卖") || somethins.Remark.Contains("Forma: TakeAway") ||
-                               somethins.Remark.Contains("Forma: Para llevar"));
-                if (receiptShear != "0" && (pacer || pacer2))
+                bool takeawayByPhone = GetConfigBool(EnumsRes.ConfigKey.kTakeawayVer2) &&
+                             options.CustomerInfo?.Phone?.Length == GetConfigInt(EnumsRes.ConfigKey.kTakeawayVer2Length, 0);
+                bool takeawayByRemark = (options.Remark.Contains("Forma: 外 卖") || options.Remark.Contains("Forma: TakeAway") ||
+                               options.Remark.Contains("Forma: Para llevar"));
+                if (shipCustomerID != "0" && (takeawayByPhone || takeawayByRemark))
                 {
-                    head2 += Environment.NewLine + input2 + GetConfig(EnumsRes.ConfigKey.kTakeawayCustomer) + somethins.CustomerInfo.CompanyName + Environment.NewLine;
-                    if (string.IsNullOrWhiteSpace(somethins.ShipType)) somethins.ShipType = "takeaway";
+                    head2 += Environment.NewLine + separator + GetConfig(EnumsRes.ConfigKey.kTakeawayCustomer) + options.CustomerInfo.CompanyName + Environment.NewLine;
+                    if (string.IsNullOrWhiteSpace(options.ShipType)) options.ShipType = "takeaway";
                 }
                 else
                 {
-                    head2 += Environment.NewLine + GetConfig(EnumsRes.ConfigKey.kCustomer) + somethins.CustomerInfo.CompanyName + Environment.NewLine;
-                    if (string.IsNullOrWhiteSpace(somethins.ShipType)) somethins.ShipType = "inside";
+                    head2 += Environment.NewLine + GetConfig(EnumsRes.ConfigKey.kCustomer) + options.CustomerInfo.CompanyName + Environment.NewLine;
+                    if (string.IsNullOrWhiteSpace(options.ShipType)) options.ShipType = "inside";
                 }
-                head2 = 读取抬头信息(somethins.CustomerInfo.Address, head2);
-                head2 = 读取抬头信息(somethins.CustomerInfo.City, head2, attText: ",");
+                head2 = 读取抬头信息(options.CustomerInfo.Address, head2);
+                head2 = 读取抬头信息(options.CustomerInfo.City, head2, attText: ",");
                 // The postal code follows the city with a comma, and a line break is added after
                 // it.
-                head2 = 读取抬头信息(somethins.CustomerInfo.PostalCode, head2, true, ",");
-                head2 = 读取抬头信息(somethins.CustomerInfo.Phone, head2, attText: GetConfig(EnumsRes.ConfigKey.kPhone));
+                head2 = 读取抬头信息(options.CustomerInfo.PostalCode, head2, true, ",");
+                head2 = 读取抬头信息(options.CustomerInfo.Phone, head2, attText: GetConfig(EnumsRes.ConfigKey.kPhone));
             }
 
             return head2;
@@ -916,9 +916,9 @@ namespace DORVOLIO.Restaurant
         /// The remark and up to three configured footer lines are appended, each footer on its own
         /// line. Blank settings are skipped.
         /// </summary>
-        private string 票脚(PrintOptions somethins, string foot)
+        private string 票脚(PrintOptions options, string foot)
         {
-            foot += somethins.Remark;
+            foot += options.Remark;
             if (!string.IsNullOrWhiteSpace(GetConfig(EnumsRes.ConfigKey.kFoot1))) foot = foot + Environment.NewLine + GetConfig(EnumsRes.ConfigKey.kFoot1);
             if (!string.IsNullOrWhiteSpace(GetConfig(EnumsRes.ConfigKey.kFoot2))) foot = foot + Environment.NewLine + GetConfig(EnumsRes.ConfigKey.kFoot2);
             if (!string.IsNullOrWhiteSpace(GetConfig(EnumsRes.ConfigKey.kFoot3))) foot = foot + Environment.NewLine + GetConfig(EnumsRes.ConfigKey.kFoot3);
@@ -928,12 +928,12 @@ namespace DORVOLIO.Restaurant
         /// When a shop name is configured, the shop header is built from config. Otherwise head2
         /// comes from the caller's Head2, or from a WeChat line using Guid or CompanyName.
         /// </summary>
-        private void 小票抬头(PrintOptions somethins,ref string head, ref string head2,string Guid, string CompanyName)
+        private void 小票抬头(PrintOptions options,ref string head, ref string head2,string Guid, string CompanyName)
         {
             if (!string.IsNullOrWhiteSpace(GetConfig(EnumsRes.ConfigKey.kShopName)))
             {
                 head = head + GetConfig(EnumsRes.ConfigKey.kShopName) + Environment.NewLine;
-                head = 读取抬头信息(somethins.CompanyName2, head, true);
+                head = 读取抬头信息(options.CompanyName2, head, true);
                 head2 = 读取抬头信息(GetConfig(EnumsRes.ConfigKey.kShopCompany), head2);
                 head2 = 读取抬头信息(GetConfig(EnumsRes.ConfigKey.kShopCif), head2, true);
                 head2 = 读取抬头信息(GetConfig(EnumsRes.ConfigKey.kShopAddress), head2);
@@ -942,9 +942,9 @@ namespace DORVOLIO.Restaurant
                 head2 = 读取抬头信息(GetConfig(EnumsRes.ConfigKey.kShopPhone), head2, attText: Environment.NewLine + "Tel: ");
                 head2 = 读取抬头信息(GetConfig(EnumsRes.ConfigKey.kShopWechat), head2, attText: "  Wechat: ");
             }
-            else if (somethins.Head2 != null)
+            else if (options.Head2 != null)
             {
-                head2 = somethins.Head2;
+                head2 = options.Head2;
             }
             else if (Guid != null && CompanyName == null)
             {
