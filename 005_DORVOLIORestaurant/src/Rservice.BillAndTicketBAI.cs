@@ -59,11 +59,11 @@ namespace DORVOLIO.Restaurant
             #region 数据处理
             var ordersDto2 = GetTicket(somethins.OrderID);
             string 发票号 = ordersDto2.FacturaID?.ToString() ?? "";
-            string qrUrl = "", tickBaiOrderPrintMsg = "", qrText = "", qrRest = "";
+            string labelledFacturaID = "", tickBaiOrderPrintMsg = "", qrText = "", qrRest = "";
             if (GetConfigBool(ConfigKey.PrintInvoiceLabel))
             {
-                qrUrl = $"SELECT FacturaID  FROM Orders where OrderID={somethins.OrderID} and FacturaID>0 and DATALENGTH(InvoiceLabel)>0";
-                qrUrl = SQL_quiry1(qrUrl);
+                labelledFacturaID = $"SELECT FacturaID  FROM Orders where OrderID={somethins.OrderID} and FacturaID>0 and DATALENGTH(InvoiceLabel)>0";
+                labelledFacturaID = SQL_quiry1(labelledFacturaID);
             }
 
             if (!string.IsNullOrEmpty(S.TicketBAICode))
@@ -94,13 +94,13 @@ namespace DORVOLIO.Restaurant
             }
 
             //打印机检测
-            string wholestr = "", PrinterName1 = "";
+            string wholestr = "", prnTitle = "";
 
             var PrinterName = G.CFG_Printer;
 
             var PrinterSet_CharNum = 48;
 
-            选择打印机(prntype, 发票号.Length > 0 && G.CFG_PrinterInvoice.Length > 0, ref PrinterName1, ref PrinterName, ref PrinterSet_CharNum);
+            选择打印机(prntype, 发票号.Length > 0 && G.CFG_PrinterInvoice.Length > 0, ref prnTitle, ref PrinterName, ref PrinterSet_CharNum);
 
             //纸小票格式化
             string tsplitdinner = "=".PadRight(PrinterSet_CharNum, '=') + Environment.NewLine,
@@ -149,7 +149,7 @@ namespace DORVOLIO.Restaurant
                 小票日期桌台号 = "";
                 tickHead = "";//小票头，不打印预约信息
             }
-            else if (qrUrl?.Length > 0 || somethins.InvoiceInfo != null && string.IsNullOrWhiteSpace(somethins.InvoiceInfo))
+            else if (labelledFacturaID?.Length > 0 || somethins.InvoiceInfo != null && string.IsNullOrWhiteSpace(somethins.InvoiceInfo))
                 tickHead = GetConfig(ConfigKey.PrintPreBill) + 发票号;
             else if (发票号.Length > 0)
                 tickHead = GetConfig(ConfigKey.PrintInvoiceNo) + 发票号;
@@ -216,28 +216,28 @@ namespace DORVOLIO.Restaurant
                 }
                 // Width is measured in bytes of the default code page rather than in chars, so
                 // double-byte names are cut at their printed width.
-                var a1 = Encoding.Default.GetByteCount(a.ProductName);
-                if (a1 > detailmax)
+                var byteCount = Encoding.Default.GetByteCount(a.ProductName);
+                if (byteCount > detailmax)
                 {
                     // Truncation keeps the first detailmax bytes; a multi-byte char split at the
                     // cut decodes as '?', which is replaced by a space.
-                    var strarr = Encoding.Default.GetChars(Encoding.Default.GetBytes(a.ProductName), 0, detailmax);
-                    a.ProductName = new string(strarr).Replace("?", " ");//截断后无法显示的字符替换为空格
+                    var chars = Encoding.Default.GetChars(Encoding.Default.GetBytes(a.ProductName), 0, detailmax);
+                    a.ProductName = new string(chars).Replace("?", " ");//截断后无法显示的字符替换为空格
                 }
                 else
                 {
-                    string inError = " ";
+                    string padding = " ";
                     try
                     {
-                        // inError already holds one space and PadRight pads to a total length, so
+                        // padding already holds one space and PadRight pads to a total length, so
                         // a name of exactly detailmax bytes still gets one trailing space.
-                        inError = inError.PadRight(detailmax - a1, cdetail);
+                        padding = padding.PadRight(detailmax - byteCount, cdetail);
                     }
                     catch
                     {
                         try
                         {
-                            inError = inError.PadRight(detailmax - a1, cdetail);
+                            padding = padding.PadRight(detailmax - byteCount, cdetail);
                         }
                         catch
                         {
@@ -245,7 +245,7 @@ namespace DORVOLIO.Restaurant
                         }
                     }
 
-                    a.ProductName += inError;
+                    a.ProductName += padding;
                 }
                 detailstr += a.ProductName;
 
@@ -330,11 +330,11 @@ namespace DORVOLIO.Restaurant
                 }
 
                 printerMsg = "Tipo：" + orderType + Environment.NewLine + "Metodo de pago： " + paymentType + Environment.NewLine +
-                    (string.IsNullOrWhiteSpace(PrinterName1) ? "" : " Impresion：") + PrinterName1 + Environment.NewLine + somethins.Remark;
+                    (string.IsNullOrWhiteSpace(prnTitle) ? "" : " Impresion：") + prnTitle + Environment.NewLine + somethins.Remark;
             }
             else
             {
-                printerMsg = (string.IsNullOrWhiteSpace(PrinterName1) ? "" : "Impresion：") + PrinterName1 + Environment.NewLine + somethins.Remark;
+                printerMsg = (string.IsNullOrWhiteSpace(prnTitle) ? "" : "Impresion：") + prnTitle + Environment.NewLine + somethins.Remark;
             }
 
             //二维码打印
@@ -390,9 +390,9 @@ namespace DORVOLIO.Restaurant
 
             // If the preview callback accepts the text, nothing is sent to the ESC/POS printer; a
             // takeaway copy is sent through the same path when copies are enabled.
-            if (打印预览(wholestr, PrinterName1, null))
+            if (打印预览(wholestr, prnTitle, null))
             {
-                if (GetConfigBool(ConfigKey.PrintOrderCopy) && orderType == "外卖") 打印预览(wholestr + "<Copia>", PrinterName1, null);
+                if (GetConfigBool(ConfigKey.PrintOrderCopy) && orderType == "外卖") 打印预览(wholestr + "<Copia>", prnTitle, null);
                 return wholestr;
             }
             else

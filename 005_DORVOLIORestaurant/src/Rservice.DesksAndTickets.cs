@@ -11,76 +11,76 @@ namespace DORVOLIO.Restaurant
     {
         public DeskRes DeskInit(MesasOptions _reportOptions)
         {
-            var dy = Startup.fsql.Select<DORVOLIO.Models.Restaurant.ResOrders>()
+            var openOrders = Startup.fsql.Select<DORVOLIO.Models.Restaurant.ResOrders>()
                             .WhereIf(!_reportOptions.IsSelectCusGroup2, a => a.Status != "注销" && a.Status != "已结账")
                             .WhereIf(_reportOptions.IsSelectCusGroup2, a => a.Status != "注销" && a.Status != "已结账")
                             .Select(a => new { a.CustomerID, a.Status, a.OrderID, a.RequiredDate, a.ShipType, a.SubTotal, a.ShipCustomerID }).ToList();
-            var dz = Startup.fsql.Select<DORVOLIO.Models.Restaurant.ResCustomersDto>()
+            var deskQuery = Startup.fsql.Select<DORVOLIO.Models.Restaurant.ResCustomersDto>()
                 .Include(a => a.groupName)
                 .WhereIf(!string.IsNullOrWhiteSpace(_reportOptions.WhereSQL), _reportOptions.WhereSQL)
                 .WhereIf(!string.IsNullOrWhiteSpace(_reportOptions.Search), a => a.CompanyName.Contains(_reportOptions.Search) || a.Phone.Contains(_reportOptions.Search))
                 .WhereIf(_reportOptions.CusGroupID != null, a => a.CusGroup == _reportOptions.CusGroupID)
                 .OrderBy(a => a.CusGroup).OrderBy(a => (a.CustomerID.Length)).OrderBy(a => (a.CustomerID));
 
-            List<DORVOLIO.Models.Restaurant.ResCustomersDto> dy1 = dz.ToList();
-            foreach (var x1 in dy.Where(a => a.CustomerID != null))
+            List<DORVOLIO.Models.Restaurant.ResCustomersDto> desks = deskQuery.ToList();
+            foreach (var order in openOrders.Where(a => a.CustomerID != null))
             {
 
-                var x = dy1.FirstOrDefault(a => a.CustomerID == x1.CustomerID);
-                if (x != null)
+                var desk = desks.FirstOrDefault(a => a.CustomerID == order.CustomerID);
+                if (desk != null)
                 {
-                    x.Status = x1.Status;
-                    x.OrderID = x1.OrderID;
-                    x.RequiredDate = x1.RequiredDate;
-                    x.ShipType = x1.ShipType;
-                    x.SubTotal = x1.SubTotal ?? 0;
-                    x.ShipCustomerID = x1.ShipCustomerID;
-                    x.ShipCustomerInfo = x.CompanyName + Environment.NewLine + x.Phone + Environment.NewLine + x.Address + ", " + x.City;
-                    if (!string.IsNullOrWhiteSpace(x1.ShipCustomerID))
-                        x.ShipCustomerStr = x1.ShipCustomerID + " (" + x.CompanyName + ")";
+                    desk.Status = order.Status;
+                    desk.OrderID = order.OrderID;
+                    desk.RequiredDate = order.RequiredDate;
+                    desk.ShipType = order.ShipType;
+                    desk.SubTotal = order.SubTotal ?? 0;
+                    desk.ShipCustomerID = order.ShipCustomerID;
+                    desk.ShipCustomerInfo = desk.CompanyName + Environment.NewLine + desk.Phone + Environment.NewLine + desk.Address + ", " + desk.City;
+                    if (!string.IsNullOrWhiteSpace(order.ShipCustomerID))
+                        desk.ShipCustomerStr = order.ShipCustomerID + " (" + desk.CompanyName + ")";
                 }
             }
-            dy1.ForEach(a => a.ShipCustomerID = string.IsNullOrWhiteSpace(a.ShipCustomerID) ? "" : "* " + a.CompanyName);
+            desks.ForEach(a => a.ShipCustomerID = string.IsNullOrWhiteSpace(a.ShipCustomerID) ? "" : "* " + a.CompanyName);
             if (_reportOptions.IsSelectCusGroup2)
-                dy1 = dy1.Where(a => !string.IsNullOrEmpty(a.ShipCustomerID)).ToList();
-            if (_reportOptions.OrderbyBusyDesk || (_reportOptions.PageLimit != null && dy1.Count > _reportOptions.PageLimit))
-                dy1 = dy1.OrderByDescending(a => a.Status).ToList();
-            int dy1count = dy1.Count();
+                desks = desks.Where(a => !string.IsNullOrEmpty(a.ShipCustomerID)).ToList();
+            if (_reportOptions.OrderbyBusyDesk || (_reportOptions.PageLimit != null && desks.Count > _reportOptions.PageLimit))
+                desks = desks.OrderByDescending(a => a.Status).ToList();
+            int deskCount = desks.Count();
             if (_reportOptions.PageLimit != null)
-                dy1 = dy1.Take((int)_reportOptions.PageLimit).ToList();
+                desks = desks.Take((int)_reportOptions.PageLimit).ToList();
 
             DeskRes r = new DeskRes
             {
-                DeskList = dy1,
-                DeskConut = dy1count,
+                DeskList = desks,
+                DeskConut = deskCount,
             };
             return r;
         }
         public int TestAddCustomers()
         {
-            long y = Startup.fsql.Select<DORVOLIO.Models.Restaurant.ResCustomersLite>().Count() + 1;
-            List<DORVOLIO.Models.Restaurant.ResCustomersLite> s = new List<DORVOLIO.Models.Restaurant.ResCustomersLite>();
-            for (var y1 = 0; y1 < 1000; y1++)
+            long firstNumber = Startup.fsql.Select<DORVOLIO.Models.Restaurant.ResCustomersLite>().Count() + 1;
+            List<DORVOLIO.Models.Restaurant.ResCustomersLite> customers = new List<DORVOLIO.Models.Restaurant.ResCustomersLite>();
+            for (var i = 0; i < 1000; i++)
             {
-                string y2 = (Convert.ToInt32(y) + y1).ToString();
-                string y3 = (888800000 + Convert.ToInt32(y) + y1).ToString();
-                DORVOLIO.Models.Restaurant.ResCustomersLite y4 = new DORVOLIO.Models.Restaurant.ResCustomersLite
+                string id = (Convert.ToInt32(firstNumber) + i).ToString();
+                string phone = (888800000 + Convert.ToInt32(firstNumber) + i).ToString();
+                DORVOLIO.Models.Restaurant.ResCustomersLite customer = new DORVOLIO.Models.Restaurant.ResCustomersLite
                 {
-                    username = y2,
-                    password = y2,
-                    CustomerID = y2,
-                    CompanyName = y3,
+                    username = id,
+                    password = id,
+                    CustomerID = id,
+                    CompanyName = phone,
                     Address = "",
                     City = "",
                     PostalCode = "",
-                    Phone = y3,
+                    Phone = phone,
                     CusGroup = 2,
                     TaxNumber = "",
                     Color = "White"
                 };
-                s.Add(y4);
+                customers.Add(customer);
             }
-            return Startup.fsql.Insert(s).ExecuteAffrows();
+            return Startup.fsql.Insert(customers).ExecuteAffrows();
         }
         public long DeleteCustomer(string CustomerID) => Startup.fsql.Delete<DORVOLIO.Models.Restaurant.ResCustomersLite>().Where(a => a.CustomerID == CustomerID).ExecuteAffrows();
         public long AddCustomer(DORVOLIO.Models.Restaurant.ResCustomersLite item) => Startup.fsql.Insert(item).ExecuteAffrows();
@@ -173,7 +173,7 @@ namespace DORVOLIO.Restaurant
 
         public string 单据税率(List<DORVOLIO.Models.Restaurant.ResOrderDetails> items)
         {
-            var isGroupTax = items.GroupBy(a => a.Tax)
+            var taxLines = items.GroupBy(a => a.Tax)
                          .Select(g =>
                          {
                              //Type
@@ -188,7 +188,7 @@ namespace DORVOLIO.Restaurant
                          })
                          .ToList();
             string Line1 = "Tipo    Base    IVA    Total" + Environment.NewLine;
-            isGroupTax.ForEach(a =>
+            taxLines.ForEach(a =>
             {
                 Line1 += a + Environment.NewLine;
             });
@@ -196,7 +196,7 @@ namespace DORVOLIO.Restaurant
         }
         public string 单据税率(List<DORVOLIO.Models.Restaurant.Orders_hitory_Details> items)
         {
-            var isGroupTax = items.GroupBy(a => a.Tax)
+            var taxLines = items.GroupBy(a => a.Tax)
                          .Select(g =>
                          {
                              //Type
@@ -211,7 +211,7 @@ namespace DORVOLIO.Restaurant
                          })
                          .ToList();
             string Line1 = "Tipo    Base    IVA    Total" + Environment.NewLine;
-            isGroupTax.ForEach(a =>
+            taxLines.ForEach(a =>
             {
                 Line1 += a + Environment.NewLine;
             });

@@ -111,9 +111,9 @@ namespace DORVOLIO.Restaurant
             ResetPrintAction(orderID, prntype);
         }
 
-        private string 票脚(PrintOptions somethins)
+        private string 票脚(PrintOptions options)
         {
-            return 票脚(somethins, "");
+            return 票脚(options, "");
         }
 
         private string GetXmlRecievedPath(string fileName)

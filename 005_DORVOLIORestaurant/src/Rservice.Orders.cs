@@ -216,7 +216,7 @@ FROM Products " +
                 // The price column is picked by the customer group: a null or 0 UsePrice2 selects
                 // UnitPrice, otherwise UnitPrice2. The result is inserted into the SQL as a column
                 // name.
-                string ustcus = $@"SELECT 
+                string priceColumn = $@"SELECT 
 case when CusGroupName.UsePrice2 is null or CusGroupName.UsePrice2=0 
     then 'UnitPrice' 
     else 'UnitPrice2' end 
@@ -225,11 +225,11 @@ FROM Customers INNER JOIN
     CusGroupName ON Customers.CusGroup = CusGroupName.CusGroupID 
 where Customers.CustomerID = (select CustomerID from Orders where OrderID ={orderID})";
 
-                ustcus = SQL_quiry1(ustcus);
+                priceColumn = SQL_quiry1(priceColumn);
 
                 // No customer or group row falls back to UnitPrice.
-                if (ustcus == null || ustcus.Length == 0)
-                    ustcus = "UnitPrice";
+                if (priceColumn == null || priceColumn.Length == 0)
+                    priceColumn = "UnitPrice";
                 // The category filter is dropped once an order is given, so the whole menu loads
                 // with the order's quantities.
                 sql_wh = "";
@@ -242,7 +242,7 @@ where Customers.CustomerID = (select CustomerID from Orders where OrderID ={orde
     Products.UserCode, 
     Products.ProductName, 
     Products.ProductName2, 
-    Products.{ustcus} as UnitPrice, 
+    Products.{priceColumn} as UnitPrice, 
     Products.CategoryID, 
     Products.Step, 
     Products.limitQty, 
@@ -264,7 +264,7 @@ FROM Products LEFT OUTER JOIN
         Products.UserCode, 
         Products.ProductName, 
         Products.ProductName2,
-        Products.{ustcus}, 
+        Products.{priceColumn}, 
         Products.ProductID, 
         Products.CategoryID, 
         Products.Step,

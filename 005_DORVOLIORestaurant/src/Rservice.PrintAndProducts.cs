@@ -64,7 +64,7 @@ namespace DORVOLIO.Restaurant
             var ResReportFullX = LoadReport(查询条件);
 
             string str打印成功标志;
-            #region 打印小票XXXXXXXXXXXXXXXXXXX
+            #region 打印小票
 
             string Printer = G.CFG_Printer;
             #region 选择 打印机 打印格式
@@ -116,11 +116,11 @@ namespace DORVOLIO.Restaurant
             var Combo1 = "";
 
             char fill = ' ';
-            const int w_No = 10;
+            const int w_SubTotal = 10;
             // The invoice column takes whatever the date (23) and subtotal (10) columns leave, so
             // 48 characters per line gives 15 and 32 gives 0. Anything under 33 leaves this column
             // at zero width.
-            int w_Type = Math.Max(0, PrinterLineWords - 23 - w_No);
+            int w_Type = Math.Max(0, PrinterLineWords - 23 - w_SubTotal);
 
             Combo1 += "Fecha ".PadRight(23, fill);
             Combo1 += "Factura ".PadRight(w_Type, fill);
@@ -303,20 +303,20 @@ namespace DORVOLIO.Restaurant
                 if (miniFace == 100)
                     visa = true;
                 int? fid = null;
-                bool 使用三联小票打印的小票Styxxxxxxxx = false;
+                bool 使用三联小票 = false;
 
 
                 if (GetConfigBool(ConfigKey.启用发票专用打印机))
                 {
                     if (prntxtInvoice)
                     {
-                        使用三联小票打印的小票Styxxxxxxxx = true;
+                        使用三联小票 = true;
                         //读取是否有发票号码
                         fid = DBRes.fsql.Select<ResOrders>().Where(a => a.OrderID == OrderID && a.FacturaID > 0 && a.InvoiceLabel.Length > 0).First(a => a.FacturaID);
                         str文本小票IICol = SQL_quiry1("SELECT kevalue FROM configWeb where keyname = 'InvoiceIILabel'");
                         // Single quotes are doubled because the label is pasted into a SQL string
                         // literal.
-                        str文本小票IICol = 使用三联小票打印的小票Styxxxxxxxx ? $",InvoiceLabel='{str文本小票IICol?.Replace("'", "''")}'" : "";
+                        str文本小票IICol = 使用三联小票 ? $",InvoiceLabel='{str文本小票IICol?.Replace("'", "''")}'" : "";
                     }
                 }
                 else
@@ -330,7 +330,7 @@ namespace DORVOLIO.Restaurant
                     // giving 1. The three-part ticket style numbers only among orders that carry
                     // an invoice label.
                     var 门票流水s = "SELECT case when max(FacturaID) is null then 0 else max(FacturaID) end +1 FROM Orders";
-                    if (使用三联小票打印的小票Styxxxxxxxx)
+                    if (使用三联小票)
                         门票流水s = "SELECT case when max(FacturaID) is null then 0 else max(FacturaID) end +1 FROM Orders where DATALENGTH(InvoiceLabel)>0";
 
                     // The new number is computed inside the UPDATE itself, so reading and writing
@@ -358,7 +358,7 @@ namespace DORVOLIO.Restaurant
                     if (pad < miniFace)
                     {
                         int newFID = DBRes.fsql.Select<ResOrders>().Max(a => a.FacturaID ?? 0) + 1;
-                        if (使用三联小票打印的小票Styxxxxxxxx)
+                        if (使用三联小票)
                         {
                             newFID = DBRes.fsql.Select<ResOrders>().Max(a => a.FacturaID ?? 0) + 1;
                         }
@@ -398,7 +398,7 @@ namespace DORVOLIO.Restaurant
             if (prntype != PrintType.打印当日报表 && orderID == null)
                 return "数据不合法";
             string ticket_txt = "";
-            var somethins = new PrintOptions
+            var options = new PrintOptions
             {
                 OrderID = orderID ?? 0,
                 ShipType = "",
@@ -413,7 +413,7 @@ namespace DORVOLIO.Restaurant
             {
                 try
                 {
-                    var s = DBRes.fsql.Select<ResOrders>().Where(a => a.OrderID == somethins.OrderID).Count();
+                    var s = DBRes.fsql.Select<ResOrders>().Where(a => a.OrderID == options.OrderID).Count();
                     if (s == 0)
                     {
                         // A missing order returns null, unlike the message string returned for
@@ -428,7 +428,7 @@ namespace DORVOLIO.Restaurant
                 {
                     // The stored remark replaces the empty default so it reaches the printed
                     // ticket.
-                    somethins.Remark = DBRes.fsql.Select<ResOrders>().Where(a => a.OrderID == somethins.OrderID).First(a => a.Remark ?? "");
+                    options.Remark = DBRes.fsql.Select<ResOrders>().Where(a => a.OrderID == options.OrderID).First(a => a.Remark ?? "");
                 }
                 catch { }
             }
@@ -439,24 +439,24 @@ namespace DORVOLIO.Restaurant
             switch (prntype)
             {
                 case PrintType.打印账单211ESC_POS文本生成:
-                    ticket_txt = await Printone(somethins.OrderID, prntype, somethins, forceEInvoice, 打印预览);
+                    ticket_txt = await Printone(options.OrderID, prntype, options, forceEInvoice, 打印预览);
                     break;
                 case PrintType.预览小票ESC_POS格式:
-                    ticket_txt = await PrintAuto(somethins.OrderID, ticket_txt, somethins, 打印预览, onRefresh);
+                    ticket_txt = await PrintAuto(options.OrderID, ticket_txt, options, 打印预览, onRefresh);
                     break;
                 case PrintType.打印当日报表:
                     // With no date given, the report covers today from midnight.
-                    ticket_txt = PrintDayReport(prntype, somethins, orderDate1 ?? DateTime.Now.Date, 打印预览);
+                    ticket_txt = PrintDayReport(prntype, options, orderDate1 ?? DateTime.Now.Date, 打印预览);
                     break;
                 case PrintType.打印电子发票:
-                    if (G.isReportHistory) { ticket_txt = PrintoneHistory(somethins.OrderID, prntype, somethins, forceEInvoice, 打印预览); }
+                    if (G.isReportHistory) { ticket_txt = PrintoneHistory(options.OrderID, prntype, options, forceEInvoice, 打印预览); }
                     else
                     {
-                        ticket_txt = await Printone(somethins.OrderID, prntype, somethins, forceEInvoice, 打印预览);
+                        ticket_txt = await Printone(options.OrderID, prntype, options, forceEInvoice, 打印预览);
                     }
                     break;
                 default:
-                    ticket_txt = await PrintAuto(somethins.OrderID, ticket_txt, somethins, 打印预览, onRefresh);
+                    ticket_txt = await PrintAuto(options.OrderID, ticket_txt, options, 打印预览, onRefresh);
                     break;
             }
             return ticket_txt;

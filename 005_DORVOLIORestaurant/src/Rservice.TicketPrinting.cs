@@ -890,10 +890,10 @@ namespace DORVOLIO.Restaurant
             String CASH_DRAWER_PULSE = toAscii.GetString(new byte[] { 28, 112, 1, 0 });
             String LEFT_ALIGNMENT = GS + "!" + Chr(3);
             String FONT_SIZE = Printer_ESC_POS.SetFontSize("", 0);
-            String SIZE_SLIPPER = GS + "H2" + GS + "k" + Chr(73) + Chr(123) + Chr(66);
+            String BARCODE_START = GS + "H2" + GS + "k" + Chr(73) + Chr(123) + Chr(66);
             String NULL_CHARACTER = Chr(0); // empty character required for correct thermer printing
             String ESCAPE_CHARACTER = Chr(27);
-            String file = Chr(16);
+            String DLE = Chr(16);
             String SQ2 = Chr(29);
             String invert = Chr(1);
             // Every "!" is removed, including ones in ordinary text.
@@ -903,10 +903,10 @@ namespace DORVOLIO.Restaurant
                 .Replace(CASH_DRAWER_PULSE, "")
                 .Replace(LEFT_ALIGNMENT, "")
                 .Replace(FONT_SIZE, "")
-                .Replace(SIZE_SLIPPER, "")
+                .Replace(BARCODE_START, "")
                 .Replace(NULL_CHARACTER, "")
                 .Replace(ESCAPE_CHARACTER, "")
-                .Replace(file, "")
+                .Replace(DLE, "")
                 .Replace(SQ2, "")
                 .Replace(invert, "")
                 .Replace(AC, "");

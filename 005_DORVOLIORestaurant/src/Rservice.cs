@@ -129,12 +129,12 @@ namespace DORVOLIO.Restaurant
                 catch
                 {
                     var tmp = value.ToObject<string>();
-                    var usereadonly = tmp == "1";
-                    SetConfig(keyname, usereadonly.ToString());
+                    var boolValue = tmp == "1";
+                    SetConfig(keyname, boolValue.ToString());
                     var jobj = new JObject();
-                    jobj.Add(new JProperty(keyname, usereadonly.ToString()));
+                    jobj.Add(new JProperty(keyname, boolValue.ToString()));
                     _cfgs.Merge(jobj);
-                    return usereadonly;
+                    return boolValue;
                 }
             }
             else return false;
