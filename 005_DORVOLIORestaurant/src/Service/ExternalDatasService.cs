@@ -26,17 +26,17 @@ namespace DORVOLIO.Restaurant.Service
 
             // Rows are sorted by Spanish category name; every row gets a fixed 0.10 tax rate
             // regardless of source data.
-            var allsql = fmysql.Select<ProductsBohaoRes>()
+            var products = fmysql.Select<ProductsBohaoRes>()
                 .IncludeByPropertyNameIf(IncludeByPropertyName != null, IncludeByPropertyName)
                 .OrderBy(a => a.Categories.NombreES)
                 .ToList(a => new ProductsImportRes { CategoryName = a.Categories.NombreES, Tax = 0.10f }); //编码时候最好选择 gb2312
-            allsql.ForEach(a =>
+            products.ForEach(a =>
             {
                 // Both names may be null; the conversion turns null or blank into an empty string.
                 a.ProductName2 = a.ProductName2.Latin1ToGB2312();
                 a.CategoryName = a.CategoryName.Latin1ToGB2312();
             });
-            return allsql;
+            return products;
         }
 
     }

@@ -115,9 +115,9 @@ namespace DORVOLIO.Services
 
         public static string PrnNVlogo(string strOutputData)
         {
-            ASCIIEncoding nvLogo = new ASCIIEncoding();
+            ASCIIEncoding ascii = new ASCIIEncoding();
             // FS p 1 0 prints stored NV logo number 1 in normal mode.
-            strOutputData = strOutputData + nvLogo.GetString(new Byte[] { 0x1C, 0x70, 0x01, 0x00 }); // 代表打印nv logo
+            strOutputData = strOutputData + ascii.GetString(new Byte[] { 0x1C, 0x70, 0x01, 0x00 }); // 代表打印nv logo
             return strOutputData;
         }
         #endregion ESC/POS USB磁盘编程
@@ -763,12 +763,12 @@ namespace DORVOLIO.Services
                     {
                         // Only an unreachable host gets a custom message. Every other status is
                         // reported by its enum name.
-                        string cls_cnt_txt = status switch
+                        string statusText = status switch
                         {
                             IPStatus.DestinationHostUnreachable => "IP地址无法连通",
                             _ => $"{status}"
                         };
-                        return "ERR:" + ipadress1 + "," + cls_cnt_txt;
+                        return "ERR:" + ipadress1 + "," + statusText;
                     }
                 }
                 //在Socket连接前先进行Ping测试
