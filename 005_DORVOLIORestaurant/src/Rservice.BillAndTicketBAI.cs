@@ -44,15 +44,14 @@ namespace DORVOLIO.Restaurant
             if (somethins.CustomerInfo == null)
             {
                 // Customer info is looked up only when the caller did not supply it.
-                var CustomerInfo = GetCustomerInfo(orderID);
-                somethins.CustomerInfo = CustomerInfo;
+                somethins.CustomerInfo = GetCustomerInfo(orderID);
             }
 
             //单据类型 处理退货
             if (prntype != PrintType.Whatsapp)
             {
                 PrintAuto(orderID, false, false, somethins.MiniFace);
-                var femark = orderID + "-" + SQL_quiry1($"SELECT CASE WHEN InvoiceLabel IS NOT NULL THEN ' [' + InvoiceLabel +']'  else '' end + case when FacturaID is not null then cast(FacturaID as varchar(max))  else '' end as FacturaID" +
+                SQL_quiry1($"SELECT CASE WHEN InvoiceLabel IS NOT NULL THEN ' [' + InvoiceLabel +']'  else '' end + case when FacturaID is not null then cast(FacturaID as varchar(max))  else '' end as FacturaID" +
                     $"  FROM Orders where OrderID={somethins.OrderID}");
             }
 
@@ -105,7 +104,7 @@ namespace DORVOLIO.Restaurant
             //纸小票格式化
             string tsplitdinner = "=".PadRight(PrinterSet_CharNum, '=') + Environment.NewLine,
             tsplit = "-".PadRight(PrinterSet_CharNum, '-') + Environment.NewLine;
-            string prnNVlogo = "", 小票标题 = null, 小票日期桌台号 = null, tickHead = null, tname = null, machinecode = null;
+            string prnNVlogo = "", 小票标题 = null, 小票日期桌台号 = null, tickHead = null;
             decimal totalPrice = OrderTotal(somethins.OrderID, prntype != PrintType.Whatsapp);
 
             //NV加号
@@ -125,7 +124,7 @@ namespace DORVOLIO.Restaurant
                 SQL_quiry1(sqlStr);
             }
 
-            小票抬头(somethins, ref prnNVlogo, ref 小票标题, tname, machinecode);
+            小票抬头(somethins, ref prnNVlogo, ref 小票标题, null, null);
             // When a forced e-invoice already has invoice info, the customer details are left out
             // so the header is not printed twice.
             if (!forceEInvoice || string.IsNullOrWhiteSpace(somethins.InvoiceInfo))
@@ -469,9 +468,7 @@ namespace DORVOLIO.Restaurant
                 // returned right away.
                 if (e_Invoice == null)
                     return new FormatoRetornoRespone() { ErrorCodigo = 1, ErrorDescripcion = $"未查询到 OrderID: {OrderID}的发票信息" };
-                var fileName = "";
-                if (string.IsNullOrEmpty(fileName))
-                    fileName = Path.GetFileName(e_Invoice.ResponseTbai.xmlUrl); ;
+                var fileName = Path.GetFileName(e_Invoice.ResponseTbai.xmlUrl);
                 //找到 本地xml文件
                 fileName = GetXmlRecievedPath(fileName);
 
@@ -503,7 +500,7 @@ namespace DORVOLIO.Restaurant
                 e_Invoice.responserTbaiJson = tmpMsgErr;
                 // The reply JSON is attached to the invoice record before it is inserted, so the
                 // service answer is kept with the invoice.
-                long l = await EntityExtension.InsertReturnSnowflakeIdAsync(Startup.fsql, e_Invoice);
+                await EntityExtension.InsertReturnSnowflakeIdAsync(Startup.fsql, e_Invoice);
                 await 备份数据库(); //修改发票保存，备份数据库
                 return fasRetornoRespone;
             }

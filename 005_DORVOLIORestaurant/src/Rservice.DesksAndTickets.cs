@@ -93,8 +93,7 @@ namespace DORVOLIO.Restaurant
         }
         public DORVOLIO.Models.Restaurant.ResOrders GetTicket(int prnOrderID)
         {
-            DORVOLIO.Models.Restaurant.ResOrders hdr = Startup.fsql.Select<DORVOLIO.Models.Restaurant.ResOrders>().Where(a => a.OrderID == prnOrderID).First();
-            return hdr;
+            return Startup.fsql.Select<DORVOLIO.Models.Restaurant.ResOrders>().Where(a => a.OrderID == prnOrderID).First();
         }
         public List<DORVOLIO.Models.Restaurant.ResOrderDetails> GetTicketDetails(int prnOrderID)
         {
@@ -114,9 +113,7 @@ namespace DORVOLIO.Restaurant
 
         public List<string> GetTicketActions(int prnOrderID)
         {
-            var dt = Startup.fsql.Select<DORVOLIO.Models.Restaurant.ResOrderDetails>().Where(a => a.OrderID == prnOrderID && a.Action != "").GroupBy(a => a.Action).Having(a => a.Count() > 0).ToList(a => a.Key);
-
-            return dt;
+            return Startup.fsql.Select<DORVOLIO.Models.Restaurant.ResOrderDetails>().Where(a => a.OrderID == prnOrderID && a.Action != "").GroupBy(a => a.Action).Having(a => a.Count() > 0).ToList(a => a.Key);
         }
 
         public List<DORVOLIO.Models.Dto.TicketCookDetails> GetTicketCookDetails(int prnOrderID, DORVOLIO.Restaurant.EnumsRes.PrintType prntype, bool userPrintGroup)
@@ -156,13 +153,11 @@ namespace DORVOLIO.Restaurant
         }
         public DORVOLIO.Models.Restaurant.Orders_hitory GetTicketHitory(int prnOrderID)
         {
-            DORVOLIO.Models.Restaurant.Orders_hitory hdr = Startup.fsql.Select<DORVOLIO.Models.Restaurant.Orders_hitory>().Where(a => a.FacturaID == prnOrderID).First();
-            return hdr;
+            return Startup.fsql.Select<DORVOLIO.Models.Restaurant.Orders_hitory>().Where(a => a.FacturaID == prnOrderID).First();
         }
         public List<DORVOLIO.Models.Restaurant.Orders_hitory_Details> GetTicketDetailsHitory(int prnOrderID)
         {
-            var dt = Startup.fsql.Select<DORVOLIO.Models.Restaurant.Orders_hitory_Details>().Where(a => a.OrderID == prnOrderID).OrderBy(a => (a.UserCode.Length)).OrderBy(a => (a.UserCode)).ToList();
-            return dt;
+            return Startup.fsql.Select<DORVOLIO.Models.Restaurant.Orders_hitory_Details>().Where(a => a.OrderID == prnOrderID).OrderBy(a => (a.UserCode.Length)).OrderBy(a => (a.UserCode)).ToList();
         }
 
         public async void 结账操作菜品数量(int productID, int quantity)

@@ -63,7 +63,7 @@ namespace DORVOLIO.Restaurant
                     e.serie = m.factura.serie ?? "";
                     e.numero = m.factura.numero.ToString() ?? "";
                     e.Error = m.factura.estado;
-                    long id = Startup.fsql.Insert<E_Invoice>().AppendData(e).ExecuteIdentity();
+                    Startup.fsql.Insert<E_Invoice>().AppendData(e).ExecuteIdentity();
                     Console.WriteLine(jsonForPrint.Orange());
                     return m;
                 }

@@ -163,8 +163,7 @@ namespace DORVOLIO.Restaurant
                 // Qrcode ends up either as a JPEG data URI or as an empty string, never null.
                 if (global.IsDownloadQRCode)
                 {
-                    string imgbase64 = $"data:image/jpeg;base64,{DownloadSave(result_.url, $"{result_.serie}-{result_.numero}")}";
-                    orderHead.Qrcode = imgbase64;
+                    orderHead.Qrcode = $"data:image/jpeg;base64,{DownloadSave(result_.url, $"{result_.serie}-{result_.numero}")}";
                 }
                 else
                     orderHead.Qrcode = "";
@@ -360,13 +359,11 @@ namespace DORVOLIO.Restaurant
             string _taxnumber = string.IsNullOrWhiteSpace(taxNumber) ? "00000000T" : (taxNumber == "demo" ? "00000000T" : taxNumber);
             string _code = string.IsNullOrWhiteSpace(appSetting.TicketBAICode) ? "YOUR_TICKETBAI_CODE" : (appSetting.TicketBAICode == "demo" ? "YOUR_TICKETBAI_CODE" : appSetting.TicketBAICode);
 
-            var titular = new Titular()
+            return new Titular()
             {
                 nif = _taxnumber,
                 codigo = _code,
             };
-
-            return titular;
         }
 
         /// <param name="strOutputData">最终打印数据</param>

@@ -154,7 +154,7 @@ namespace DORVOLIO.Restaurant
                 // under that ID.
                 if (count == 0)
                 {
-                    int rows = Startup.fsql.Insert<DORVOLIO.Models.Restaurant.ResOrders>().AppendData(new DORVOLIO.Models.Restaurant.ResOrders { OrderID = orderID, IsPrinted = true, PrintedTime = DateTime.Now })
+                    Startup.fsql.Insert<DORVOLIO.Models.Restaurant.ResOrders>().AppendData(new DORVOLIO.Models.Restaurant.ResOrders { OrderID = orderID, IsPrinted = true, PrintedTime = DateTime.Now })
                        .NoneParameter().ExecuteAffrows();
                 }
             }

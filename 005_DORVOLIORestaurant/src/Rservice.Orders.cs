@@ -289,8 +289,7 @@ FROM Products LEFT OUTER JOIN
             var id = Startup.fsql.Select<ResOrders>().Where(a => a.OrderID == orderID).ToList(a => new { a.ShipCustomerID, a.CustomerID }).FirstOrDefault();
             // A non-blank ShipCustomerID is matched against Phone; otherwise the order's
             // CustomerID is used.
-            var si = Startup.fsql.Select<ResCustomersLite>().WhereIf(!string.IsNullOrWhiteSpace(id.ShipCustomerID), a => a.Phone == id.ShipCustomerID).WhereIf(string.IsNullOrWhiteSpace(id.ShipCustomerID), a => a.CustomerID == id.CustomerID).ToOne();
-            return si;
+            return Startup.fsql.Select<ResCustomersLite>().WhereIf(!string.IsNullOrWhiteSpace(id.ShipCustomerID), a => a.Phone == id.ShipCustomerID).WhereIf(string.IsNullOrWhiteSpace(id.ShipCustomerID), a => a.CustomerID == id.CustomerID).ToOne();
         }
         /// <summary>
         /// 订单新建或更新
@@ -363,8 +362,7 @@ FROM Products LEFT OUTER JOIN
         /// <param name="onRefresh"></param>
         public async Task<string> PrintAuto(int SQL_OrderID, string ticket_txt, PrintOptions somethins, Func<string, string, string, bool> 打印预览, Action<int> onRefresh)
         {
-            var customerInfo = GetCustomerInfo(SQL_OrderID);
-            somethins.CustomerInfo = customerInfo;
+            somethins.CustomerInfo = GetCustomerInfo(SQL_OrderID);
             //自动打印
             var res = GetTicketActions(SQL_OrderID);
             bool is_print = false;

@@ -480,8 +480,7 @@ namespace DORVOLIO.Restaurant
         }
         public List<ResProducts> GetProductsSql(string sql)
         {
-            var r = DBRes.fsql.Select<ResProducts>().WithSql(sql).ToList();
-            return r;
+            return DBRes.fsql.Select<ResProducts>().WithSql(sql).ToList();
         }
 
         public List<ResProducts> GetProducts(bool enablePhoto, int? EditCategoryID, string search, bool searchWithPrix)
@@ -533,9 +532,7 @@ namespace DORVOLIO.Restaurant
         {
             // Results are grouped by category name, with the largest quantities first inside each
             // group.
-            var list = DBRes.fsql.Select<ResProducts>().Include(a => a.resCategories).Where(a => (a.UnitsOnOrder ?? 0) > 0).OrderBy(a => a.resCategories.CategoryName).OrderByDescending(a => a.UnitsOnOrder ?? 0).ToList();
-
-            return list;
+            return DBRes.fsql.Select<ResProducts>().Include(a => a.resCategories).Where(a => (a.UnitsOnOrder ?? 0) > 0).OrderBy(a => a.resCategories.CategoryName).OrderByDescending(a => a.UnitsOnOrder ?? 0).ToList();
         }
         #endregion
 

@@ -104,8 +104,7 @@ namespace DORVOLIO.Restaurant
         public DataTable GenericToDataTable<T>(IList<T> list)
         {
             string json = JsonConvert.SerializeObject(list);
-            DataTable dt = (DataTable)JsonConvert.DeserializeObject(json, (typeof(DataTable)));
-            return dt;
+            return (DataTable)JsonConvert.DeserializeObject(json, (typeof(DataTable)));
         }
 
         /// <summary>
@@ -114,8 +113,7 @@ namespace DORVOLIO.Restaurant
         public IList<T> DataTableToGeneric<T>(DataTable dt)
         {
             string json = JsonConvert.SerializeObject(dt);
-            IList<T> outPutObject = JsonConvert.DeserializeObject<IList<T>>(json);
-            return outPutObject;
+            return JsonConvert.DeserializeObject<IList<T>>(json);
         }
 
         // ========== TaskList CRUD ==========

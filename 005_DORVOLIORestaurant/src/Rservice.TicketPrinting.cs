@@ -188,15 +188,14 @@ namespace DORVOLIO.Restaurant
 
                 foot = foot0 + foot + dotted;
 
-                string foot4 = "";
                 string remarkLine = somethins.Remark;
                 string BodyValue = SQL_quiry1($"SELECT [Body]  FROM [Orders] where [OrderID]={somethins.OrderID}");
                 // The diner count is appended only when the Body column holds a number. An empty
                 // or non-numeric value adds nothing.
                 if (IsNumeric(BodyValue)) remarkLine += "人数：" + BodyValue;
 
-                ticketText = txtItemTotal + txtItemTotal2 + foot + foot4 + remarkLine;
-                InvoiceValue = txtItemTotal + txtItemTotal2 + foot0 + InvoiceValue + dotted + foot4 + remarkLine + PrintType1 + " ";
+                ticketText = txtItemTotal + txtItemTotal2 + foot + remarkLine;
+                InvoiceValue = txtItemTotal + txtItemTotal2 + foot0 + InvoiceValue + dotted + remarkLine + PrintType1 + " ";
 
 
                 try
@@ -225,7 +224,7 @@ namespace DORVOLIO.Restaurant
                         {
                             打印预览(ticketText + System.Environment.NewLine + PrintType1, null, null);
                         }
-                        return $"{txtItemTotal}{txtItemTotal2}{InvoiceValue}{foot}{foot4}{remarkLine}{PrintType1} [A{back}]";
+                        return $"{txtItemTotal}{txtItemTotal2}{InvoiceValue}{foot}{remarkLine}{PrintType1} [A{back}]";
                     }
                 }
                 catch { }
@@ -236,14 +235,14 @@ namespace DORVOLIO.Restaurant
                 {
                     string printerA = back == 0 ? printerName : GetConfig(string.Format("PrinterA{0}", back));
                     Printer_ESC_POS.PrnTicket(this, null, null, null, null,
-                        txtItemTotal + txtItemTotal2 + foot + foot4 + remarkLine, printerA, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 1,
+                        txtItemTotal + txtItemTotal2 + foot + remarkLine, printerA, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 1,
                         PrintType1 + (back == 0 ? "" : (" [A" + back + "]")));
                     if (GetConfigInt(EnumsRes.ConfigKey.kPrintCopies, 0) > 1)
                     {
                         for (int i = 0; i < GetConfigInt(EnumsRes.ConfigKey.kPrintCopies, 0) - 1; i++)
                         {
                             Printer_ESC_POS.PrnTicket(this, null, null, null, null,
-                        txtItemTotal + txtItemTotal2 + foot + foot4 + remarkLine, printerA, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 1,
+                        txtItemTotal + txtItemTotal2 + foot + remarkLine, printerA, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 1,
                         PrintType1 + (back == 0 ? "" : (" [A" + back + "]")) + " <Copia>");
                         }
                     }
@@ -254,14 +253,14 @@ namespace DORVOLIO.Restaurant
                 {
      
                         Printer_ESC_POS.PrnTicket(this, null, null, null, null,
-                        txtItemTotal + txtItemTotal2 + foot + foot4 + remarkLine, printerName, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 1,
+                        txtItemTotal + txtItemTotal2 + foot + remarkLine, printerName, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 1,
                         PrintType1);
                         if (GetConfigInt(EnumsRes.ConfigKey.kPrintCopies, 0) > 1)
                         {
                             for (int i = 0; i < GetConfigInt(EnumsRes.ConfigKey.kPrintCopies, 0) - 1; i++)
                             {
                                 Printer_ESC_POS.PrnTicket(this, null, null, null, null,
-                            txtItemTotal + txtItemTotal2 + foot + foot4 + remarkLine, printerName, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 1,
+                            txtItemTotal + txtItemTotal2 + foot + remarkLine, printerName, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 1,
                             PrintType1 + " <Copia>");
                             }
                         }
@@ -276,25 +275,25 @@ namespace DORVOLIO.Restaurant
                 {
                     if (!GetConfigBool(EnumsRes.ConfigKey.kKitchenOnly) ||
                     G.CFG_PrinterCook != G.CFG_PrinterCookII)
-                        Printer_ESC_POS.PrnTicket(this, null, null, null, null, txtItemTotal + txtItemTotal2 + foot + foot4 + remarkLine, G.CFG_PrinterCookII, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 3, "厨单复制到厨单II");
+                        Printer_ESC_POS.PrnTicket(this, null, null, null, null, txtItemTotal + txtItemTotal2 + foot + remarkLine, G.CFG_PrinterCookII, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 3, "厨单复制到厨单II");
                 }
                 if (GetConfigBool(EnumsRes.ConfigKey.kPrintCook1) && prntype == EnumsRes.PrintType.Cook)
                 {
                     if (!GetConfigBool(EnumsRes.ConfigKey.kKitchenOnly) ||
                     G.CFG_PrinterCook != G.CFG_Printer)
-                        Printer_ESC_POS.PrnTicket(this, null, null, null, null, txtItemTotal + txtItemTotal2 + foot + foot4 + remarkLine, G.CFG_Printer, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 2, "厨单复制到收银台");
+                        Printer_ESC_POS.PrnTicket(this, null, null, null, null, txtItemTotal + txtItemTotal2 + foot + remarkLine, G.CFG_Printer, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 2, "厨单复制到收银台");
                 }
                 if (GetConfigBool(EnumsRes.ConfigKey.kPrintCook3) && prntype == EnumsRes.PrintType.Cook2) // 厨单II复制到收银台
                 {
                     if (!GetConfigBool(EnumsRes.ConfigKey.kKitchenOnly) ||
                     G.CFG_PrinterCookII != G.CFG_Printer)
-                        Printer_ESC_POS.PrnTicket(this, null, null, null, null, txtItemTotal + txtItemTotal2 + foot + foot4 + remarkLine, G.CFG_Printer, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 2, "厨单II复制到收银台");
+                        Printer_ESC_POS.PrnTicket(this, null, null, null, null, txtItemTotal + txtItemTotal2 + foot + remarkLine, G.CFG_Printer, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 2, "厨单II复制到收银台");
                 }
                 if (GetConfigBool(EnumsRes.ConfigKey.kPrintBar1) && prntype == EnumsRes.PrintType.Bar) // 酒吧单复制到收银台
                 {
                     if (!GetConfigBool(EnumsRes.ConfigKey.kKitchenOnly) ||
                      G.CFG_PrinterBar != G.CFG_Printer)
-                        Printer_ESC_POS.PrnTicket(this, null, null, null, null, txtItemTotal + txtItemTotal2 + foot + foot4 + remarkLine, G.CFG_Printer, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 2, "酒吧单复制到收银台");
+                        Printer_ESC_POS.PrnTicket(this, null, null, null, null, txtItemTotal + txtItemTotal2 + foot + remarkLine, G.CFG_Printer, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 2, "酒吧单复制到收银台");
                 }
 
             }
@@ -483,13 +482,12 @@ namespace DORVOLIO.Restaurant
 
                 foot = foot0 + foot + dotted;
 
-                string foot4 = "";
                 string remarkLine = somethins.Remark;
                 string BodyValue = SQL_quiry1($"SELECT [Body]  FROM [Orders] where [OrderID]={somethins.OrderID}");
                 if (IsNumeric(BodyValue)) remarkLine += $"{Lang.Resource.Print_NumberPeople}：" + BodyValue;
 
-                ticketText = txtItemTotal + txtItemTotal2 + foot + foot4 + remarkLine;
-                InvoiceValue = txtItemTotal + txtItemTotal2 + foot0 + InvoiceValue + dotted + foot4 + remarkLine + PrintType1 + " ";
+                ticketText = txtItemTotal + txtItemTotal2 + foot + remarkLine;
+                InvoiceValue = txtItemTotal + txtItemTotal2 + foot0 + InvoiceValue + dotted + remarkLine + PrintType1 + " ";
                 if (!GetConfigBool(EnumsRes.ConfigKey.kReceiptTape))
                 try
                 {
@@ -512,7 +510,7 @@ namespace DORVOLIO.Restaurant
                     {
                         打印预览(InvoiceValue + System.Environment.NewLine + PrintType1, previewText, null);
                     }
-                    return $"{txtItemTotal}{txtItemTotal2}{InvoiceValue}{foot}{foot4}{remarkLine}{PrintType1} [A{back}]";
+                    return $"{txtItemTotal}{txtItemTotal2}{InvoiceValue}{foot}{remarkLine}{PrintType1} [A{back}]";
                 }
                 catch { }
 
@@ -522,14 +520,14 @@ namespace DORVOLIO.Restaurant
                     // is null the key is just "PrinterA".
                     string printerA = GetConfigBool(EnumsRes.ConfigKey.kPrintRow102) ? GetConfig(string.Format("PrinterA{0}", back)) : GetConfig($"PrinterA{back}");
                     Printer_ESC_POS.PrnTicket(this, null, null, null, null,
-                        txtItemTotal + txtItemTotal2 + foot + foot4 + remarkLine, printerA, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 1,
+                        txtItemTotal + txtItemTotal2 + foot + remarkLine, printerA, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 1,
                         PrintType1 + (back == null ? "" : (" [A" + back + "]")));
                     if (GetConfigInt(EnumsRes.ConfigKey.kPrintCopies, 0) > 1)
                     {
                         for (int i = 0; i < GetConfigInt(EnumsRes.ConfigKey.kPrintCopies, 0) - 1; i++)
                         {
                             Printer_ESC_POS.PrnTicket(this, null, null, null, null,
-                        txtItemTotal + txtItemTotal2 + foot + foot4 + remarkLine, printerA, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 1,
+                        txtItemTotal + txtItemTotal2 + foot + remarkLine, printerA, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 1,
                         PrintType1 + (back == null ? "" : (" [A" + back + "]")) + " <Copia>");
                         }
                     }
@@ -540,14 +538,14 @@ namespace DORVOLIO.Restaurant
                 {
     
                         Printer_ESC_POS.PrnTicket(this, null, null, null, null,
-                        txtItemTotal + txtItemTotal2 + foot + foot4 + remarkLine, printerName, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 1,
+                        txtItemTotal + txtItemTotal2 + foot + remarkLine, printerName, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 1,
                         PrintType1);
                         if (GetConfigInt(EnumsRes.ConfigKey.kPrintCopies, 0) > 1)
                         {
                             for (int i = 0; i < GetConfigInt(EnumsRes.ConfigKey.kPrintCopies, 0) - 1; i++)
                             {
                                 Printer_ESC_POS.PrnTicket(this, null, null, null, null,
-                            txtItemTotal + txtItemTotal2 + foot + foot4 + remarkLine, printerName, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 1,
+                            txtItemTotal + txtItemTotal2 + foot + remarkLine, printerName, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 1,
                             PrintType1 + " <Copia>");
                             }
                         }
@@ -559,25 +557,25 @@ namespace DORVOLIO.Restaurant
                 {
                     if (!GetConfigBool(EnumsRes.ConfigKey.kKitchenOnly) ||
                     G.CFG_PrinterCook != G.CFG_PrinterCookII)
-                        Printer_ESC_POS.PrnTicket(this, null, null, null, null, txtItemTotal + txtItemTotal2 + foot + foot4 + remarkLine, G.CFG_PrinterCookII, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 3, "厨单复制到厨单II");
+                        Printer_ESC_POS.PrnTicket(this, null, null, null, null, txtItemTotal + txtItemTotal2 + foot + remarkLine, G.CFG_PrinterCookII, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 3, "厨单复制到厨单II");
                 }
                 if (GetConfigBool(EnumsRes.ConfigKey.kPrintCook1) && prntype == EnumsRes.PrintType.Cook)
                 {
                     if (!GetConfigBool(EnumsRes.ConfigKey.kKitchenOnly) ||
                     G.CFG_PrinterCook != G.CFG_Printer)
-                        Printer_ESC_POS.PrnTicket(this, null, null, null, null, txtItemTotal + txtItemTotal2 + foot + foot4 + remarkLine, G.CFG_Printer, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 2, "厨单复制到收银台");
+                        Printer_ESC_POS.PrnTicket(this, null, null, null, null, txtItemTotal + txtItemTotal2 + foot + remarkLine, G.CFG_Printer, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 2, "厨单复制到收银台");
                 }
                 if (GetConfigBool(EnumsRes.ConfigKey.kPrintCook3) && prntype == EnumsRes.PrintType.Cook2) // 厨单II复制到收银台
                 {
                     if (!GetConfigBool(EnumsRes.ConfigKey.kKitchenOnly) ||
                     G.CFG_PrinterCookII != G.CFG_Printer)
-                        Printer_ESC_POS.PrnTicket(this, null, null, null, null, txtItemTotal + txtItemTotal2 + foot + foot4 + remarkLine, G.CFG_Printer, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 2, "厨单II复制到收银台");
+                        Printer_ESC_POS.PrnTicket(this, null, null, null, null, txtItemTotal + txtItemTotal2 + foot + remarkLine, G.CFG_Printer, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 2, "厨单II复制到收银台");
                 }
                 if (GetConfigBool(EnumsRes.ConfigKey.kPrintBar1) && prntype == EnumsRes.PrintType.Bar) // 酒吧单复制到收银台
                 {
                     if (!GetConfigBool(EnumsRes.ConfigKey.kKitchenOnly) ||
                      G.CFG_PrinterBar != G.CFG_Printer)
-                        Printer_ESC_POS.PrnTicket(this, null, null, null, null, txtItemTotal + txtItemTotal2 + foot + foot4 + remarkLine, G.CFG_Printer, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 2, "酒吧单复制到收银台");
+                        Printer_ESC_POS.PrnTicket(this, null, null, null, null, txtItemTotal + txtItemTotal2 + foot + remarkLine, G.CFG_Printer, "9100", false, false, GetConfigBool(EnumsRes.ConfigKey.kCut), 2, "酒吧单复制到收银台");
                 }
 
             }
@@ -802,10 +800,8 @@ namespace DORVOLIO.Restaurant
             catch { }
             foot2 = 票脚(somethins, foot2);
 
-            string maxString2 = "";
-
             decimal subTotal = Orders_.SubTotal.GetValueOrDefault();
-            string foot = $"{maxString2}{GetConfig(EnumsRes.ConfigKey.kSubTotalLabel)}{subTotal:N2}{Environment.NewLine}";
+            string foot = $"{GetConfig(EnumsRes.ConfigKey.kSubTotalLabel)}{subTotal:N2}{Environment.NewLine}";
             if (GetConfigBool(EnumsRes.ConfigKey.kPrintCallNoInitialing))
             {
                 // The call number is the last three characters of the order ID, so order 12345
@@ -892,9 +888,7 @@ namespace DORVOLIO.Restaurant
             String FONT_SIZE = Printer_ESC_POS.SetFontSize("", 0);
             String BARCODE_START = GS + "H2" + GS + "k" + Chr(73) + Chr(123) + Chr(66);
             String NULL_CHARACTER = Chr(0); // empty character required for correct thermer printing
-            String ESCAPE_CHARACTER = Chr(27);
             String DLE = Chr(16);
-            String SQ2 = Chr(29);
             String invert = Chr(1);
             // Every "!" is removed, including ones in ordinary text.
             String AC = "!";
@@ -905,9 +899,9 @@ namespace DORVOLIO.Restaurant
                 .Replace(FONT_SIZE, "")
                 .Replace(BARCODE_START, "")
                 .Replace(NULL_CHARACTER, "")
-                .Replace(ESCAPE_CHARACTER, "")
+                .Replace(ESC, "")
                 .Replace(DLE, "")
-                .Replace(SQ2, "")
+                .Replace(GS, "")
                 .Replace(invert, "")
                 .Replace(AC, "");
             return commands;

@@ -172,7 +172,7 @@ namespace DORVOLIO.Restaurant
         /// <param name="key"></param>
         public void UpdateConfigInt(EnumsRes.ConfigKey key)
         {
-            SQL_quiry1($"update configWeb set KeyType={(int)1} where keyname= '{key}';");
+            SQL_quiry1($"update configWeb set KeyType={1} where keyname= '{key}';");
         }
         private int ConfigStringToInt(string keyname, int defaultValue, EnumsRes.ConfigKey? key, JToken value)
         {
@@ -271,8 +271,7 @@ namespace DORVOLIO.Restaurant
         }
         public int SetConfig(string keyname, string kevalue)
         {
-            int n = Startup.fsql.Update<configWebLite>().Set(a => a.kevalue, kevalue).Where(a => a.keyname == keyname).ExecuteAffrows();
-            return n;
+            return Startup.fsql.Update<configWebLite>().Set(a => a.kevalue, kevalue).Where(a => a.keyname == keyname).ExecuteAffrows();
         }
         public int SetConfig(EnumsRes.ConfigKey key, string kevalue)
         {
@@ -360,8 +359,7 @@ namespace DORVOLIO.Restaurant
         #region 客户价格
         public List<CusGroupName> GetCusGroupInit()
         {
-            var data = Startup.fsql.Select<CusGroupName>().Where(a => a.CusGroupname != "" && a.CusGroupname != "隐藏").ToList();
-            return data;
+            return Startup.fsql.Select<CusGroupName>().Where(a => a.CusGroupname != "" && a.CusGroupname != "隐藏").ToList();
         }
         public List<CustomerGroupDto> CustomerGroupRefresh(int? PageLimit = null)
         {
@@ -385,8 +383,7 @@ namespace DORVOLIO.Restaurant
         public List<CusGroupName> GetCusGroup()
         {
 
-            var data = Startup.fsql.Select<CusGroupName>().OrderBy(a => a.CusGroupID).ToList();
-            return data;
+            return Startup.fsql.Select<CusGroupName>().OrderBy(a => a.CusGroupID).ToList();
         }
         public long DeleteCusGroupName(int CusGroupID)
         {
@@ -431,8 +428,7 @@ namespace DORVOLIO.Restaurant
         {
             get
             {
-                var res = string.IsNullOrWhiteSpace(appSetting.TicketBAI_API) ? "https://api.tbai.eu:5244" : appSetting.TicketBAI_API;
-                return res;
+                return string.IsNullOrWhiteSpace(appSetting.TicketBAI_API) ? "https://api.tbai.eu:5244" : appSetting.TicketBAI_API;
             }
         }
 
@@ -468,15 +464,13 @@ namespace DORVOLIO.Restaurant
 
         public E_Invoice 查询TicketBAI_不含退单(int OrderID)
         {
-            var obj = Startup.fsql.Select<E_Invoice>().Where(a => a.OrderID == OrderID && a.CustomerName != "Retorno")
+            return Startup.fsql.Select<E_Invoice>().Where(a => a.OrderID == OrderID && a.CustomerName != "Retorno")
                 .OrderByDescending(a => a.ID).First();
-            return obj;
         }
         public List<E_Invoice> 查询TicketBAI(int OrderID)
         {
-            var obj = Startup.fsql.Select<E_Invoice>().Where(a => a.OrderID == OrderID)
+            return Startup.fsql.Select<E_Invoice>().Where(a => a.OrderID == OrderID)
                 .OrderBy(a => a.ID).ToList();
-            return obj;
         }
         public string 查询电子发票EInvoiceUUID(int OrderID)
         {
