@@ -124,7 +124,7 @@ namespace DORVOLIO.Restaurant
 
             Combo1 += "Fecha ".PadRight(23, fill);
             Combo1 += "Factura ".PadRight(w_Type, fill);
-            Combo1 += "Subtotal".PadLeft(10, fill);
+            Combo1 += "Subtotal".PadLeft(w_SubTotal, fill);
             Combo1 += Environment.NewLine;
             Combo1 += sign2;
             foreach (var item in ResReportFullX.ResReport)
@@ -167,7 +167,7 @@ namespace DORVOLIO.Restaurant
                     No += blanks;
                 }
                 Combo1 += No;
-                Combo1 += item.SubTotal.ToString("N2").PadLeft(10, fill);
+                Combo1 += item.SubTotal.ToString("N2").PadLeft(w_SubTotal, fill);
                 Combo1 += Environment.NewLine;
             }
 

@@ -886,7 +886,7 @@ namespace DORVOLIO.Restaurant
             String CASH_DRAWER_PULSE = toAscii.GetString(new byte[] { 28, 112, 1, 0 });
             String LEFT_ALIGNMENT = GS + "!" + Chr(3);
             String FONT_SIZE = Printer_ESC_POS.SetFontSize("", 0);
-            String BARCODE_START = GS + "H2" + GS + "k" + Chr(73) + Chr(123) + Chr(66);
+            String BARCODE_START = GS + "H2" + GS + "k" + Chr(Printer_ESC_POS.BARCODE_CODE128) + Chr(123) + Chr(66);
             String NULL_CHARACTER = Chr(0); // empty character required for correct thermer printing
             String DLE = Chr(16);
             String invert = Chr(1);
