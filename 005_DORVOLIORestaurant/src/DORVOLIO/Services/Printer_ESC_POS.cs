@@ -42,7 +42,7 @@ namespace DORVOLIO.Services
         public static string EOT = Chr(4);
 
         public const string CRLF = "\r\n";
-        public static string Prn_Cut = Chr(29) + "V" + Chr(65) + Chr(49);
+        public static string Prn_Cut = GS + "V" + Chr(CUT_FULL) + Chr(49);
 
         private static string OutputData = "";
 
@@ -126,7 +126,7 @@ namespace DORVOLIO.Services
             if (string.IsNullOrEmpty(Content)) return "";
             // Centers the barcode with ESC a 1. The alignment stays in effect for whatever is
             // printed after it.
-            string res = ESC + "a" + Chr(1);
+            string res = ESC + "a" + Chr(JUSTIFY_CENTER);
             // Code128 payload is the data plus a two-character "{B" prefix (123, 66), so the
             // length byte is Content.Length + 2; a 10-character content sends length 12. Contents
             // longer than 253 characters give a count past one byte.
@@ -209,7 +209,7 @@ namespace DORVOLIO.Services
                 var MaxWidth = 570.0;
                 // Scales every image to a 570-dot width, whether it is larger or smaller. A
                 // 285x100 image scales by 2.0 to 570x200.
-                double scale = (double)(MaxWidth / (double)bitmap.Width);
+                double scale = MaxWidth / bitmap.Width;
                 int xHeight = (int)(bitmap.Height * scale);
                 int xWidth = (int)(bitmap.Width * scale);
                 var dimensions = xWidth * xHeight;
@@ -327,7 +327,7 @@ namespace DORVOLIO.Services
         public static string QrCode(string Content, int size= 5 ,int ec = QR_ECLEVEL_L, int model = QR_MODEL_2,int makemodel=0)
         {
             if (string.IsNullOrEmpty(Content)) return "";
-            string res = ESC + "a" + Chr(1);
+            string res = ESC + "a" + Chr(JUSTIFY_CENTER);
             if (makemodel == 1)
             {
                 Encoding LATIN1 = Encoding.GetEncoding("ISO-8859-1");
@@ -384,15 +384,13 @@ namespace DORVOLIO.Services
         }
         private static string intLowHigh(int input, int length)
         {
-            var maxInput = 256 << (length * 8) - 1;        //# 0 to 256^n-1
-
             string outp = ""; //# empty
             for (int pos = 0; pos <= length - 1; pos++)
             {
                 // Writes the value little-endian, one byte per pass: 300 with length 2 gives 44
                 // then 1.
-                outp += Chr((input % 256));
-                input = Convert.ToInt32(input / 256);
+                outp += Chr(input % 256);
+                input = input / 256;
             }
             return outp;
         }
@@ -422,7 +420,7 @@ namespace DORVOLIO.Services
                     key_name = prnkey.GetSubKeyNames();
                     for (int i = 0; i <= key_name.GetLength(0) - 1; i++)
                     {
-                        prnkey = Registry.LocalMachine.OpenSubKey(@"SYSTEM\CurrentControlSet\Control\DeviceClasses\" + key_name[i].ToString(), true);
+                        prnkey = Registry.LocalMachine.OpenSubKey(@"SYSTEM\CurrentControlSet\Control\DeviceClasses\" + key_name[i], true);
                         if (prnkey.SubKeyCount > 0)
                         {
                             string[] sub_node = null;
@@ -430,9 +428,9 @@ namespace DORVOLIO.Services
                             sub_node = prnkey.GetSubKeyNames();
                             for (int k = 0; k <= sub_node.GetLength(0) - 1; k++)
                             {
-                                if (sub_node[k].ToString().IndexOf(UsbName) != -1)
+                                if (sub_node[k].IndexOf(UsbName) != -1)
                                 {
-                                    string LPTkeyname = prnkey.Name + "\\" + sub_node[k].ToString() + @"\#";
+                                    string LPTkeyname = prnkey.Name + "\\" + sub_node[k] + @"\#";
                                     keys = Registry.GetValue(LPTkeyname, "SymbolicLink", "")?.ToString() ?? "";
                                     SafeFileHandle handleValue2 = null;
                                     try
@@ -710,14 +708,12 @@ namespace DORVOLIO.Services
         /// <returns></returns>
         public static string TransESpos(string strOutputData)
         {
-            string nvLogo = Chr(27); //ñ Ñ ¡ ¿
-
             // Each special character becomes ESC R 7 (Spanish set), then the mapped ASCII
             // character, then ESC R 0 to return to the default set.
-            strOutputData = strOutputData.Replace("ñ", nvLogo + "R" + Chr(7) + "|" + nvLogo + "R" + Chr(0x00));
-            strOutputData = strOutputData.Replace("Ñ", nvLogo + "R" + Chr(7) + @"\" + nvLogo + "R" + Chr(0x00));
-            strOutputData = strOutputData.Replace("¡", nvLogo + "R" + Chr(7) + @"[" + nvLogo + "R" + Chr(0x00));
-            strOutputData = strOutputData.Replace("¿", nvLogo + "R" + Chr(7) + @"]" + nvLogo + "R" + Chr(0x00));
+            strOutputData = strOutputData.Replace("ñ", ESC + "R" + Chr(7) + "|" + ESC + "R" + Chr(0x00));
+            strOutputData = strOutputData.Replace("Ñ", ESC + "R" + Chr(7) + @"\" + ESC + "R" + Chr(0x00));
+            strOutputData = strOutputData.Replace("¡", ESC + "R" + Chr(7) + @"[" + ESC + "R" + Chr(0x00));
+            strOutputData = strOutputData.Replace("¿", ESC + "R" + Chr(7) + @"]" + ESC + "R" + Chr(0x00));
             return strOutputData;
         }
 
@@ -953,7 +949,7 @@ namespace DORVOLIO.Services
         }
         public static string SetFontSize(string CompanyName, int prn_LPTFont)
         {
-            return GS + Chr(33) + Chr(Convert.ToInt32(prn_LPTFont)) + CompanyName + "\r\n" + Chr(29) + Chr(33) + Chr(0);
+            return GS + Chr(33) + Chr(prn_LPTFont) + CompanyName + "\r\n" + GS + Chr(33) + Chr(0);
         }
         public static string SetTextSizeD(int widthMultiplier, int heightMultiplier)
         {
@@ -1038,32 +1034,32 @@ namespace DORVOLIO.Services
 
         public static void Titlebig(string text1)
         {
-            SelectPrintMode((byte)8);// Emphasized + Font A
+            SelectPrintMode(MODE_EMPHASIZED);// Emphasized + Font A
             SetTextSize(1, 2);
-            SetJustification(1);    // Text is Centered
+            SetJustification(JUSTIFY_CENTER);    // Text is Centered
             Text(Trans(text1));
-            SetJustification(0);    // Text is Left Justifie
+            SetJustification(JUSTIFY_LEFT);    // Text is Left Justifie
         }
         public static void Title(string text1)
         {
-            SelectPrintMode((byte)8);// Emphasized + Font A
+            SelectPrintMode(MODE_EMPHASIZED);// Emphasized + Font A
             SetTextSize(1, 1);
-            SetJustification(1);
+            SetJustification(JUSTIFY_CENTER);
             Text(Trans(text1));
-            SelectPrintMode(0);
-            SetJustification(0);
+            SelectPrintMode(MODE_FONT_A);
+            SetJustification(JUSTIFY_LEFT);
         }
 
         public static void Txt(string text1)
         {
             Text(Trans("\\n" + text1));
-            SelectPrintMode(0);
+            SelectPrintMode(MODE_FONT_A);
         }
 
         public static void Total(string text1)
         {
             SetTextSize(2, 2);
-            SetJustification((byte)2);
+            SetJustification(JUSTIFY_RIGHT);
             Text(Trans("\\n" + text1));
             SetJustification();
 
@@ -1077,14 +1073,14 @@ namespace DORVOLIO.Services
 
         public static void FootBig(string text1)
         {
-            SetTextSize((byte)2, (byte)3);
+            SetTextSize(2, 3);
             Text(Trans("\\n" + text1));
         }
 
         public static void TotalMin(string text1)
         {
             SetTextSize(1, 2);
-            SetJustification(2);
+            SetJustification(JUSTIFY_RIGHT);
             Text(Trans("\\n" + text1));
             SetJustification();
 
@@ -1092,7 +1088,7 @@ namespace DORVOLIO.Services
 
         public static void FootCenter(string text1)
         {
-            SetJustification(1);
+            SetJustification(JUSTIFY_CENTER);
             SetTextSize(1, 1);
             Text(Trans("\\n" + text1));
         }
@@ -1199,7 +1195,7 @@ namespace DORVOLIO.Services
                     switch (PrnHead)
                     {
                         case 0:
-                            if (PrnHead1) OutputData += GS + Chr(33) + Chr(Convert.ToInt32(prn_LPTFont)) + CompanyName + CRLF + Chr(29) + Chr(33) + Chr(0);
+                            if (PrnHead1) OutputData += GS + Chr(33) + Chr(prn_LPTFont) + CompanyName + CRLF + GS + Chr(33) + Chr(0);
 
                             if (PrnHead2)
                             {
@@ -1248,7 +1244,7 @@ namespace DORVOLIO.Services
 
                         case 1:
 
-                            if (PrnHead1) OutputData += GS + Chr(33) + Chr(Convert.ToInt32(prn_LPTFont)) + CompanyName + CRLF + Chr(29) + Chr(33) + Chr(0);
+                            if (PrnHead1) OutputData += GS + Chr(33) + Chr(prn_LPTFont) + CompanyName + CRLF + GS + Chr(33) + Chr(0);
 
                             if (PrnHead2)
                             {
@@ -1267,7 +1263,7 @@ namespace DORVOLIO.Services
 
                             break;
                         case 2:
-                            if (PrnHead1) OutputData += GS + Chr(33) + Chr(Convert.ToInt32(prn_LPTFont)) + CompanyName + CRLF + Chr(29) + Chr(33) + Chr(0);
+                            if (PrnHead1) OutputData += GS + Chr(33) + Chr(prn_LPTFont) + CompanyName + CRLF + GS + Chr(33) + Chr(0);
 
                             if (PrnHead2)
                             {
@@ -1322,8 +1318,6 @@ namespace DORVOLIO.Services
                 }
                 OutputData +=Details+ CRLF;
 
-                string ESC = (Chr(27));
-                string ctrl_lf = Chr(10);
                 string ResetPrinter = ESC + "@";
 
                 string prn_End_Lines = "";
@@ -1379,7 +1373,7 @@ namespace DORVOLIO.Services
                 // local printer is skipped.
                 if (Rservice.CloudPrint != null)
                 {
-                    Rservice.CloudPrint.聊天($"‰{"prn"}‰{service.GetConfig(EnumsRes.ConfigKey.ADA501AAAA)}‰{OutputData}‰end");
+                    Rservice.CloudPrint.聊天($"‰prn‰{service.GetConfig(EnumsRes.ConfigKey.ADA501AAAA)}‰{OutputData}‰end");
                 }
                 else 
                 {
