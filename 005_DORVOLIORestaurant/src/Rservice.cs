@@ -172,7 +172,7 @@ namespace DORVOLIO.Restaurant
         /// <param name="key"></param>
         public void UpdateConfigInt(EnumsRes.ConfigKey key)
         {
-            SQL_quiry1($"update configWeb set KeyType={1} where keyname= '{key}';");
+            SQL_quiry1($"update configWeb set KeyType=1 where keyname= '{key}';");
         }
         private int ConfigStringToInt(string keyname, int defaultValue, EnumsRes.ConfigKey? key, JToken value)
         {
