@@ -25,6 +25,17 @@ namespace CsTests
             Dispose();
         }
 
+        /// <summary>Runs the print while the network printer stand-in listens, and gives back the one job it wrote.</summary>
+        async Task<string> PrintedJob(Func<Task> print)
+        {
+            using (new Printers.Printer("127.0.0.1:19100", jobs))
+            {
+                await print();
+                for (int i = 0; i < 100 && !Directory.GetFiles(jobs, "*.prn").Any(); i++) Thread.Sleep(100);
+            }
+            return File.ReadAllText(Directory.GetFiles(jobs, "*.prn").Single(), Encoding.GetEncoding("GB2312"));
+        }
+
         [Fact]
         public async Task A_bill_printed_to_a_network_printer_holds_the_lines_and_the_total()
         {
@@ -33,12 +44,7 @@ namespace CsTests
             int id = S.NewOrUpdate(null, "5", "Mesa 5", null).OrderID;
             Line(id, Product(1, "1", "Paella", 12.5m), 2);
             G.CFG_Printer = "127.0.0.1:19100:48";   // address:port:characters a line
-            using (new Printers.Printer("127.0.0.1:19100", jobs))
-            {
-                await S.打印小票ORDER服务回调(id, EnumsRes.PrintType.AllPrinters, new Rservice.PrintOptions { OrderID = id }, false, (_, _, _) => false);
-                for (int i = 0; i < 100 && !Directory.GetFiles(jobs, "*.prn").Any(); i++) Thread.Sleep(100);
-            }
-            var bill = File.ReadAllText(Directory.GetFiles(jobs, "*.prn").Single(), Encoding.GetEncoding("GB2312"));
+            var bill = await PrintedJob(() => S.打印小票ORDER服务回调(id, EnumsRes.PrintType.AllPrinters, new Rservice.PrintOptions { OrderID = id }, false, (_, _, _) => false));
             Assert.StartsWith("\u001b@", bill);
             Assert.Contains("2   Paella", bill);
             Assert.Contains("12.50 25.00", bill);
@@ -55,12 +61,7 @@ namespace CsTests
             var bill = EnumsRes.PrintType.打印账单211ESC_POS文本生成;
             Line(id, Product(1, "1", "Paella", 12.5m, 1), 2, action: bill.ToString());   // the lines of a ticket carry its type
             G.CFG_Printer = "127.0.0.1:19100:48";
-            using (new Printers.Printer("127.0.0.1:19100", jobs))
-            {
-                await S.PrintIt(bill, id, null, (_, _, _) => false, null);
-                for (int i = 0; i < 100 && !Directory.GetFiles(jobs, "*.prn").Any(); i++) Thread.Sleep(100);
-            }
-            Assert.Contains("Paella", File.ReadAllText(Directory.GetFiles(jobs, "*.prn").Single()));
+            Assert.Contains("Paella", await PrintedJob(() => S.PrintIt(bill, id, null, (_, _, _) => false, null)));
         }
 
         [Fact]
