@@ -18,7 +18,7 @@ Partial Public Class 语言和版本
         ''' <summary>印度</summary>
         Public Shared ReadOnly Property 印度 As 国家名称
             Get
-                Dim _国家名1 As New 国家名称 With {._英文名1 = "india", ._英文缩写1 = "ID", ._中文名1 = "印度"}
+                Dim _国家名1 As New 国家名称 With {._英文名1 = "india", ._英文缩写1 = "IN", ._中文名1 = "印度"}
                 Return _国家名1
             End Get
         End Property
