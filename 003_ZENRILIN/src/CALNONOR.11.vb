@@ -17,6 +17,8 @@ Partial Friend Class CALNONOR
 
                     If _editTarget IsNot Nothing Then
 
+                        Dim oldImage As Image = TryCast(_image, Image)
+
                         _image = Nothing
 
                         ' Cleared on every pass so that links from an earlier render do not carry
@@ -111,6 +113,8 @@ Partial Friend Class CALNONOR
                         End Using
 
                         Me.BackgroundImage = DirectCast(_image, Image)
+
+                        If oldImage IsNot Nothing Then oldImage.Dispose()
 
                     End If
 
