@@ -17,7 +17,7 @@ Partial Friend Class CALNONOR
         _links.Clear()
         Try
             Dim g As Graphics = b.Graphics
-            g.Clip = New Region(New Rectangle(0, 0, Width, Height))
+            g.SetClip(New Rectangle(0, 0, Width, Height))
             g.TextRenderingHint = _textRenderingHint
             If _hitTestCache IsNot Nothing Then
                 Using bmp As Bitmap = RenderTagBitmap()
