@@ -26,7 +26,9 @@ Partial Friend Class CALNONOR
         Dim 参数 As Object()
         ' Closes open inline editors, which are the child controls whose Tag is an Object() array
         ' holding a variable binding value first and a link edit second.
-        For Each 控件 As Control In Me.Controls
+        Dim 控件列表(Me.Controls.Count - 1) As Control
+        Me.Controls.CopyTo(控件列表, 0)
+        For Each 控件 As Control In 控件列表
             If 控件.Tag Is Nothing Then Continue For
             If 控件.Tag.GetType.IsArray = False Then Continue For
             参数 = DirectCast(控件.Tag, Object())
