@@ -28,10 +28,11 @@ Partial Friend Class CALNONOR
                 If _updateMode = 更新方式.手动 Then
                     Bindings.Register(bind)
                 End If
-                ' Skipped when parsing or setting throws, since the exception is swallowed.
+                ' Skipped when parsing or setting throws; the error is shown to the user instead.
                 RaiseEvent 完成变量编辑(CType(a(1), CT图形图像.彩色文字图像.链接编辑))
             End If
         Catch ex As Exception
+            Global.System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub
 
