@@ -29,12 +29,13 @@ Partial Friend Class CALNONOR
                 ElseIf m = "" Then
                     CType(v.Member, FieldInfo).SetValue(v.Target, Convert.ChangeType(CallByName(source, "", CallType.Get), CType(v.Member, FieldInfo).FieldType))
                 ElseIf k IsNot Nothing Then
-                    ' A failed property lookup or conversion is swallowed here, so the edit still
-                    ' completes and the event is raised with the target unchanged.
+                    ' A failed property lookup or conversion goes on to the outer Catch, so the
+                    ' edit does not complete and the event is not raised.
                     Try
                         Dim n As Object = source.GetType().GetProperty(CStr(k.LinkMember)).GetValue(source, Nothing)
                         CType(v.Member, FieldInfo).SetValue(v.Target, Convert.ChangeType(n, CType(v.Member, FieldInfo).FieldType))
                     Catch ex As Exception
+                        Throw
                     End Try
                 End If
             Else
@@ -50,6 +51,7 @@ Partial Friend Class CALNONOR
                         Dim p As Object = source.GetType().GetProperty(CStr(k.LinkMember)).GetValue(source, Nothing)
                         CType(v.Member, PropertyInfo).SetValue(v.Target, Convert.ChangeType(p, CType(v.Member, PropertyInfo).PropertyType), Nothing)
                     Catch ex As Exception
+                        Throw
                     End Try
                 End If
             End If
@@ -84,9 +86,10 @@ Partial Friend Class CALNONOR
     End Sub
 
     Private Sub OnControlAdded(sender As Object, e As ControlEventArgs)
-        ' Re-hooks the parent so that newly added children and their descendants get the same
+        ' Hooks the newly added child so that it and its descendants get the same
         ' handlers and Tag.
-        HookControlEvents(CType(sender, Control))
+        e.Control.Tag = CType(sender, Control).Tag
+        HookControlEvents(e.Control)
     End Sub
 
     Private Sub OnHostEvent(sender As Object, e As EventArgs)
