@@ -85,6 +85,10 @@ Partial Friend Class CALNONOR
             Set(value As 变量)
                 For Each variable As 变量 In Me.InnerList
                     If variable.名称.ToLower = 名称.ToLower Then
+                        Dim index As Integer = Me.InnerList.IndexOf(variable)
+                        RemoveHandler variable.Update, AddressOf Me.OnVariableChanged
+                        Me.InnerList.Item(index) = value
+                        AddHandler value.Update, AddressOf Me.OnVariableChanged
                         RaiseEvent ValueChanged()
                         Exit For
                     End If
