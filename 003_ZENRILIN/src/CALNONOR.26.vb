@@ -85,21 +85,27 @@ Namespace ZENRILIN
                 Try
                     Dim 字段集合 As FieldInfo() = SessionContext.Run(SingletonHolder018.Run(实例, SingletonHolder018.Slot01), BindingFlags.IgnoreCase Or BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic, SessionContext.Primary)
                     For Each 字段 As FieldInfo In 字段集合
-                        ' Only fields whose names are in _ignoredPropertyNames are bound; the list
-                        ' selects them rather than leaving them out.
-                        If _ignoredPropertyNames.Contains(SceneGraph.Run(SceneGraph.Run(字段, SceneGraph.Named), SceneGraph.Cached)) Then
-                            If Not TypeChecker.Run(SingletonHolder018.Run(字段, SingletonHolder018.Slot06), TypeChecker.Check01) Then
-                                ' Fields pass True as the fourth argument, and properties pass
-                                ' False.
-                                SelfInstanceHolder033.Run(AmberHolder.Run(Me, AmberHolder.Default), New Value(实例, 字段, FieldValueGetter.Run(字段, 实例, FieldValueGetter.Reader), True, TypeChecker.Run(SingletonHolder018.Run(字段, SingletonHolder018.Slot06), TypeChecker.Check02), TypeChecker.Run(SingletonHolder018.Run(字段, SingletonHolder018.Slot06), TypeChecker.Check03), SceneGraph.Run(SingletonHolder018.Run(字段, SingletonHolder018.Slot06), SceneGraph.Shared) = SlotHolder107.Run(32406, SlotHolder107.Decoder)), SelfInstanceHolder033.Instance03)
+                        Try
+                            ' Only fields whose names are in _ignoredPropertyNames are bound; the list
+                            ' selects them rather than leaving them out.
+                            If _ignoredPropertyNames.Contains(SceneGraph.Run(SceneGraph.Run(字段, SceneGraph.Named), SceneGraph.Cached)) Then
+                                If Not TypeChecker.Run(SingletonHolder018.Run(字段, SingletonHolder018.Slot06), TypeChecker.Check01) Then
+                                    ' Fields pass True as the fourth argument, and properties pass
+                                    ' False.
+                                    SelfInstanceHolder033.Run(AmberHolder.Run(Me, AmberHolder.Default), New Value(实例, 字段, FieldValueGetter.Run(字段, 实例, FieldValueGetter.Reader), True, TypeChecker.Run(SingletonHolder018.Run(字段, SingletonHolder018.Slot06), TypeChecker.Check02), TypeChecker.Run(SingletonHolder018.Run(字段, SingletonHolder018.Slot06), TypeChecker.Check03), SceneGraph.Run(SingletonHolder018.Run(字段, SingletonHolder018.Slot06), SceneGraph.Shared) = SlotHolder107.Run(32406, SlotHolder107.Decoder)), SelfInstanceHolder033.Instance03)
+                                End If
                             End If
-                        End If
+                        Catch ex As Exception
+                        End Try
                     Next
                     Dim 属性集合 As PropertyInfo() = InstanceHolder78.Run(SingletonHolder018.Run(实例, SingletonHolder018.Slot01), BindingFlags.IgnoreCase Or BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic, InstanceHolder78.Instance01)
                     For Each 属性 As PropertyInfo In 属性集合
-                        If _ignoredPropertyNames.Contains(SceneGraph.Run(SceneGraph.Run(属性, SceneGraph.Named), SceneGraph.Cached)) Then
-                            SelfInstanceHolder033.Run(AmberHolder.Run(Me, AmberHolder.Default), New Value(实例, 属性, SingletonHolder074.Run(属性, 实例, Nothing, SingletonHolder074.Slot01), False, TypeChecker.Run(SingletonHolder018.Run(属性, SingletonHolder018.Slot02), TypeChecker.Check02), TypeChecker.Run(SingletonHolder018.Run(属性, SingletonHolder018.Slot02), TypeChecker.Check03), SceneGraph.Run(SingletonHolder018.Run(属性, SingletonHolder018.Slot02), SceneGraph.Shared) = SlotHolder107.Run(32406, SlotHolder107.Decoder)), SelfInstanceHolder033.Instance03)
-                        End If
+                        Try
+                            If _ignoredPropertyNames.Contains(SceneGraph.Run(SceneGraph.Run(属性, SceneGraph.Named), SceneGraph.Cached)) Then
+                                SelfInstanceHolder033.Run(AmberHolder.Run(Me, AmberHolder.Default), New Value(实例, 属性, SingletonHolder074.Run(属性, 实例, Nothing, SingletonHolder074.Slot01), False, TypeChecker.Run(SingletonHolder018.Run(属性, SingletonHolder018.Slot02), TypeChecker.Check02), TypeChecker.Run(SingletonHolder018.Run(属性, SingletonHolder018.Slot02), TypeChecker.Check03), SceneGraph.Run(SingletonHolder018.Run(属性, SingletonHolder018.Slot02), SceneGraph.Shared) = SlotHolder107.Run(32406, SlotHolder107.Decoder)), SelfInstanceHolder033.Instance03)
+                            End If
+                        Catch ex As Exception
+                        End Try
                     Next
                 Catch ex As Exception
                 End Try
