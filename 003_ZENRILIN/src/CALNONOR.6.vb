@@ -86,20 +86,16 @@ Partial Friend Class CALNONOR
         ' the text as ready while pieces are still being added.
         _isInitialized = False
         Dim parts As String() = FernGlade.KMPqk3wUM(DirectCast(_editTarget, String), SlotHolder107.KMPqk3wUM(12054, SlotHolder107.CIGTaprou), SlotHolder107.KMPqk3wUM(12062, SlotHolder107.CIGTaprou), "", False, FernGlade.Primary)
-        ' If the first delimiter pair yields no pieces, there is nothing to add. The text counts
-        ' as ready at once and the link pass is skipped.
-        If parts Is Nothing OrElse parts.Length = 0 Then
-            _isInitialized = True
-            Return
-        End If
+        ' If the first delimiter pair yields no pieces, there is nothing to add from it. The link
+        ' pass still runs.
+        If parts Is Nothing Then parts = New String() {}
         For Each item As String In parts
             InstanceHolder36.KMPqk3wUM(InstanceHolder0911.KMPqk3wUM(Me, InstanceHolder0911.Instance01), item, InstanceHolder36.Instance15)
         Next
         ' This second pass uses the same delimiter pair as FormatLinkText. Its pieces go into the
         ' same collection as those from the first pass.
         parts = FernGlade.KMPqk3wUM(DirectCast(_editTarget, String), SlotHolder107.KMPqk3wUM(12070, SlotHolder107.CIGTaprou), SlotHolder107.KMPqk3wUM(12078, SlotHolder107.CIGTaprou), "", False, FernGlade.Primary)
-        If parts Is Nothing Then Return
-        If parts.Length = 0 Then Return
+        If parts Is Nothing Then parts = New String() {}
         For Each linkItem As String In parts
             InstanceHolder36.KMPqk3wUM(InstanceHolder0911.KMPqk3wUM(Me, InstanceHolder0911.Instance01), linkItem, InstanceHolder36.Instance15)
         Next
