@@ -78,10 +78,11 @@ Partial Friend Class CALNONOR
                     ' Polled every 100 ms, so the delayed hover comes 800 to 900 ms after the
                     ' pointer settles on an item.
                     If _hoverTimer.ElapsedMilliseconds >= 800 Then
-                        If _activeHoverInfo IsNot Nothing Then
+                        Dim 当前信息 As CALNONOR.悬停信息 = _activeHoverInfo
+                        If 当前信息 IsNot Nothing Then
                             ' Invoke runs RaiseHovers on the control's thread, because this loop
                             ' runs on another one.
-                            Me.Invoke(New CALNONOR.RaiseEvent_Hovers(AddressOf RaiseHovers), New Object() {_activeHoverInfo})
+                            Me.Invoke(New CALNONOR.RaiseEvent_Hovers(AddressOf RaiseHovers), New Object() {当前信息})
                         End If
                     End If
                 Catch ex As Exception
