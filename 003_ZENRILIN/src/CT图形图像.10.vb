@@ -11,7 +11,7 @@ Partial Friend Class CT图形图像
         If 模糊量 > 100 Then 模糊量 = 100
         Dim bmd As New System.Drawing.Imaging.BitmapData
 
-        bmd = b.LockBits(New Rectangle(0, 0, b.Width, b.Height), Imaging.ImageLockMode.WriteOnly, PixelFormat.Format32bppArgb)
+        bmd = b.LockBits(New Rectangle(0, 0, b.Width, b.Height), Imaging.ImageLockMode.ReadWrite, PixelFormat.Format32bppArgb)
         Dim bvb As Byte()
         Try
             ' VB array bounds are inclusive, so this holds Stride*Height+1 bytes. Both copies move
