@@ -41,6 +41,7 @@ Partial Friend Class CT图形图像
         Try
             ' The bound keeps i+bytesPerPixel-1 inside the buffer. The byte at i+3 (alpha in 32bpp
             ' formats) is never changed.
+            If bytesPerPixel < 1 Then Exit Sub
             For i As Integer = 0 To pixelBytes.Length - bytesPerPixel Step bytesPerPixel
                 Try
                     sumB = CInt(pixelBytes(i)) + amount
@@ -124,9 +125,9 @@ Partial Friend Class CT图形图像
         Dim rowOffset = 0
         Try
             '增加行
-            rowOffset = (pt.Y * bytesPerPixel)
+            rowOffset = (pt.Y * bytesPerPixel * width)
             '增加列
-            colOffset = (pt.X * bytesPerPixel * width)
+            colOffset = (pt.X * bytesPerPixel)
             '如果增加的数据长度在范围内
             If colOffset + rowOffset <= DirectCast(data, Array).Length - bytesPerPixel Then
                 ' The byte at offset+3 becomes alpha and the byte at offset+0 becomes blue.
