@@ -18,7 +18,7 @@ Partial Class CT图形图像
             ' Locking as Format32bppArgb gives four bytes per pixel whatever the source format is,
             ' so every pixel carries an alpha byte.
             bmpData = B.LockBits(New Rectangle(0, 0, Width, Height), System.Drawing.Imaging.ImageLockMode.[ReadOnly], System.Drawing.Imaging.PixelFormat.Format32bppArgb)
-            Dim bmpPixels() As Byte = New Byte(bmpData.Stride * bmpData.Height) {}
+            Dim bmpPixels() As Byte = New Byte(bmpData.Stride * bmpData.Height - 1) {}
             System.Runtime.InteropServices.Marshal.Copy(bmpData.Scan0, bmpPixels, 0, bmpPixels.Length)
             Dim optionFuzzy As Single = Fuzzy
             ' Fuzzy is clamped to 0..1, so out-of-range values cannot give a negative threshold or
