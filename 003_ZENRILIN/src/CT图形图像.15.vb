@@ -12,12 +12,12 @@ Friend Partial Class CT图形图像
             ' affect matching.
             Text = S.Trim().ToUpper().Replace(" ", "")
             If Text.Contains("宽=") Then
-                Text = Text.Substring(Text.IndexOf("宽=") + 5)
+                Text = Text.Substring(Text.IndexOf("宽=") + 2)
                 If Text.Contains("|=") Then
                     '获取宽
                     W = Text.Substring(0, Text.IndexOf("|="))
                     '获取高
-                    H = Text.Substring(Text.IndexOf("|=") + 1)
+                    H = Text.Substring(Text.IndexOf("|=") + 2)
                     If H.Contains("|=") Then
                         H = H.Substring(0, H.IndexOf("|="))
                     End If
@@ -46,7 +46,7 @@ Friend Partial Class CT图形图像
                 Dim Text As String
                 Text = S.ToUpper().Replace(" ", "")
                 If Text.Contains("C彩色文字图片") Then
-                    Text = S.Substring(5)
+                    Text = S.Substring(7)
                     If Text.Contains("|=") Then
                         Text = Text.Substring(0, Text.IndexOf("|="))
                     End If
