@@ -18,14 +18,14 @@ Partial Friend Class CT图形图像
                                 ' Without a comma, wINI(1) throws; the inner Catch then returns an
                                 ' image link with Source still empty.
                                 Dim wINI() As String = aStr.Split(","c)
-                                .Source = Mid(wINI(0), 8)
+                                .Source = Mid(wINI(0), 9)
                                 .Description = Trim(wINI(1))
                                 If UCase(.Description).StartsWith("<IMG />") Then
-                                    .Description = Mid(.Description, 7)
+                                    .Description = Mid(.Description, 8)
                                 End If
                                 .Title = GetLinktip(wINI)
                             Else
-                                .Source = Trim(Mid(aStr, 8))
+                                .Source = Trim(Mid(aStr, 9))
                             End If
                         End With
                     End If
@@ -62,7 +62,7 @@ Partial Friend Class CT图形图像
             End Try
         End Function
         ''' <summary>
-        ''' Unlike _GetLinkImg, this also fills Picture and reads the source from character 9.
+        ''' Unlike _GetLinkImg, this also fills Picture.
         ''' </summary>
         Private Function _GetLinksImg(ByVal S As String) As 图像链接
             Dim wIMG As 图像链接
@@ -85,7 +85,7 @@ Partial Friend Class CT图形图像
                                 .Picture = 找到当前项目中的资源(.Source)
                                 .Description = Trim(wINI(1))
                                 If UCase(.Description).StartsWith("<IMG />") Then
-                                    .Description = Mid(.Description, 7)
+                                    .Description = Mid(.Description, 8)
                                 End If
                                 ' _GetLinesImg receives every comma field, including the source
                                 ' and description fields.
