@@ -99,9 +99,9 @@ Partial Class CT图形图像
                 ' Spaces and parentheses are stripped first, so "颜色(1, 2, 3);" and "颜色1,2,3;"
                 ' normalize to the same string.
                 Dim S0 As String = S.Trim.ToUpper.Replace(" ", "").Replace(" ", "").Replace("(", "").Replace(")", "")
-                If S0.StartsWith("颜色") AndAlso S0.EndsWith(";") AndAlso S0.Split(","c).Length = 3 OrElse S0.Split(","c).Length = 4 Then
+                If S0.StartsWith("颜色") AndAlso S0.EndsWith(";") AndAlso (S0.Split(","c).Length = 3 OrElse S0.Split(","c).Length = 4) Then
 
-                    S0 = S0.Substring(6)
+                    S0 = S0.Substring(2, S0.Length - 3)
 
                     ' Only three or four comma parts are accepted, and each must pass IsNumeric.
                     Select Case S0.Split(","c).Length
