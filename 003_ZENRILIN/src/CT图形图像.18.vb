@@ -13,8 +13,8 @@ Partial Friend Class CT图形图像
                 ' Spaces, line breaks and the "</@" marker are removed first, so "255, 0, 0" and
                 ' "255,0,0" split the same way.
                 Dim 内容 = S.Trim.ToLower.Replace(" ", "").Replace(" ", "").Replace(vbCrLf, "").Replace("</@", "")
-                If 内容.StartsWith("RGB(") AndAlso 内容.EndsWith(")") AndAlso 内容.Split({","c}).Length = 3 OrElse 内容.Split({","c}).Length = 4 Then
-                    内容 = 内容.Substring(6)
+                If 内容.StartsWith("rgb(") AndAlso 内容.EndsWith(")") AndAlso (内容.Split({","c}).Length = 3 OrElse 内容.Split({","c}).Length = 4) Then
+                    内容 = 内容.Substring(4, 内容.Length - 5)
                     Dim 列表 = 内容.Split({","c})
                     Select Case 列表.Length
                         Case 3
@@ -76,7 +76,7 @@ Partial Friend Class CT图形图像
         '</Link>
         Private Function _IsLinkEnd(S As String) As Boolean
             Try
-                Return S.Trim.ToLower = "</Link>"
+                Return S.Trim.ToLower = "</link>"
             Catch ex As Exception
                 Return False
             End Try
