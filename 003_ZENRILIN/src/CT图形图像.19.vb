@@ -71,7 +71,7 @@ Namespace ZENRILIN
                     ' The first match wins; later items with the same text are never returned.
                     For Each Item As 数值调整 In ChValueList
                         If Item.Suffix IsNot Nothing Then
-                            If Item.Suffix.ToString = ss数组(0).Trim Then
+                            If Item.Suffix.ToString = ss数组(1).Trim Then
                                 Return Item
                             End If
                         End If
