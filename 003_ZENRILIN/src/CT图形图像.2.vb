@@ -16,15 +16,11 @@ Namespace ZENRILIN
                         gfx.Clip = New Region(New Rectangle(0, 0, e, g))
 
                         Dim scale As Double = 1
-                        ' When both sides overflow, the scale comes from the longer side. For
+                        ' When both sides overflow, the scale comes from the tighter ratio. For
                         ' example, 400x200 into 100x100 gives scale 0.25, drawn at 100x50 with
                         ' offsetY 25.
                         If CInt(b.Width) > e AndAlso CInt(b.Height) > g Then
-                            If CInt(b.Width) > CInt(b.Height) Then
-                                scale = e / CInt(b.Width)
-                            Else
-                                scale = g / CInt(b.Height)
-                            End If
+                            scale = Math.Min(e / CInt(b.Width), g / CInt(b.Height))
                         ElseIf CInt(b.Width) > e AndAlso CInt(b.Height) <= g Then
                             scale = e / CInt(b.Width)
                         ElseIf CInt(b.Width) <= e AndAlso CInt(b.Height) > g Then
@@ -97,9 +93,13 @@ Namespace ZENRILIN
                         ' This line closes the outline back to the start of the first arc.
                         path.AddLine(New Point(0, b.Height - e \ 2 - 1), New Point(0, e \ 2))
 
-                        gfx.FillPath(New SolidBrush(g), path)
+                        Using fillBrush As New SolidBrush(g)
+                            gfx.FillPath(fillBrush, path)
+                        End Using
 
-                        gfx.DrawPath(New Pen(i), path)
+                        Using outlinePen As New Pen(i)
+                            gfx.DrawPath(outlinePen, path)
+                        End Using
 
                     Finally
                         If path IsNot Nothing Then path.Dispose()
