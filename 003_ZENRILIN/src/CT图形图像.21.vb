@@ -65,13 +65,16 @@ Partial Friend Class CT图形图像
             Try
                 If Code.Contains("ARGB(") Then
                     If Code.Split(","c).Length >= 3 Then
-                        Dim s = Mid(Code, 6).Split(","c)
+                        Dim t As String = Mid(Code, 6)
+                        If t.Contains(")") Then t = t.Substring(0, t.IndexOf(")"))
+                        Dim s = t.Split(","c)
+                        Dim o As Integer = If(s.Length >= 4, 1, 0)
                         For i As Integer = 0 To 2 Step 1
-                            If Not IsNumeric(s(i)) Then Return Color.Empty
+                            If Not IsNumeric(s(i + o)) Then Return Color.Empty
                         Next
                         ' An out-of-range component makes FromArgb throw, so the Catch returns
                         ' Color.Empty.
-                        Return Color.FromArgb(255, Convert.ToInt32(s(0)), Convert.ToInt32(s(1)), Convert.ToInt32(s(2)))
+                        Return Color.FromArgb(255, Convert.ToInt32(s(o)), Convert.ToInt32(s(o + 1)), Convert.ToInt32(s(o + 2)))
                     End If
                     Return Color.Empty
                 Else
