@@ -38,19 +38,24 @@ Partial Class CT图形图像
 
     '☆☆☆---=创建背景效果-！！！---========================================================================================================================================================================================================================================================
     Friend Shared Function CreateGradientBitmap(ByVal rect As Size, ByVal radius As Integer, ByVal left_Color As Color, ByVal right_Color As Color, ByVal border_Color As Color, Optional ByVal borderWidth As Integer = 1) As Bitmap
+        Dim result As Bitmap = Nothing
         Try
-            Dim result As Bitmap = New Bitmap(rect.Width, rect.Height)
+            result = New Bitmap(rect.Width, rect.Height)
             Using g As Graphics = Graphics.FromImage(result)
                 g.SetClip(New Region(New Rectangle(0, 0, rect.Width, rect.Height)), CombineMode.Replace)
                 g.SmoothingMode = SmoothingMode.HighQuality
                 Using path As GraphicsPath = New GraphicsPath()
-                    path.AddArc(New Rectangle(0, 0, radius, radius), 180, 90)
-                    path.AddLine(New Point(radius \ 2, 0), New Point(rect.Width - radius \ 2, 0))
-                    path.AddArc(New Rectangle(rect.Width - radius - 1, 0, radius, radius), -90, 90)
-                    path.AddLine(New Point(rect.Width - 1, radius \ 2), New Point(rect.Width - 1, rect.Height - radius \ 2))
-                    path.AddArc(New Rectangle(rect.Width - radius - 1, rect.Height - radius - 1, radius, radius), 0, 90)
-                    path.AddArc(New Rectangle(0, rect.Height - radius - 1, radius, radius), 90, 90)
-                    path.AddLine(New Point(0, rect.Height - radius \ 2 - 1), New Point(0, radius \ 2))
+                    If radius = 0 Then
+                        path.AddRectangle(New Rectangle(0, 0, rect.Width, rect.Height))
+                    Else
+                        path.AddArc(New Rectangle(0, 0, radius, radius), 180, 90)
+                        path.AddLine(New Point(radius \ 2, 0), New Point(rect.Width - radius \ 2, 0))
+                        path.AddArc(New Rectangle(rect.Width - radius - 1, 0, radius, radius), -90, 90)
+                        path.AddLine(New Point(rect.Width - 1, radius \ 2), New Point(rect.Width - 1, rect.Height - radius \ 2))
+                        path.AddArc(New Rectangle(rect.Width - radius - 1, rect.Height - radius - 1, radius, radius), 0, 90)
+                        path.AddArc(New Rectangle(0, rect.Height - radius - 1, radius, radius), 90, 90)
+                        path.AddLine(New Point(0, rect.Height - radius \ 2 - 1), New Point(0, radius \ 2))
+                    End If
                     ' The gradient runs top to bottom, with left_Color on row 0 and right_Color at
                     ' rect.Height, whatever the parameter names suggest.
                     Using brush As LinearGradientBrush = New LinearGradientBrush(New Point(0, 0), New Point(0, rect.Height), left_Color, right_Color)
@@ -70,6 +75,7 @@ Partial Class CT图形图像
         Catch
             ' A zero or negative size makes the Bitmap constructor throw, and the caller then gets
             ' a 1x1 blank image, which it must dispose like a normal result.
+            If result IsNot Nothing Then result.Dispose()
             Return New Bitmap(1, 1)
         End Try
     End Function
