@@ -15,7 +15,7 @@ Partial Class CT图形图像
         Try
             Dim bit As New Bitmap(大小.Width, 大小.Height)
             Using g As Graphics = Graphics.FromImage(bit)
-                g.Clip = New Region(New Rectangle(0, 0, 大小.Width, 大小.Height))
+                g.SetClip(New Rectangle(0, 0, 大小.Width, 大小.Height))
                 g.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
                 Using path As New Drawing2D.GraphicsPath
                     path.AddLine(New Point(0, 0), New Point(大小.Width - 1, 0))
