@@ -13,7 +13,7 @@ Partial Class CT图形图像
             Dim result As New Bitmap(imageSize.Width, imageSize.Height)
             canvas = Graphics.FromImage(result)
             Try
-                canvas.Clip = New Region(New Rectangle(0, 0, imageSize.Width, imageSize.Height))
+                canvas.SetClip(New Rectangle(0, 0, imageSize.Width, imageSize.Height))
                 canvas.SmoothingMode = SmoothingMode.HighQuality
                 shapePath = New GraphicsPath
                 Try
