@@ -14,7 +14,9 @@ Partial Friend Class CT图形图像
             Dim reg As New Bitmap(b.Width, b.Height)
             Dim efg As Graphics = Graphics.FromImage(reg)
             Try
-                efg.Clip = New Region(New Rectangle(0, 0, b.Width, b.Height))
+                Using clipReg As New Region(New Rectangle(0, 0, b.Width, b.Height))
+                    efg.Clip = clipReg
+                End Using
                 efg.SmoothingMode = (SmoothingMode.HighQuality)
 
                 Dim e1 As New Drawing2D.GraphicsPath
