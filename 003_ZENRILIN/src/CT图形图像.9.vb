@@ -17,8 +17,8 @@ Namespace ZENRILIN
 			End If
 
 			Dim BD As New BitmapData
-			BD = b.LockBits(New Rectangle(0, 0, b.Width, b.Height), Drawing.Imaging.ImageLockMode.WriteOnly, Drawing.Imaging.PixelFormat.Format32bppArgb)
-			Dim 字节 As Byte() = New Byte(BD.Stride * BD.Height) {}
+			BD = b.LockBits(New Rectangle(0, 0, b.Width, b.Height), Drawing.Imaging.ImageLockMode.ReadWrite, Drawing.Imaging.PixelFormat.Format32bppArgb)
+			Dim 字节 As Byte() = New Byte(BD.Stride * BD.Height - 1) {}
 			'计算需要修改的字节长度，4位代表透明度、红色、绿色、蓝色(32-bits)，3位代表(24-bits)
 			Dim 修改低字节 As Integer = CInt(BD.Stride / BD.Width)
 			Marshal.Copy(BD.Scan0, 字节, 0, 字节.Length)
