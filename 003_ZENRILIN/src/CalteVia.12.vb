@@ -10,6 +10,7 @@ Partial Public Class CalteVia
     Private Function CheckRateLimit(ByVal myAPIMehods_Instance As APIMehods, ByVal 请求的API As String) As Boolean
         Try
             Dim 返回值 As Boolean = False
+            Dim 已找到 As Boolean = False
 
             ' A zero interval disables the check, and no time is logged.
             If myAPIMehods_Instance.CallIntervalLimit = 0UI Then Return False
@@ -20,8 +21,9 @@ Partial Public Class CalteVia
                     ' later is too fast.
                     If DateDiff(DateInterval.Second, 记录.RequestTime, Now) < myAPIMehods_Instance.CallIntervalLimit Then
                         返回值 = True
-                        记录.RequestTime = Now
                     End If
+                    记录.RequestTime = Now
+                    已找到 = True
                     ' Only the first matching record is checked.
                     Exit For
                 End If
@@ -30,7 +32,7 @@ Partial Public Class CalteVia
             Dim 新记录 As New IP请求时间
             新记录.ClientAddress = 请求的API
             新记录.RequestTime = Now
-            If myAPIMehods_Instance.RequestTimes.Count < Integer.MaxValue Then
+            If Not 已找到 AndAlso myAPIMehods_Instance.RequestTimes.Count < Integer.MaxValue Then
                 myAPIMehods_Instance.RequestTimes.Add(新记录)
             End If
 
