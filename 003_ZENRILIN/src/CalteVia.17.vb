@@ -19,7 +19,7 @@ Namespace ZENRILIN
                         Dim api As WebAPI = _webApis(apiIndex)
                         .Add(String.Format("API{0}名称:{1}", apiIndex + 1, api.ToString()))
                         For methodIndex As Integer = 0 To api._methods.Count - 1
-                            .Add(String.Format("API{0}使用方法{1}", methodIndex + 1, api._methods(methodIndex).ToString()))
+                            .Add(String.Format("API{0}使用方法{1}", apiIndex + 1, api._methods(methodIndex).ToString()))
                             .Add("")
                         Next
                     Next
@@ -30,7 +30,7 @@ Namespace ZENRILIN
                         .Add(String.Format("操作系统:{0} {1}", My.Computer.Info.OSFullName, My.Computer.Info.OSVersion))
                         .Add(String.Concat("CPU:", 硬件信息.获取硬件信息(硬件信息.硬件选择.CPU处理器)(0)))
                         Dim cpus As List(Of String) = 硬件信息.获取硬件信息(硬件信息.硬件选择.CPU处理器)
-                        For cpuIndex As Integer = 0 To cpus.Count - 1
+                        For cpuIndex As Integer = 1 To cpus.Count - 1
                             .Add(String.Concat("CPU:", cpus(cpuIndex)))
                         Next
                         .Add(String.Concat("内存:", ZENRILIN.神扩展.神扩展.转换容量单位(My.Computer.Info.TotalPhysicalMemory, False)))
