@@ -129,11 +129,11 @@ Partial Public Class CalteVia
 				If 对象实例 IsNot Nothing Then
 
 					If TypeOf 对象实例 Is String Then
-						nQwIrrToMvoKositMan.KMPqk3wUM(SpruceHolder2.KMPqk3wUM(Me, SpruceHolder2.[Default]), BravoHolder.KMPqk3wUM(IntOps.KMPqk3wUM(SpamFilter.KMPqk3wUM(Me, 宿主对象名称, 方法名称, SpamFilter.Primary), IntOps.Alternate), BravoHolder.Cached), 客户端标识, 通道编号, nQwIrrToMvoKositMan.Slot01)
+						nQwIrrToMvoKositMan.KMPqk3wUM(SpruceHolder2.KMPqk3wUM(Me, SpruceHolder2.[Default]), BravoHolder.KMPqk3wUM(IntOps.KMPqk3wUM(对象实例, IntOps.Alternate), BravoHolder.Cached), 客户端标识, 通道编号, nQwIrrToMvoKositMan.Slot01)
 					Else
 						' Any value other than a String must be a Byte(). Otherwise the cast
 						' throws and the error is logged below.
-						nQwIrrToMvoKositMan.KMPqk3wUM(SpruceHolder2.KMPqk3wUM(Me, SpruceHolder2.[Default]), CType(SpamFilter.KMPqk3wUM(Me, 宿主对象名称, 方法名称, SpamFilter.Primary), Byte()), 客户端标识, 通道编号, nQwIrrToMvoKositMan.Slot01)
+						nQwIrrToMvoKositMan.KMPqk3wUM(SpruceHolder2.KMPqk3wUM(Me, SpruceHolder2.[Default]), CType(对象实例, Byte()), 客户端标识, 通道编号, nQwIrrToMvoKositMan.Slot01)
 					End If
 
 				End If
