@@ -26,7 +26,7 @@ Public Sub New()
             _statistics = New List(Of 统计KeyValue)
             _configFilePath = AppDomain.CurrentDomain.BaseDirectory
             If _configFilePath.Contains("Flies\") Then
-                _configFilePath = _configFilePath.Substring(0, _configFilePath.LastIndexOf("Flies\") + 1)
+                _configFilePath = _configFilePath.Substring(0, _configFilePath.LastIndexOf("Flies\"))
                 统计应答()
             End If
 End Sub
@@ -52,7 +52,7 @@ Public Sub New(ByVal 标识符 As String)
             _hostName = 标识符
             _configFilePath = AppDomain.CurrentDomain.BaseDirectory
             If _configFilePath.Contains("Flies\") Then
-                _configFilePath = _configFilePath.Substring(0, _configFilePath.LastIndexOf("Flies\") + 1)
+                _configFilePath = _configFilePath.Substring(0, _configFilePath.LastIndexOf("Flies\"))
                 统计应答()
             End If
         End Sub
