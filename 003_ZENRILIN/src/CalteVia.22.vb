@@ -13,9 +13,9 @@ Partial Public Class CalteVia
             ' Nothing.
             If b.Contains("#!") Then
                 Me.Key2 = b.Substring(0, b.IndexOf("#!"))
-                ' Value2 starts one character after the start of the first "#!", so it keeps the
-                ' "!". For example, "a#!b" gives Key2 "a" and Value2 "!b".
-                Me.Value2 = b.Substring(b.IndexOf("#!") + 1)
+                ' Value2 starts right after the first "#!". For example, "a#!b" gives Key2 "a" and
+                ' Value2 "b".
+                Me.Value2 = b.Substring(b.IndexOf("#!") + 2)
             End If
         End Sub
     End Class
@@ -163,14 +163,14 @@ Partial Public Class CalteVia
         Public ReadOnly Property IP As String
             Get
                 If _context Is Nothing Then Return ""
-                Return _context.Request.RemoteEndPoint.ToString.Split(CStr(":").ToArray)(0)
+                Return _context.Request.RemoteEndPoint.Address.ToString
             End Get
         End Property
 
         Public ReadOnly Property 端口 As String
             Get
                 If Not _context Is Nothing Then
-                    Return _context.Request.RemoteEndPoint.ToString.Split(CStr(":").ToArray)(1)
+                    Return _context.Request.RemoteEndPoint.Port.ToString
                 Else
                     Return ""
                 End If
