@@ -67,7 +67,7 @@ Partial Public Class CalteVia
                     With 临时列表
                         .Add($"令牌GID：{GroupId}")
                         .Add($"有效期至：{_有效期至.ToString()}")
-                        .Add($"距离过期：{If(DateTime.Now >= _有效期至, "未过期", (_有效期至 - DateTime.Now).ToString())}")
+                        .Add($"距离过期：{If(DateTime.Now >= _有效期至, "已过期", (_有效期至 - DateTime.Now).ToString())}")
                         .Add($"可使用次数：{If(_可使用次数 = 0, "无限制", _可使用次数)}")
                         If _可使用次数 <> 0 Then .Add($"已使用次数：{_已使用次数}")
                     End With
