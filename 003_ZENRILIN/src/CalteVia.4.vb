@@ -95,9 +95,9 @@ Partial Public Class CalteVia
         If c < 2 Then
             c = 0
         Else
-            ' If no "?>" follows, -1 + 1 gives 0 and the whole text is kept. For "a<?x?>b", c is
-            ' 3, then 4 + 1 = 5, giving ">b".
-            c = ExtractSegment.IndexOf("?>", c) + 1
+            ' If no "?>" follows, c becomes 0 and the whole text is kept. For "a<?x?>b", c is
+            ' 3, then 4 + 2 = 6, giving "b".
+            c = If(ExtractSegment.IndexOf("?>", c) < 0, 0, ExtractSegment.IndexOf("?>", c) + 2)
         End If
         ExtractSegment = ExtractSegment.Substring(c)
     End Function
