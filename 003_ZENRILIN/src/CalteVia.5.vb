@@ -115,6 +115,7 @@ Partial Public Class CalteVia
                     _httpListener.Start()
                     If UDP服务端口 > 0 Then UDP.开始监听(UDP服务端口)
                     _httpListener.BeginGetContext(AddressOf MyResult, _httpListener)
+                    _isListening = True
                     RaiseEvent 监听已启动()
                     Task.Factory.StartNew(New Action(AddressOf 处理队列))
                 Catch ex As Exception
@@ -146,7 +147,7 @@ Partial Public Class CalteVia
         path = context.Request.Url.ToString().Substring(path.Length)
         If Me.配置.是否必须使用Token Then
             If path.Contains("append_token=") Then
-                path = path.Substring(path.IndexOf("append_token=") + 1)
+                path = path.Substring(path.IndexOf("append_token=") + "append_token=".Length)
             End If
         Else
             If path.Contains("append_token=") Then
