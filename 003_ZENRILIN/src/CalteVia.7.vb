@@ -26,15 +26,14 @@ Partial Public Class CalteVia
             If Url.Contains("}") Then
                 Dim query As String = Url.Substring(Url.IndexOf("}"))
                 Dim sortedApis As New List(Of WebAPI)
-                ' Only routes at least as long as the current head are kept, each inserted at the
-                ' front, so index 0 holds the longest route (the later one on ties) and shorter
-                ' routes seen after a longer one are dropped.
+                ' Each route is inserted ahead of every route not longer than it, so index 0 holds
+                ' the longest route (the later one on ties) and the list runs longest first.
                 For Each webApi In _webApis
-                    If sortedApis.Count = 0 Then
-                        sortedApis.Insert(0, webApi)
-                    ElseIf webApi.Url.Length >= sortedApis(0).Url.Length Then
-                        sortedApis.Insert(0, webApi)
-                    End If
+                    Dim pos As Integer = 0
+                    While pos < sortedApis.Count AndAlso sortedApis(pos).Url.Length > webApi.Url.Length
+                        pos += 1
+                    End While
+                    sortedApis.Insert(pos, webApi)
                 Next
 
                 Dim path As String = Url.Substring(0, Url.IndexOf("}"))
@@ -66,11 +65,11 @@ Partial Public Class CalteVia
             If Url.Contains("}") Then
                 Dim sortedApis As New List(Of WebAPI)
                 For Each webApi In _webApis
-                    If sortedApis.Count = 0 Then
-                        sortedApis.Insert(0, webApi)
-                    ElseIf webApi.Url.Length >= sortedApis(0).Url.Length Then
-                        sortedApis.Insert(0, webApi)
-                    End If
+                    Dim pos As Integer = 0
+                    While pos < sortedApis.Count AndAlso sortedApis(pos).Url.Length > webApi.Url.Length
+                        pos += 1
+                    End While
+                    sortedApis.Insert(pos, webApi)
                 Next
 
                 Dim path As String = Url.Substring(0, Url.IndexOf("}"))
@@ -108,6 +107,10 @@ Partial Public Class CalteVia
                 End If
             End If
         Catch ex As Exception
+            Try
+                If Httplistenercontext IsNot Nothing Then Httplistenercontext.Response.OutputStream.Close()
+            Catch
+            End Try
         End Try
 
     End Sub
