@@ -119,6 +119,8 @@ Partial Public Class CalteVia
             ' kept.
             If _httpListener IsNot Nothing AndAlso _httpListener.IsListening Then
                 _httpListener.Stop()
+                _httpListener.Prefixes.Clear()
+                _httpListener.Prefixes.Add(String.Format("http{0}://+:{1}/", If(Me.配置.使用HTTPS前缀, "s", ""), Port))
                 Thread.Sleep(500)
                 _httpListener.Start()
             End If
