@@ -29,7 +29,7 @@ Partial Public Class 语言和版本
         Public Shared ReadOnly Property 多米尼加共和国 As 国家名称
             Get
                 多米尼加共和国._英文名1 = "Dominican Republic"
-                多米尼加共和国._英文缩写1 = "DM"
+                多米尼加共和国._英文缩写1 = "DO"
                 多米尼加共和国._中文名1 = "多米尼加共和国"
             End Get
         End Property
