@@ -191,7 +191,9 @@ Friend Class DS容器
 			' Nothing.
 			Dim BMP As New Bitmap(Width, Height)
 			Using G As Graphics = Graphics.FromImage(BMP)
-				G.SetClip(New Region(New Rectangle(0, 0, Width, Height)), CombineMode.Replace)
+				Using clipRegion As New Region(New Rectangle(0, 0, Width, Height))
+					G.SetClip(clipRegion, CombineMode.Replace)
+				End Using
 				G.SmoothingMode = SmoothingMode.HighQuality
 				' Nine-slice stretch: the four corners are copied at their original pixel size,
 				' the edges stretch along one axis and the centre along both. The right column and
@@ -287,7 +289,9 @@ Friend Class DS容器
 				' The border is inset by one pixel so that its right and bottom edges stay inside
 				' the client area.
 				If _borderColor <> Color.Empty AndAlso _borderColor <> Color.Transparent Then
-					e.Graphics.DrawRectangle(New Pen(_borderColor), New Rectangle(0, 0, Width - 1, Height - 1))
+					Using borderPen As New Pen(_borderColor)
+						e.Graphics.DrawRectangle(borderPen, New Rectangle(0, 0, Width - 1, Height - 1))
+					End Using
 				End If
 			End If
 		Catch
