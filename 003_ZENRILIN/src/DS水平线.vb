@@ -40,7 +40,9 @@ Friend Class DS水平线
     End Sub
 
     Private Sub Horizontal_Line_Paint(sender As Object, e As PaintEventArgs) Handles Me.Paint
-        e.Graphics.FillRectangle(New SolidBrush(_color), New Rectangle(0, 0, Me.Width, Me.Height))
+        Using brush As New SolidBrush(_color)
+            e.Graphics.FillRectangle(brush, New Rectangle(0, 0, Me.Width, Me.Height))
+        End Using
     End Sub
 
     Private Sub Horizontal_Line_Resize(sender As Object, e As EventArgs) Handles Me.Resize
