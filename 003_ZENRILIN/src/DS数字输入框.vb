@@ -30,7 +30,7 @@ Namespace ZENRILIN
                 Try
                     If Not IsNumeric(Trim(Me.Text)) Then
                         Me.Text = ""
-                    ElseIf Int(Trim(Me.Text)) > _最大值 Then
+                    ElseIf CDec(Trim(Me.Text)) > _最大值 Then
                         Me.Text = CStr(_最大值)
                     End If
                 Catch ex As Exception
@@ -111,6 +111,7 @@ Namespace ZENRILIN
                     ' The SelectionStart = 0 test must come before Substring. OrElse then skips
                     ' the read at index -1.
                     e.Handled = Text.Contains(".") OrElse SelectionStart = 0 OrElse Text.Substring(SelectionStart - 1, 1) = ""
+                    允许按下 = Not e.Handled
                     RaiseEvent PressDot(Me, True)
                 Case Else
                     错误 = e.KeyData
@@ -125,6 +126,7 @@ Namespace ZENRILIN
                         e.Handled = True
                     End If
             End Select
+            MyBase.OnKeyDown(e)
         End Sub
 
         Protected Overrides Sub OnKeyUp(e As KeyEventArgs)
