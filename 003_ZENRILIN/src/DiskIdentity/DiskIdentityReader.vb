@@ -118,10 +118,10 @@ Namespace DiskIdentity
                     Query.TaskFile.DeviceHead = &HA0
                 End If
 
-                ' The bit tested moves down with the drive number. Drive 0 tests &H10, 1 tests &H8
-                ' and 4 tests &H1. For drives 5 through 31 the mask is 0, so this check never
-                ' fails.
-                If (sddHeader.AdapterFlags And (16 >> number)) <> 0 Then
+                ' The device map held in Alignment marks ATAPI drives in its high nibble: drive 0
+                ' tests &H10, 1 tests &H20 up to 3 testing &H80. For drives 4 through 31 no bit of
+                ' the map is tested, so this check never fails.
+                If (sddHeader.Alignment And (16 << number)) <> 0 Then
                     'Close the physical disk handle of if failed to read
                     CloseHandle(pHandle)
                     'Throw an exception contains the error message
@@ -149,7 +149,7 @@ Namespace DiskIdentity
                     'Close the physical disk handle of if failed to read
                     CloseHandle(pHandle)
                     'Throw an exception contains the error message
-                    Throw New Exception("Unable to read PhysicalDrive {0} information")
+                    Throw New Exception(String.Format("Unable to read PhysicalDrive {0} information", number + 1))
                 End If
 
                 'Close the physical disk after reading
@@ -290,8 +290,8 @@ Namespace DiskIdentity
         End Structure
 
         ''' <summary>
-        ''' 1 + 1 + 1 + 1 + 4 + 16 = 24 bytes. Bit 1 and bits &amp;H10 down to &amp;H1 of
-        ''' AdapterFlags are tested.
+        ''' 1 + 1 + 1 + 1 + 4 + 16 = 24 bytes. Bit 1 of AdapterFlags and bits &amp;H10 up to
+        ''' &amp;H80 of Alignment are tested.
         ''' </summary>
         <StructLayout(LayoutKind.Sequential, Pack:=1)> _
         Friend Structure StorageAdapterHeader
