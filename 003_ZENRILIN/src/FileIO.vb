@@ -24,17 +24,19 @@ Friend Class 数据库
             End If
             ' Ver 2010 or above selects the Ace provider and Ver below 2010 selects Jet.
             oleConnect = New OleDb.OleDbConnection("Provider=" & str1 & ".OLEDB.4.0;Data Source=" & CStr(数据库名) & ";Jet OLEDB:Database Password=" & str2)
-            oleConnect.Open()
-            oletable = oleConnect.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, Nothing)
-            For Each row As DataRow In oletable.Rows
-                table = CStr(row.Item("MSysObjects_Name"))
-                ' An empty name is skipped, because Substring(0, -1) would throw.
-                If table.Length <> 0 Then
-                    ' Each kept name loses its last character, so "abc" becomes "ab".
-                    list.Add(table.Substring(0, table.Length - 1))
-                End If
-            Next
-            oleConnect.Close()
+            Using oleConnect
+                oleConnect.Open()
+                oletable = oleConnect.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, Nothing)
+                For Each row As DataRow In oletable.Rows
+                    table = CStr(row.Item("TABLE_NAME"))
+                    ' An empty name is skipped.
+                    If table.Length <> 0 Then
+                        ' Each kept name is added as it is.
+                        list.Add(table)
+                    End If
+                Next
+                oleConnect.Close()
+            End Using
             tableArr = list.ToArray
         Catch ex As Exception
             ' Any failure is rethrown as a new exception carrying the original message after this
@@ -71,12 +73,13 @@ Friend Class 数据库
             For Each row As DataRow In 表1.Rows
                 ' The match ignores case. The select below only runs for a name that matches a
                 ' schema row.
-                If UCase(CStr(row.Item("MSysObjects_Name"))) = UCase(CStr(表名)) Then
+                If UCase(CStr(row.Item("TABLE_NAME"))) = UCase(CStr(表名)) Then
                     Finsh = True
                     Exit For
                 End If
             Next
             If Not Finsh Then
+                con.Close()
                 Throw New Exception("指定表不存在:" & CStr(表名))
             End If
             表1 = Nothing
