@@ -20,7 +20,7 @@ Partial Public Class 图形图像
             Dim 图形 As Graphics = Graphics.FromImage(新图形) '创建一个空白画布
             Try
                 Dim 区域 As New Region(New Rectangle(0, 0, b.Width, b.Height))
-                图形.SetClip(区域, CombineMode.Exclude) '与底盘相同的大小,排除的方式
+                图形.SetClip(区域, CombineMode.Replace) '与底盘相同的大小,替换的方式
                 图形.SmoothingMode = SmoothingMode.HighQuality '改变图形角度为高质量 抗锯齿
 
                 ' e is the arc diameter, so e \ 2 is its radius, rounded down: e = 10 gives 5 and
@@ -88,7 +88,7 @@ Partial Public Class 图形图像
             Dim 图形 As Graphics = Graphics.FromImage(新图形)   '创建一个空白画布
             Try
                 Dim 区域 As New Region(New Rectangle(0, 0, b.Width, b.Height))
-                图形.SetClip(区域, CombineMode.Exclude) '与底盘相同的大小,排除的方式
+                图形.SetClip(区域, CombineMode.Replace) '与底盘相同的大小,替换的方式
                 图形.SmoothingMode = SmoothingMode.HighQuality '改变图形角度为高质量 抗锯齿
 
                 Dim 轨迹 As New GraphicsPath   '画笔轨迹
