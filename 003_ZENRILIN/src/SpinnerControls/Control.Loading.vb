@@ -158,11 +158,11 @@ Namespace SpinnerControls
                     Exit Select
             End Select
 
-            MaximumSize = New Size(0, 0)
-            MinimumSize = New Size(0, 0)
-            Me.Size = New Size(frameSize, frameSize)
-            MaximumSize = Me.Size
-            MinimumSize = Me.Size
+            Try
+                Me.Invoke(New Action(Of Int32)(AddressOf ApplyFrameSize), frameSize)
+            Catch
+                Return
+            End Try
             Dim x As Int32 = 0
             Dim interval As Int32 = 0
             ' Sets the sleep in milliseconds between frames. At Normal, 18 frames x 50 ms is about
@@ -202,8 +202,27 @@ Namespace SpinnerControls
                 End Try
                 Thread.Sleep(interval)
                 Application.DoEvents()
-                BackgroundImage = _bmpBackground
+                Try
+                    Me.Invoke(New Action(Of Bitmap)(AddressOf ShowFrame), _bmpBackground)
+                Catch
+                End Try
             End While
+        End Sub
+
+        Private Sub ApplyFrameSize(ByVal frameSize As Int32)
+            MaximumSize = New Size(0, 0)
+            MinimumSize = New Size(0, 0)
+            Me.Size = New Size(frameSize, frameSize)
+            MaximumSize = Me.Size
+            MinimumSize = Me.Size
+        End Sub
+
+        Private Sub ShowFrame(ByVal frame As Bitmap)
+            Dim old As Image = BackgroundImage
+            BackgroundImage = frame
+            If old IsNot Nothing AndAlso old IsNot frame Then
+                old.Dispose()
+            End If
         End Sub
 
         Public Enum SpinnerSize
