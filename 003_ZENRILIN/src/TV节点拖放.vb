@@ -52,13 +52,11 @@ Public Class TV节点拖放
     Private Sub 开始拖动节点鼠标移动时绘制窗体等(b As Object, e As MouseEventArgs)
         If e.Button <> MouseButtons.Left Then Exit Sub
         '鼠标左键按下后需要移动一段距离才开始拖动
-        If Math.Abs(e.Location.X - 鼠标按下的位置.X) < 5 Then Exit Sub
-        If Math.Abs(e.Location.Y - 鼠标按下的位置.Y) >= 5 Then
+        If Math.Abs(e.Location.Y - 鼠标按下的位置.Y) >= 5 OrElse Math.Abs(e.Location.X - 鼠标按下的位置.X) >= 5 Then
         Else
             Exit Sub
         End If
         If 被拖动的节点 Is Nothing Then Exit Sub
-        结束TV拖动 = True
         Dim 鼠标新位置 = CType(b, TreeView).HitTest(e.Location)
         If 鼠标新位置.Node IsNot Nothing Then
             If 神扩展.神扩展.不是(拖入的节点, 鼠标新位置.Node) Then
@@ -74,6 +72,7 @@ Public Class TV节点拖放
         End If
         '只允许指定级别的节点可拖动
         If 允许拖放到节点级别 IsNot Nothing AndAlso 允许拖放到节点级别.Contains(CUInt(被拖动的节点.Level)) = False Then Exit Sub
+        结束TV拖动 = True
         ' Only one drag window exists per drag. Later moves only update its target node.
         If 神扩展.神扩展.不存在(拖动窗体) = False Then Exit Sub
         If 被拖动的节点 Is Nothing Then Exit Sub
@@ -106,6 +105,11 @@ Public Class TV节点拖放
                 Dim 展开 As Boolean = True
                 Dim 选中 As Boolean = True
                 RaiseEvent 节点拖放完毕(TV节点, 被拖动的节点, 鼠标新位置.Node, 移动, 展开, 选中)
+                Dim 上级 As TreeNode = 鼠标新位置.Node
+                Do While 移动 AndAlso 上级 IsNot Nothing
+                    If 上级 Is 被拖动的节点 Then 移动 = False
+                    上级 = 上级.Parent
+                Loop
                 If 移动 Then
                     ' The clone is added as the last child of the target before the original is
                     ' removed.
