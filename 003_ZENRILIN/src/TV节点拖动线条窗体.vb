@@ -24,9 +24,11 @@ Friend Class TV节点拖动线条窗体
         _linebmp?.Dispose()
         _linebmp = New Bitmap(node.Bounds.Width, 6)
         Using g As Graphics = Graphics.FromImage(_linebmp)
-            g.DrawLine(New Pen(Color.White, 2), New Point(1, 0), New Point(1, _linebmp.Height))
-            g.DrawLine(New Pen(Color.White, 2), New Point(_linebmp.Width - 1, 0), New Point(_linebmp.Width - 1, _linebmp.Height))
-            g.DrawLine(New Pen(Color.White, 2), New Point(0, 3), New Point(_linebmp.Width, 3))
+            Using pen As New Pen(Color.White, 2)
+                g.DrawLine(pen, New Point(1, 0), New Point(1, _linebmp.Height))
+                g.DrawLine(pen, New Point(_linebmp.Width - 1, 0), New Point(_linebmp.Width - 1, _linebmp.Height))
+                g.DrawLine(pen, New Point(0, 3), New Point(_linebmp.Width, 3))
+            End Using
         End Using
 
         ' Once FormClosing has set the flag, the form is not shown again.
