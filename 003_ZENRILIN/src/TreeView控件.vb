@@ -81,6 +81,7 @@ Partial Public Class 控件
                     AddDirectoryNodes(T, directories)
                     If 点击节点时加载子文件列表 Then
                         ' This handler runs after a node expands, not before.
+                        RemoveHandler T.AfterExpand, AddressOf OnNodeBeforeExpand
                         AddHandler T.AfterExpand, AddressOf OnNodeBeforeExpand
                     End If
                 End If
