@@ -47,7 +47,7 @@ Namespace ZENRILIN
                     Friend Function BuildThumbButton() As 缩略图控制按钮
                         Dim 按钮 As New 缩略图控制按钮
                         按钮.Tooltip = Me.提示文本
-                        按钮.Mask = 缩略图按钮标志.图像 Or 缩略图按钮标志.提示
+                        按钮.Mask = 缩略图按钮标志.图像 Or 缩略图按钮标志.提示 Or 缩略图按钮标志.标记
                         If Me.图标 IsNot Nothing Then
                             按钮.Icon = Me.图标.GetHicon()
                         End If
