@@ -7,6 +7,7 @@ Partial Friend Class Win7命令按钮
 
     Private _image As Bitmap = Nothing
     Private _note As String = "" '将此空字符串改掉，就会强制给控件加默认值了
+    Private _hIcon As IntPtr = IntPtr.Zero
 
     <DllImport("user32.dll", CharSet:=CharSet.Auto)>
     Private Shared Function SendMessage(p0 As IntPtr, p1 As Integer, p2 As Integer, p3 As String) As Integer
@@ -15,6 +16,10 @@ Partial Friend Class Win7命令按钮
     Friend Class NativeMethods2
         <DllImport("user32.dll", CharSet:=CharSet.Auto)>
         Friend Shared Function SendMessage(ByVal hWnd As IntPtr, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As IntPtr
+        End Function
+
+        <DllImport("user32.dll")>
+        Friend Shared Function DestroyIcon(ByVal hIcon As IntPtr) As Boolean
         End Function
 
     End Class
@@ -64,10 +69,15 @@ Partial Friend Class Win7命令按钮
             ' constructor.
             Me.FlatStyle = FlatStyle.System
             If Not _image Is Nothing Then
-                Dim x As Integer = _image.GetHicon().ToInt32()
+                Dim hIcon As IntPtr = _image.GetHicon()
+                Dim x As Integer = hIcon.ToInt32()
                 NativeMethods2.SendMessage(Me.Handle, 247, 1, x)
+                If _hIcon <> IntPtr.Zero Then NativeMethods2.DestroyIcon(_hIcon)
+                _hIcon = hIcon
             Else
                 NativeMethods2.SendMessage(Me.Handle, 247, 1, 0)
+                If _hIcon <> IntPtr.Zero Then NativeMethods2.DestroyIcon(_hIcon)
+                _hIcon = IntPtr.Zero
             End If
         Catch ex As Exception
 
