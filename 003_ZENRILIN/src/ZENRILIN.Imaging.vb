@@ -41,7 +41,9 @@ Partial Friend Class CT图形图像
                         gppList.Add(New Point(CInt(区域.Left + 区域.Width / 2), 区域.Bottom))
                 End Select
                 gp.AddPolygon(gppList.ToArray())
-                画布.FillPath(New SolidBrush(填充色), gp)
+                Using 画刷 As New SolidBrush(填充色)
+                    画布.FillPath(画刷, gp)
+                End Using
             Finally
                 ' Releases the path even when filling throws.
                 If gp IsNot Nothing Then
