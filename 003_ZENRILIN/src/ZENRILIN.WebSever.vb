@@ -73,7 +73,9 @@ Partial Public Class CalteVia
             End Sub
         End Class
         Friend Shared Sub 初始化()
-            TimeTokenList.Clear()
+            SyncLock TimeTokenList
+                TimeTokenList.Clear()
+            End SyncLock
             Threading.Thread.Sleep(500)
             Task.Factory.StartNew(AddressOf 时效令牌清理线程)
         End Sub
@@ -86,33 +88,37 @@ Partial Public Class CalteVia
                 Try
                     ' Walks the list from the end so that removing an item does not shift the
                     ' indices still to be visited.
-                    For i As Integer = TimeTokenList.Count - 1 To 0 Step -1
-                        Ti = TimeTokenList(i)
-                        If Now >= Ti._有效期至 Then
-                            TimeTokenList.Remove(Ti)
-                            ' Continue For skips the use-count check, so an expired token is never
-                            ' removed twice.
-                            Continue For
-                        End If
-                        ' A use count of zero means unlimited uses, so such a token is only
-                        ' removed when its time runs out.
-                        If Ti._可使用次数 <> 0 AndAlso Ti._已使用次数 >= Ti._可使用次数 Then
-                            TimeTokenList.Remove(Ti)
-                        End If
-                    Next
+                    SyncLock TimeTokenList
+                        For i As Integer = TimeTokenList.Count - 1 To 0 Step -1
+                            Ti = TimeTokenList(i)
+                            If Now >= Ti._有效期至 Then
+                                TimeTokenList.Remove(Ti)
+                                ' Continue For skips the use-count check, so an expired token is never
+                                ' removed twice.
+                                Continue For
+                            End If
+                            ' A use count of zero means unlimited uses, so such a token is only
+                            ' removed when its time runs out.
+                            If Ti._可使用次数 <> 0 AndAlso Ti._已使用次数 >= Ti._可使用次数 Then
+                                TimeTokenList.Remove(Ti)
+                            End If
+                        Next
+                    End SyncLock
                 Catch ex As Exception
                 End Try
             Loop
         End Sub
         Friend Shared Function 提取DS时效令牌(GID As String) As DS时效令牌
             Try
-                For i As Integer = TimeTokenList.Count - 1 To 0 Step -1
-                    ' The match ignores case. Scanning from the end returns the most recently
-                    ' added token for a group.
-                    If TimeTokenList(i).GroupId.ToUpper = GID.ToUpper Then
-                        Return TimeTokenList(i)
-                    End If
-                Next
+                SyncLock TimeTokenList
+                    For i As Integer = TimeTokenList.Count - 1 To 0 Step -1
+                        ' The match ignores case. Scanning from the end returns the most recently
+                        ' added token for a group.
+                        If TimeTokenList(i).GroupId.ToUpper = GID.ToUpper Then
+                            Return TimeTokenList(i)
+                        End If
+                    Next
+                End SyncLock
             Catch ex As Exception
             End Try
             Return Nothing
@@ -131,7 +137,7 @@ Partial Public Class CalteVia
             KeyTokenList.Remove(密钥)
         End Sub
         Public Shared Sub 清空DS密钥(密钥 As String)
-            KeyTokenList.Add(密钥)
+            KeyTokenList.Clear()
         End Sub
         Private Shared Function 随机分割线() As String
             Dim R As New Random(Now.Millisecond)
