@@ -10,11 +10,11 @@ Partial Public Class 系统信息
     ''' </summary>
     Public Class OEM信息
         ''' <summary>
-        ''' Shared handle opened with write access. SetValue and GetValue reopen the key on every
+        ''' Shared handle, first opened read-only. SetValue and GetValue reopen the key on every
         ''' call and close it afterwards, so this field only ever holds the handle from the most
         ''' recent call.
         ''' </summary>
-        Private Shared OEM信息注册表 As RegistryKey = Registry.LocalMachine.OpenSubKey("SYSTEM\CurrentControlSet\services\OEMINFO", True)
+        Private Shared OEM信息注册表 As RegistryKey = Registry.LocalMachine.OpenSubKey("SYSTEM\CurrentControlSet\services\OEMINFO", False)
 
 
         ''' <summary>
@@ -23,11 +23,15 @@ Partial Public Class 系统信息
         ''' <param name="KeyName">键名</param>
         ''' <param name="Value">数据</param>
         Private Shared Sub SetValue(KeyName, Value)
+            If OEM信息注册表 IsNot Nothing Then OEM信息注册表.Close()
             OEM信息注册表 = Registry.LocalMachine.OpenSubKey("SYSTEM\CurrentControlSet\services\OEMINFO", True)
             ' If the OEMINFO key does not exist, the write is silently skipped.
             If OEM信息注册表 Is Nothing = False Then
-                OEM信息注册表.SetValue(KeyName, Value)
-                OEM信息注册表.Close()
+                Try
+                    OEM信息注册表.SetValue(KeyName, Value)
+                Finally
+                    OEM信息注册表.Close()
+                End Try
             End If
         End Sub
         ''' <summary>
@@ -35,7 +39,8 @@ Partial Public Class 系统信息
         ''' </summary>
         ''' <param name="KeyName">键名</param>
         Private Shared Function GetValue(KeyName) As String
-            OEM信息注册表 = Registry.LocalMachine.OpenSubKey("SYSTEM\CurrentControlSet\services\OEMINFO", True)
+            If OEM信息注册表 IsNot Nothing Then OEM信息注册表.Close()
+            OEM信息注册表 = Registry.LocalMachine.OpenSubKey("SYSTEM\CurrentControlSet\services\OEMINFO", False)
             If OEM信息注册表 Is Nothing = False Then
                 ' A missing value reads as an empty string instead of Nothing.
                 Dim Value As String = OEM信息注册表.GetValue(KeyName, "")
