@@ -9,8 +9,8 @@ Partial Public Class 反射
 #Enable Warning BC42353 ' 此方法返回 Boolean，但其名称的某个部分与 Visual Basic 语言功能相同。若要在此处调用该方法，请使用“[]”。
 #Enable Warning BC42353 ' 此方法返回 Boolean，但其名称的某个部分与 Visual Basic 语言功能相同。若要在此处调用该方法，请使用“[]”。
         ''' <summary>
-        ''' Returns True only when compilation yields no error entries, an assembly is produced and
-        ''' instance creation does not throw.
+        ''' Returns True only when compilation yields no errors (warnings are allowed), an assembly
+        ''' is produced and instance creation does not throw.
         ''' </summary>
         Public Function 编译到文件(ByVal 源码 As String, ByVal 文件保存路径 As String, Optional ByVal 是EXE格式 As Boolean = False) As Boolean
             Try
@@ -70,8 +70,8 @@ Partial Public Class 反射
                     Next
                 End If
 
-                ' CompilerResults.Errors also holds warnings, so a warning alone returns False.
-                If Me.错误信息.Count <> 0 Then
+                ' CompilerResults.Errors also holds warnings; only real errors return False.
+                If fvb_res.Errors.HasErrors Then
                     Return False
                 End If
 
@@ -85,8 +85,9 @@ Partial Public Class 反射
                 Return True
 
             Catch ex As Exception
-                ' Any exception, including an undefined language, ends as False, and messages
-                ' gathered before it stay in 错误信息.
+                ' Any exception, including an undefined language, ends as False, its message is
+                ' added, and messages gathered before it stay in 错误信息.
+                Me.错误信息.Add(ex.Message)
                 Return False
             End Try
 
