@@ -105,10 +105,11 @@ Namespace ZENRILIN
                         Dim ar As Array = CType(vns, Array)
                         Dim ar1 As Array = CType(vns1, Array)
                         If ar.Length <> ar1.Length Then Return False
-                        Dim cd As Integer = ar.Length - 1
-                        For i As Integer = 0 To cd
-                            If ar(i) <> ar1(i) Then Return False
-                        Next
+                        Dim e1 As System.Collections.IEnumerator = ar.GetEnumerator()
+                        Dim e2 As System.Collections.IEnumerator = ar1.GetEnumerator()
+                        While e1.MoveNext() AndAlso e2.MoveNext()
+                            If Not ValuesEqual(e1.Current, e2.Current) Then Return False
+                        End While
                         Return True
                     End If
                     Return vns.ToString = vns1.ToString
@@ -120,8 +121,8 @@ Namespace ZENRILIN
 
             ''' <summary>
             ''' Returns {vns, snapshot}, or Nothing if any read fails. That includes a name
-            ''' occurring twice (Add throws) and an indexed property (GetValue with no index
-            ''' throws). Static members are read too.
+            ''' occurring twice (Add throws). Indexed properties are skipped. Static members are
+            ''' read too.
             ''' </summary>
             Private Function CollectMembers(vns As Object) As Object
                 Dim m As Dictionary(Of String, Object)
@@ -142,6 +143,7 @@ Namespace ZENRILIN
                     bv = vns.GetType.GetProperties((BindingFlags.Static Or BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.IgnoreCase))
                     For i = 0 To bv.Length - 1
                         bv1 = bv(i)
+                        If bv1.GetIndexParameters().Length > 0 Then Continue For
                         m.Add(bv1.Name, bv1.GetValue(vns, Nothing))
                         神扩展.神扩展.延时(50, False)
                     Next
@@ -182,6 +184,7 @@ Namespace ZENRILIN
                     bv = vns.GetType.GetProperties((BindingFlags.Static Or BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.IgnoreCase))
                     For i = 0 To bv.Length - 1
                         bv1 = bv(i)
+                        If bv1.GetIndexParameters().Length > 0 Then Continue For
                         m(bv1.Name) = bv1.GetValue(vns, Nothing)
                         神扩展.神扩展.延时(50, False)
                     Next
