@@ -13,7 +13,8 @@ Partial Public Class 反射
 
             Friend Function IsMatch(x As Object()) As Boolean
                 ' Only the first element is compared, so x must not be empty.
-                Return x(0) = Target
+                If (x(0) Is Nothing OrElse TypeOf x(0) Is IConvertible) AndAlso (Target Is Nothing OrElse TypeOf Target Is IConvertible) Then Return x(0) = Target
+                Return x(0) Is Target
             End Function
 
         End Class
@@ -41,14 +42,14 @@ Partial Public Class 反射
             If b IsNot Nothing AndAlso b.Length <> 0 Then Return
 
             Dim e As DefaultValueAttribute() = x.GetCustomAttributes(GetType(DefaultValueAttribute), True)
-            ' Boolean fields are skipped before the default is applied, so DefaultValue never
-            ' reaches them. Properties below apply it before their Boolean check.
-            If x.FieldType Is GetType(Boolean) Then Return
-
+            ' Boolean fields are skipped only after the default is applied, as properties
+            ' below do.
             If e IsNot Nothing AndAlso e.Length <> 0 Then
                 x.SetValue(Me.CurrentValue, e(0).Value)
                 Return
             End If
+
+            If x.FieldType Is GetType(Boolean) Then Return
 
             If x.FieldType.IsGenericType Then
                 Dim k As Object = x.GetValue(Me.CurrentValue)
