@@ -38,11 +38,17 @@ Partial Public Class 图形图像
                         ' character's height and adds no rectangle, so rectangles stop matching
                         ' entry indexes one to one.
                         If CStr(Lk.EcdHJAW0J5(Index)) = "" AndAlso Tp <> _OffSet.X Then
+                            For Each R As Region In Rs
+                                R.Dispose()
+                            Next
                             Hy += Os.Height + Me.间距行 + 2
                             Tp = _OffSet.X + 2
                             Continue For
                         End If
                         Rc = Rs(0).GetBounds(G)
+                        For Each R As Region In Rs
+                            R.Dispose()
+                        Next
                         FSZ = Rc.Size
                         Os = FSZ.ToSize()
                         '该行的所有字符的区域
