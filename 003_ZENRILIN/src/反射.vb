@@ -127,9 +127,10 @@ Partial Public Class 反射
                 End If
                 ' FileShare.None locks the file for the whole read. Any other open of the same
                 ' file fails until S is closed.
-                Dim S As Stream = New FileStream(FilePath, FileMode.Open, FileAccess.Read, FileShare.None)
-                反序列化 = xmlSerializer.Deserialize(S)
-                S.Close()
+                Using S As Stream = New FileStream(FilePath, FileMode.Open, FileAccess.Read, FileShare.None)
+                    反序列化 = xmlSerializer.Deserialize(S)
+                    S.Close()
+                End Using
             Catch ex As Exception
                 Throw ex
             End Try
@@ -191,13 +192,14 @@ Partial Public Class 反射
             ' Create the new encoding.
             Try
                 Dim xmlSerializer As XmlSerializer = New XmlSerializer(类型)
-                Dim S As Stream = New FileStream(FilePath, FileMode.Open, FileAccess.Read, FileShare.None)
-                ' The StreamReader detects byte order marks by default, so a BOM in the file
-                ' overrides 编码. 编码 only applies to files without one.
-                Dim Stm As StreamReader = New StreamReader(S, 编码)
-                反序列化 = xmlSerializer.Deserialize(Stm)
-                Stm.Close()
-                S.Close()
+                Using S As Stream = New FileStream(FilePath, FileMode.Open, FileAccess.Read, FileShare.None)
+                    ' The StreamReader detects byte order marks by default, so a BOM in the file
+                    ' overrides 编码. 编码 only applies to files without one.
+                    Dim Stm As StreamReader = New StreamReader(S, 编码)
+                    反序列化 = xmlSerializer.Deserialize(Stm)
+                    Stm.Close()
+                    S.Close()
+                End Using
             Catch ex As Exception
                 Throw ex
             End Try
