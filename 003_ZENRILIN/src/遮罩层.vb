@@ -226,15 +226,22 @@ Public Class 遮罩层
             value = If(value < 0.0F, 0.0F, value)
             value = If(value > 1.0F, 1.0F, value)
             '屏幕截图
+            If ScreenBim IsNot Nothing Then ScreenBim.Dispose()
             ScreenBim = Nothing
             ScreenBim = New Bitmap(Me.Width, Me.Height)
             Using GezSSD As Graphics = Graphics.FromImage(ScreenBim)
-                GezSSD.Clip = New Region(New Rectangle(0, 0, ScreenBim.Width, ScreenBim.Height))
+                Using clipRegion As New Region(New Rectangle(0, 0, ScreenBim.Width, ScreenBim.Height))
+                    GezSSD.Clip = clipRegion
+                End Using
                 If Not SFstop Then
-                    GezSSD.FillRectangle(New SolidBrush(Color.FromArgb(1, Color.Black)), New Rectangle(0, 0, Me.Width, Me.Height))
+                    Using faintBrush As New SolidBrush(Color.FromArgb(1, Color.Black))
+                        GezSSD.FillRectangle(faintBrush, New Rectangle(0, 0, Me.Width, Me.Height))
+                    End Using
                 End If
                 '获得透明度与渐隐过度
-                GezSSD.FillRectangle(New SolidBrush(Color.FromArgb(CInt(255 * value), Color.Black)), New Rectangle(0, 0, Me.Width, Me.Height))
+                Using maskBrush As New SolidBrush(Color.FromArgb(CInt(255 * value), Color.Black))
+                    GezSSD.FillRectangle(maskBrush, New Rectangle(0, 0, Me.Width, Me.Height))
+                End Using
                 If 文本内容 IsNot Nothing AndAlso Len(Trim(文本内容)) <> 0 Then
                     Dim TextAreact As New CT图形图像.彩色文字图像
                     '获取将要写入文本的实际大小
