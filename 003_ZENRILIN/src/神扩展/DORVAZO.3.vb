@@ -19,8 +19,7 @@ Partial Public Module DORVAZO
 		End Sub
 
 		Private Function Remove(item As 键值II(Of 值类型1, 值类型2)) As Boolean Implements ICollection(Of 键值II(Of 值类型1, 值类型2)).Remove
-			Me._entries.Remove(item)
-			Return True
+			Return Me._entries.Remove(item)
 		End Function
 
 		Public Function GetEnumerator() As IEnumerator(Of 键值II(Of 值类型1, 值类型2)) Implements IEnumerable(Of 键值II(Of 值类型1, 值类型2)).GetEnumerator
@@ -277,8 +276,7 @@ Partial Public Module DORVAZO
 		End Sub
 
 		Private Function Remove(ByVal item As 键值III(Of 值类型1, 值类型2, 值类型3)) As Boolean Implements ICollection(Of 键值III(Of 值类型1, 值类型2, 值类型3)).Remove
-			Me._items.Remove(item)
-			Return True
+			Return Me._items.Remove(item)
 		End Function
 
 		Public Function GetEnumerator() As IEnumerator(Of 键值III(Of 值类型1, 值类型2, 值类型3)) Implements IEnumerable(Of 键值III(Of 值类型1, 值类型2, 值类型3)).GetEnumerator
