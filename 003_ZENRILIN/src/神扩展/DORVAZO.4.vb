@@ -276,8 +276,7 @@ Namespace ZENRILIN.神扩展
             End Sub
 
             Private Function Remove(item As 键值IV(Of 值类型1, 值类型2, 值类型3, 值类型4)) As Boolean Implements ICollection(Of 键值IV(Of 值类型1, 值类型2, 值类型3, 值类型4)).Remove
-                _entries.Remove(item)
-                Return True
+                Return _entries.Remove(item)
             End Function
 
 
