@@ -231,8 +231,7 @@ Partial Public Module DORVAZO
         End Sub
 
         Private Function Remove(item As 键值IX(Of 值类型1, 值类型2, 值类型3, 值类型4, 值类型5, 值类型6, 值类型7, 值类型8, 值类型9)) As Boolean Implements ICollection(Of 键值IX(Of 值类型1, 值类型2, 值类型3, 值类型4, 值类型5, 值类型6, 值类型7, 值类型8, 值类型9)).Remove
-            _entries.Remove(item)
-            Return True
+            Return _entries.Remove(item)
         End Function
 
         Public Function GetEnumerator() As IEnumerator(Of 键值IX(Of 值类型1, 值类型2, 值类型3, 值类型4, 值类型5, 值类型6, 值类型7, 值类型8, 值类型9)) Implements IEnumerable(Of 键值IX(Of 值类型1, 值类型2, 值类型3, 值类型4, 值类型5, 值类型6, 值类型7, 值类型8, 值类型9)).GetEnumerator
