@@ -18,7 +18,7 @@ Partial Public Module DORVAZO
         Public 键名称 As String
         Public 值 As 值类型
         Public Overrides Function ToString() As String
-            Return $"{键名称} = {值.ToString}"
+            Return $"{键名称} = {值}"
         End Function
         Public Overloads Function ToString(ByVal 字符串使用双引号包裹 As Boolean, Optional ByVal 值为空时返回 As String = "", Optional ByVal 日期格式化字符串 As String = "yyyy/MM/dd HH:mm:ss") As String
             Dim ReturnValue As String = ""
@@ -295,8 +295,7 @@ Partial Public Module DORVAZO
             _items.CopyTo(array, arrayIndex)
         End Sub
         Private Function Remove(ByVal item As 键值(Of 值类型)) As Boolean Implements Generic.ICollection(Of 键值(Of 值类型)).Remove
-            _items.Remove(item)
-            Return True
+            Return _items.Remove(item)
         End Function
 
         Public Function GetEnumerator() As Generic.IEnumerator(Of 键值(Of 值类型)) Implements Generic.IEnumerable(Of 键值(Of 值类型)).GetEnumerator
@@ -321,6 +320,7 @@ Partial Public Module DORVAZO
                 值参数.遍历(
                         Sub(値 As Object, ByVal 索引 As Int32)
                             参数列表.Add(値)
+                            参数索引 += 1
                         End Sub)
 
                 If 参数索引 >= 值参数.Length Then
