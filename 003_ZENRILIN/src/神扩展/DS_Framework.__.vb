@@ -44,8 +44,7 @@ Partial  Module DORVAZO
 			_items.CopyTo(array, arrayIndex)
 		End Sub
 		Private Function Remove(ByVal item As 键值X(Of 值类型1, 值类型2, 值类型3, 值类型4, 值类型5, 值类型6, 值类型7, 值类型8, 值类型9, 值类型10)) As Boolean Implements ICollection(Of 键值X(Of 值类型1, 值类型2, 值类型3, 值类型4, 值类型5, 值类型6, 值类型7, 值类型8, 值类型9, 值类型10)).Remove
-			_items.Remove(item)
-			Return True
+			Return _items.Remove(item)
 		End Function
 		''' <summary>
 		''' Adding or removing entries while this enumerator is in use makes List throw
