@@ -69,9 +69,11 @@ Partial Public Module 神扩展
 
         '换算12小时制
         If 使用24小时制 = False Then
-            ' Only hours 13 to 23 are shifted, so 13 becomes 1, while 0 and 12 stay as they are.
+            ' Hours 13 to 23 are shifted, so 13 becomes 1, and hour 0 becomes 12.
             If Dt.Hour > 12 Then
                 hh = Dt.Hour - 12
+            ElseIf Dt.Hour = 0 Then
+                hh = 12
             End If
         End If
 
