@@ -104,10 +104,9 @@ Partial Public Module 神扩展
         ''' <param name="宽度缩放比例">宽度缩放比例</param>
         ''' <param name="高度缩放比例">高度缩放比例</param>
         Public Sub 缩放(ByVal 宽度缩放比例 As Single, ByVal 高度缩放比例 As Single)
-            ' Inflate adds the amount to every side, so the width grows by twice the scaled
-            ' amount. For example, width 100 with ratio 0.5 inflates by 50, giving width 200, and
-            ' X moves left by 50. CInt rounds halves to even.
-            _bounds.Inflate(CInt(_bounds.Width * 宽度缩放比例), CInt(_bounds.Height * 高度缩放比例))
+            ' The width and height are multiplied by the ratios, and the top-left corner stays in
+            ' place. For example, width 100 with ratio 0.5 gives width 50. CInt rounds halves to even.
+            _bounds.Size = New Size(CInt(_bounds.Width * 宽度缩放比例), CInt(_bounds.Height * 高度缩放比例))
         End Sub
         ''' <summary>
         ''' 判断坐标是否在矩形内
