@@ -56,7 +56,7 @@ Partial Public Module 神扩展
             Case 时间比较精确度.年
                 比较结果 = x.Year <= 结束时间.Year
             Case Else
-                比较结果 = x.Date <= 开始时间.Date
+                比较结果 = x.Date <= 结束时间.Date
         End Select
         Return 比较结果
     End Function
@@ -87,7 +87,7 @@ Partial Public Module 神扩展
             Case 时间比较精确度.年
                 比较结果 = x.Year < y.Year
             Case Else
-                比较结果 = x.Date > y.Date
+                比较结果 = x.Date < y.Date
         End Select
         Return 比较结果
     End Function
