@@ -90,7 +90,7 @@ Partial Public Module 神扩展
         If 取小数位数 <> 0 Then
             结果文本 = 结果文本 + "." + 小数点后文本
         End If
-        Return 结果文本
+        Return 结果文本 + "%"
     End Function
 
     Public Function 百分比(
@@ -168,7 +168,7 @@ Partial Public Module 神扩展
         If 取小数位数 <> 0 Then
             结果文本 = 结果文本 + "." + 小数点后文本
         End If
-        Return 结果文本
+        Return 结果文本 + "%"
     End Function
 
 End Module
