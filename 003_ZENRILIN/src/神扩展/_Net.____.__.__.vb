@@ -215,7 +215,7 @@ Partial Public Module 神扩展
     ''' <param name="光晕浓度">光生效的浓度</param>
     ''' <param name="挖空处理">使用挖空处理</param>
     <Extension()> Public Function 外发光(要应用外发光的图像 As Image, 光晕颜色 As Color, 光晕大小 As Integer, 光晕浓度 As Integer, Optional 挖空处理 As Boolean = False) As Image
-        Dim N As Bitmap = CType(要应用外发光的图像, Bitmap).克隆副本(New Rectangle(0, 0, 要应用外发光的图像.Width - 1, 要应用外发光的图像.Height - 1), PixelFormat.Format32bppArgb)
+        Dim N As Bitmap = CType(要应用外发光的图像, Bitmap).克隆副本(New Rectangle(0, 0, 要应用外发光的图像.Width, 要应用外发光的图像.Height), PixelFormat.Format32bppArgb)
         N.外发光(光晕颜色, 光晕大小, 光晕浓度, 挖空处理)
         Return N
     End Function
@@ -261,7 +261,7 @@ Partial Public Module 神扩展
     ''' <param name="要应用模糊特效的图像">要应用模糊特效的图像</param>
     ''' <param name="模糊半径">模糊半径 </param>
     <Extension()> Public Function 模糊(要应用模糊特效的图像 As Image, 模糊半径 As Integer) As Image
-        Dim N As Bitmap = 要应用模糊特效的图像
+        Dim N As Bitmap = CType(要应用模糊特效的图像.Clone(), Image)
         N.模糊(模糊半径)
         Return N
     End Function
