@@ -16,6 +16,8 @@ Namespace ZENRILIN.神扩展
             v画笔.Pen = CType(画笔, Pen)
             v画笔.Target = CType(文本框, Control)
             Try
+                RemoveHandler v画笔.Target.Paint, AddressOf OnControlPaint
+                RemoveHandler v画笔.Target.HandleDestroyed, AddressOf OnControlDestroyed
                 AddHandler v画笔.Target.Paint, AddressOf OnControlPaint
                 AddHandler v画笔.Target.HandleDestroyed, AddressOf OnControlDestroyed
                 Dim v项 As DORVAZO.键值II(Of Control, Pen) = 其中一个(Of DORVAZO.键值II(Of Control, Pen))(_controlPens, AddressOf v画笔.MatchesTarget)
@@ -146,14 +148,14 @@ Namespace ZENRILIN.神扩展
                     '添加子项
                     Dim vDR As Object = R.ItemArray(i)
                     ' DBNull and Nothing become an empty sub-item so later columns keep their
-                    ' positions. A value CStr cannot convert is skipped, and later columns then
-                    ' shift one place left.
+                    ' positions. A value CStr cannot convert also becomes an empty sub-item.
                     If IsDBNull(vDR) OrElse vDR Is Nothing Then
                         AddSubItemText(GetSubItems(LvI), "")
                     Else
                         AddSubItemText(GetSubItems(LvI), CStr(vDR))
                     End If
                 Catch ex As Exception
+                    AddSubItemText(GetSubItems(LvI), "")
                 End Try
             Next
             '将itemname添加到项
@@ -187,6 +189,7 @@ Namespace ZENRILIN.神扩展
                         AddSubItemText(GetSubItems(LvI), CStr(vDR))
                     End If
                 Catch ex As Exception
+                    AddSubItemText(GetSubItems(LvI), "")
                 End Try
             Next
             '将itemname添加到项
