@@ -132,9 +132,9 @@ Partial Public Module 神扩展
     ''' <remarks></remarks>
     <Extension()>
     Public Sub 打开串口配置窗口(ByRef 串口 As SerialPort, Optional 宿主窗体 As Form = Nothing)
-        ' Any exception is swallowed, so the caller gets no signal of failure.
+        ' Any exception is passed on to the caller.
         Try
-            Dim S1 As New 串口配置窗口
+            Using S1 As New 串口配置窗口
             If 宿主窗体 IsNot Nothing Then S1.Owner = 宿主窗体
             Dim 存 As 串口通讯.配置信息 = 串口.串口()
             Dim 旧配置 As New 串口通讯.配置信息
@@ -154,12 +154,14 @@ Partial Public Module 神扩展
                     .DiscardNull = False
                     .ReadTimeout = 存.超时
                     .Encoding = 存.编码s
-                    ' RTS and DTR are only switched on here, never off.
-                    If 存.RTS Then .RtsEnable = True
-                    If 存.DTR Then .DtrEnable = True
+                    ' RTS and DTR follow the chosen settings.
+                    .RtsEnable = 存.RTS
+                    .DtrEnable = 存.DTR
                 End With
             End If
+            End Using
         Catch ex As Exception
+            Throw
         End Try
     End Sub
     ''' <summary>
