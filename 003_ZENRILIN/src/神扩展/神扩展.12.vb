@@ -17,7 +17,7 @@ Partial Public Module 神扩展
         If RT.InvokeRequired Then
             RT.Invoke(New Action(Sub() 追加到文本结尾(RT, 追加字符串, 追加回车换行, 光标转移到结尾)))
         Else
-            RT.Text &= 追加字符串 & If(追加回车换行, vbCrLf, "")
+            RT.AppendText(追加字符串 & If(追加回车换行, vbCrLf, ""))
             If 光标转移到结尾 Then
                 RT.SelectionStart = RT.TextLength
                 RT.ScrollToCaret()
@@ -119,7 +119,7 @@ Partial Public Module 神扩展
     Public Sub 限定绘制区域(G As Graphics, 限定区域 As Rectangle, Optional 自动扩展边缘2像素 As Boolean = True)
 
         If 自动扩展边缘2像素 Then '让边缘线不会被剪辑掉
-            限定区域 = New Rectangle(限定区域.X - 2, 限定区域.Y - 2, 限定区域.Right + 2, 限定区域.Bottom + 2)
+            限定区域 = New Rectangle(限定区域.X - 2, 限定区域.Y - 2, 限定区域.Width + 4, 限定区域.Height + 4)
         End If
     End Sub
 
