@@ -57,7 +57,7 @@ Namespace ZENRILIN.神扩展
         <Extension> Public Function 移除结尾回车换行(ByVal S As String) As String
             Dim s2 As String = S
             While s2.EndsWith(vbTab) OrElse s2.EndsWith(vbCrLf)
-                s2 = s2.Substring(0, s2.Length - 1)
+                s2 = s2.Substring(0, s2.Length - If(s2.EndsWith(vbCrLf), vbCrLf.Length, 1))
             End While
             Return s2
         End Function
@@ -65,10 +65,10 @@ Namespace ZENRILIN.神扩展
         <Extension> Public Function 移除头尾回车换行(ByVal S As String) As String
             Dim s2 As String = S
             While s2.EndsWith(vbTab) OrElse s2.EndsWith(vbCrLf)
-                s2 = s2.Substring(0, s2.Length - 1)
+                s2 = s2.Substring(0, s2.Length - If(s2.EndsWith(vbCrLf), vbCrLf.Length, 1))
             End While
             While s2.StartsWith(vbTab) OrElse s2.StartsWith(vbCrLf)
-                s2 = s2.Substring(1, s2.Length - 1)
+                s2 = s2.Substring(If(s2.StartsWith(vbCrLf), vbCrLf.Length, 1))
             End While
             Return s2
         End Function
@@ -76,7 +76,7 @@ Namespace ZENRILIN.神扩展
         <Extension> Public Function 移除头部回车换行(ByVal S As String) As String
             Dim s2 As String = S
             While s2.StartsWith(vbTab) OrElse s2.StartsWith(vbCrLf)
-                s2 = s2.Substring(1, s2.Length - 1)
+                s2 = s2.Substring(If(s2.StartsWith(vbCrLf), vbCrLf.Length, 1))
             End While
             Return s2
         End Function
