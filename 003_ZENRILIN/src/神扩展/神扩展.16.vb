@@ -1,3 +1,4 @@
+Imports System.Globalization
 Imports System.IO.Compression
 Imports System.Management.Instrumentation
 
@@ -28,7 +29,7 @@ Namespace ZENRILIN.神扩展
             ' 33.33 at 2 places. Math.Round rounds halves to even here and throws if more than 15
             ' places are asked.
             Dim 百分比值 As Double = Math.Round(当前值 / 最大值 * 100, 保留小数位数)
-            Dim 百分比文本 As String = 百分比值.ToString()
+            Dim 百分比文本 As String = 百分比值.ToString(CultureInfo.InvariantCulture)
             '--------整数没有小数点 主动加上
             If Not 百分比文本.Contains(".") Then
                 百分比文本 &= "."
