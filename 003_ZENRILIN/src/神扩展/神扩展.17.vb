@@ -21,7 +21,7 @@ Partial Public Module 神扩展
             ' decimals gives 33.33. Math.Round rounds halves to even, so with 0 decimals 1 of 8
             ' gives 12 and 3 of 8 gives 38.
             fl_tmp = Math.Round(当前值 / 最大值 * 100, intDian)
-            tmp = fl_tmp.ToString()
+            tmp = fl_tmp.ToString(System.Globalization.CultureInfo.InvariantCulture)
         Else
             ' A zero maximum returns early instead of dividing; the decimal part repeats its fill
             ' text intDian times and is left out when no decimals are asked for.
