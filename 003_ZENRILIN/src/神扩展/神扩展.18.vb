@@ -28,7 +28,7 @@ Namespace ZENRILIN.神扩展
                 ' with midpoints rounding to even. Math.Round accepts only 0 to 15 places and
                 ' throws beyond that.
                 d = Math.Round(1.0 * 当前值 / 最大值 * 100, 精度)
-                v = d.ToString()
+                v = d.ToString(System.Globalization.CultureInfo.InvariantCulture)
                 ' A whole number prints without a dot, so one is added here. This makes Split
                 ' always return a second element, which may be empty.
                 If Not v.Contains(".") Then
@@ -60,7 +60,7 @@ Namespace ZENRILIN.神扩展
 
 
                 If 追加百分比符号 Then
-                    值 = v & "百分比符号"
+                    值 = v & "%"
                 Else
                     值 = v
                 End If
@@ -69,9 +69,9 @@ Namespace ZENRILIN.神扩展
                 ' The current value is ignored here: two places give 0.00, and zero places give 0.
                 If 追加百分比符号 Then
                     If 保留小数位 Then
-                        值 = "0." & StrDup(精度, "0") & "百分比符号"
+                        值 = "0." & StrDup(精度, "0") & "%"
                     Else
-                        值 = "0百分比符号"
+                        值 = "0%"
                     End If
 
                 Else
@@ -186,7 +186,7 @@ Namespace ZENRILIN.神扩展
                 End If
 
                 If 追加百分比符号 Then
-                    值 = b & "百分比符号"
+                    值 = b & "%"
                 Else
                     值 = b
                 End If
@@ -194,9 +194,9 @@ Namespace ZENRILIN.神扩展
             Else '最大值为0
                 If 追加百分比符号 Then
                     If 保留小数位 Then
-                        值 = "0." & StrDup(精度, "0") & "百分比符号"
+                        值 = "0." & StrDup(精度, "0") & "%"
                     Else
-                        值 = "0百分比符号"
+                        值 = "0%"
                     End If
 
                 Else
