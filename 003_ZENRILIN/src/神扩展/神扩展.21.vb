@@ -11,7 +11,9 @@ Partial Public Module 神扩展
         Dim 颜色 As DORVAZO.键值III(Of DataGridView, Color, Color) = 获取隔行变色的各个颜色(b)
         If 不存在(颜色) Then Return
         Dim DGV As DataGridView = DirectCast(b, DataGridView)
-        Parallel.For(0, DGV.Rows.Count - 1, Sub(i As Integer) DGV.Rows(i).DefaultCellStyle.BackColor = If(i Mod (2) = 0, 颜色.值3, 颜色.值2))
+        For i As Integer = 0 To DGV.Rows.Count - 1
+            DGV.Rows(i).DefaultCellStyle.BackColor = If(i Mod (2) = 0, 颜色.值2, 颜色.值3)
+        Next
     End Sub
 
     Private Sub OnRowsRemoved(b As Object, e As Object)
@@ -19,7 +21,9 @@ Partial Public Module 神扩展
         Dim 颜色 As DORVAZO.键值III(Of DataGridView, Color, Color) = 获取隔行变色的各个颜色(b)
         If 不存在(颜色) Then Return
         Dim DGV As DataGridView = DirectCast(b, DataGridView)
-        Parallel.For(0, DGV.Rows.Count - 1, Sub(i As Integer) DGV.Rows(i).DefaultCellStyle.BackColor = If(i Mod (2) = 0, 颜色.值3, 颜色.值2))
+        For i As Integer = 0 To DGV.Rows.Count - 1
+            DGV.Rows(i).DefaultCellStyle.BackColor = If(i Mod (2) = 0, 颜色.值2, 颜色.值3)
+        Next
     End Sub
 
     ''' <summary>
@@ -40,7 +44,9 @@ Partial Public Module 神扩展
         _gridRowColors.添加(DGV, 奇数行颜色, 偶数行颜色)
         '修改颜色
         If DGV.Rows.Count <> 0 Then
-            Parallel.For(0, DGV.Rows.Count - 1, Sub(i As Integer) DGV.Rows(i).DefaultCellStyle.BackColor = If(i Mod (2) = 0, 偶数行颜色, 奇数行颜色))
+            For i As Integer = 0 To DGV.Rows.Count - 1
+                DGV.Rows(i).DefaultCellStyle.BackColor = If(i Mod (2) = 0, 奇数行颜色, 偶数行颜色)
+            Next
             DGV.Refresh()
         End If
         AddHandler DGV.RowsAdded, AddressOf OnRowsAdded
@@ -158,15 +164,17 @@ Partial Public Module 神扩展
                     包含 = (Num = 查询项.Length)
                 Case True
                     Dim ItemCount As Integer
-                    ' When 查询项 has exactly as many items as Item has characters, this bound is -1,
-                    ' the loop never runs, and the result is False.
-                    ItemCount = Item.Count - 查询项.Length - 1
+                    ' The length check above keeps this bound at zero or more, so the loop always runs.
+                    ItemCount = Item.Count - 查询项.Length
                     For 轮次 As Integer = 0 To ItemCount
                         Dim Count As Integer
                         Count = 0
+                        Dim 位置 As Integer = 0
                         For 查询索引 As Integer = 0 To 查询项.Length - 1
-                            If Item.Contains(查询项(查询索引)) Then
+                            Dim 找到 As Integer = Item.IndexOf(查询项(查询索引), 位置, StringComparison.Ordinal)
+                            If 找到 >= 0 Then
                                 Count += 1
+                                位置 = 找到 + 查询项(查询索引).Length
                             Else
                                 Count = 0
                             End If
@@ -242,8 +250,8 @@ Partial Public Module 神扩展
             Num = .Next(0, S.Count)
         End With
         For 次数 As Integer = 1 To 10
-            Index = CInt(S.Count * Rnd(Date.Now.Millisecond))
-            Index = Index Xor Num
+            Index = CInt(Int(S.Count * Rnd(Date.Now.Millisecond)))
+            Index = (Index + Num) Mod S.Count
             If Index > S.Count - 1 Then Index = S.Count - 1
         Next
         Return S(Index)
