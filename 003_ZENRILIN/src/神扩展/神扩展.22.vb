@@ -173,10 +173,10 @@ Namespace ZENRILIN.神扩展
         <System.Diagnostics.CodeAnalysis.SuppressMessage("Microsoft.Globalization", "CA1303:请不要将文本作为本地化参数传递", MessageId:="遍历所有行(System.String,System.Action(Of System.String),System.Boolean)")>
         <Extension>
         Public Sub 遍历所有行(S As String, 执行过程 As Action(Of String), Optional 忽略空白行 As Boolean = False)
-            Dim 神文本 = S.Replace(vbCrLf, "")
+            Dim 神文本 = S.Replace(vbCrLf, vbCr)
             If 忽略空白行 = True Then
-                Do Until 神文本.Contains(vbCrLf & vbCrLf) = False
-                    神文本 = 神文本.Replace(vbCrLf & vbCrLf, vbCrLf)
+                Do Until 神文本.Contains(vbCr & vbCr) = False
+                    神文本 = 神文本.Replace(vbCr & vbCr, vbCr)
                 Loop
             End If
 
@@ -197,10 +197,10 @@ Namespace ZENRILIN.神扩展
         <System.Diagnostics.CodeAnalysis.SuppressMessage("Microsoft.Globalization", "CA1303:请不要将文本作为本地化参数传递", MessageId:="遍历所有行(System.String,System.Func(Of System.String,System.Boolean),System.Boolean)")>
         <Extension>
         Public Sub 遍历所有行(S As String, 执行过程 As Func(Of String, Boolean), Optional 忽略空白行 As Boolean = False)
-            Dim 神文本 = S.Replace(vbCrLf, "")
+            Dim 神文本 = S.Replace(vbCrLf, vbCr)
             If 忽略空白行 = True Then
-                Do Until 神文本.Contains(vbCrLf & vbCrLf) = False
-                    神文本 = 神文本.Replace(vbCrLf & vbCrLf, vbCrLf)
+                Do Until 神文本.Contains(vbCr & vbCr) = False
+                    神文本 = 神文本.Replace(vbCr & vbCr, vbCr)
                 Loop
             End If
 
@@ -224,10 +224,10 @@ Namespace ZENRILIN.神扩展
         <System.Diagnostics.CodeAnalysis.SuppressMessage("Microsoft.Globalization", "CA1303:请不要将文本作为本地化参数传递", MessageId:="遍历所有行(System.String,System.Action(Of System.String,System.Int32),System.Boolean)")>
         <Extension>
         Public Sub 遍历所有行(S As String, 执行过程 As Action(Of String, Integer), Optional 忽略空白行 As Boolean = False)
-            Dim 神文本 = S.Replace(vbCrLf, "")
+            Dim 神文本 = S.Replace(vbCrLf, vbCr)
             If 忽略空白行 = True Then
-                Do Until 神文本.Contains(vbCrLf & vbCrLf) = False
-                    神文本 = 神文本.Replace(vbCrLf & vbCrLf, vbCrLf)
+                Do Until 神文本.Contains(vbCr & vbCr) = False
+                    神文本 = 神文本.Replace(vbCr & vbCr, vbCr)
                 Loop
             End If
 
@@ -249,10 +249,10 @@ Namespace ZENRILIN.神扩展
         <System.Diagnostics.CodeAnalysis.SuppressMessage("Microsoft.Globalization", "CA1303:请不要将文本作为本地化参数传递", MessageId:="遍历所有行(System.String,System.Func(Of System.String,System.Int32,System.Boolean),System.Boolean)")>
         <Extension>
         Public Sub 遍历所有行(S As String, 执行过程 As Func(Of String, Integer, Boolean), Optional 忽略空白行 As Boolean = False)
-            Dim 神文本 = S.Replace(vbCrLf, "")
+            Dim 神文本 = S.Replace(vbCrLf, vbCr)
             If 忽略空白行 = True Then
-                Do Until 神文本.Contains(vbCrLf & vbCrLf) = False
-                    神文本 = 神文本.Replace(vbCrLf & vbCrLf, vbCrLf)
+                Do Until 神文本.Contains(vbCr & vbCr) = False
+                    神文本 = 神文本.Replace(vbCr & vbCr, vbCr)
                 Loop
             End If
 
@@ -275,10 +275,10 @@ Namespace ZENRILIN.神扩展
         <System.Diagnostics.CodeAnalysis.SuppressMessage("Microsoft.Globalization", "CA1303:请不要将文本作为本地化参数传递", MessageId:="遍历所有行_高速无序(System.String,System.Action(Of System.String),System.Boolean)")>
         <Extension>
         Public Sub 遍历所有行_高速无序(S As String, 执行过程 As Action(Of String), Optional 忽略空白行 As Boolean = False)
-            Dim 神文本 = S.Replace(vbCrLf, "")
+            Dim 神文本 = S.Replace(vbCrLf, vbCr)
             If 忽略空白行 = True Then
-                Do Until 神文本.Contains(vbCrLf & vbCrLf) = False
-                    神文本 = 神文本.Replace(vbCrLf & vbCrLf, vbCrLf)
+                Do Until 神文本.Contains(vbCr & vbCr) = False
+                    神文本 = 神文本.Replace(vbCr & vbCr, vbCr)
                 Loop
             End If
 
@@ -300,10 +300,10 @@ Namespace ZENRILIN.神扩展
         <System.Diagnostics.CodeAnalysis.SuppressMessage("Microsoft.Globalization", "CA1303:请不要将文本作为本地化参数传递", MessageId:="遍历所有行_高速无序(System.String,System.Func(Of System.String,System.Boolean),System.Boolean)")>
         <Extension>
         Public Sub 遍历所有行_高速无序(S As String, 执行过程 As Func(Of String, Boolean), Optional 忽略空白行 As Boolean = False)
-            Dim 神文本 = S.Replace(vbCrLf, "")
+            Dim 神文本 = S.Replace(vbCrLf, vbCr)
             If 忽略空白行 = True Then
-                Do Until 神文本.Contains(vbCrLf & vbCrLf) = False
-                    神文本 = 神文本.Replace(vbCrLf & vbCrLf, vbCrLf)
+                Do Until 神文本.Contains(vbCr & vbCr) = False
+                    神文本 = 神文本.Replace(vbCr & vbCr, vbCr)
                 Loop
             End If
 
