@@ -20,7 +20,7 @@ Partial Public Module 神扩展
         Try
             Dim 网络 = New Http客户端(十秒)
             网络.传入设置(Chrome)
-            网络.允许自动重定向 = True : Url = If(参数 Is Nothing, Url, $"{Url}?{参数.拼接为字符串}")
+            网络.允许自动重定向 = True : Url = If(参数 Is Nothing OrElse 参数.Length = 0, Url, $"{Url}?{参数.拼接为字符串}")
             Return 网络.下载数据(Url)
         Catch ex As Exception
             ' Every failure, including a bad Url, a timeout or a proxy error, comes back as
@@ -73,7 +73,7 @@ Partial Public Module 神扩展
         Try
             Dim 网络 = New Http客户端(十秒)
             网络.传入设置(Chrome) : 网络.设置代理端口(端口) : 网络.允许自动重定向 = True
-            Dim Sql As String = If(参数 IsNot Nothing, $"{Url}?{参数.拼接为字符串}", Url)
+            Dim Sql As String = If(参数 IsNot Nothing AndAlso 参数.Length > 0, $"{Url}?{参数.拼接为字符串}", Url)
             Return 网络.下载数据(Sql)
         Catch ex As Exception
             Return Nothing
@@ -88,7 +88,7 @@ Partial Public Module 神扩展
         Try
             Dim 网络 = New Http客户端(读取超时)
             网络.传入设置(Chrome) : 网络.设置代理端口(端口) : 网络.允许自动重定向 = True
-            Dim Sql As String = If(参数 IsNot Nothing, $"{Url}?{参数.拼接为字符串}", Url)
+            Dim Sql As String = If(参数 IsNot Nothing AndAlso 参数.Length > 0, $"{Url}?{参数.拼接为字符串}", Url)
             Return 网络.下载数据(Sql)
         Catch ex As Exception
             Return Nothing
@@ -123,7 +123,7 @@ Partial Public Module 神扩展
         Try
             Dim Http = New Http客户端(读取超时)
             Http.默认编码 = 编码 : http.允许自动重定向 = True
-            Dim Sql As String = If(参数 Is Nothing, Url, $"{Url}?{参数.拼接为字符串}")
+            Dim Sql As String = If(参数 Is Nothing OrElse 参数.Length = 0, Url, $"{Url}?{参数.拼接为字符串}")
             With http
                 ' Headers may be Nothing. 追加到 then copies nothing and the request goes out without
                 ' extra headers.
@@ -143,7 +143,7 @@ Partial Public Module 神扩展
         Try
             Dim Http As New Http客户端(十秒)
             Http.传入设置(Chrome) : Http.允许自动重定向 = True
-            Dim Sql As String = If(参数 IsNot Nothing, $"{Url}?{参数.拼接为字符串}", Url)
+            Dim Sql As String = If(参数 IsNot Nothing AndAlso 参数.Length > 0, $"{Url}?{参数.拼接为字符串}", Url)
             With Http
                 Headers.追加到(.请求头)
                 Return .GET(Sql)
