@@ -136,8 +136,6 @@ Partial Public Module 神扩展
 
                 复制请求头(Headers, .RequestHeaders)
 
-                .RequestHeaders.Add("", "")
-
                 Return .下载字节(Url)
 
             End With
@@ -181,7 +179,7 @@ Partial Public Module 神扩展
 
         Try
             With New 网络.Http客户端(十秒) With _
-                {.编码 = System.Text.Encoding.Default, .禁止自动跳转 = True}
+                {.编码 = System.Text.Encoding.Default, .端口 = 端口, .禁止自动跳转 = True}
 
                 复制请求头(Headers, .RequestHeaders)
 
