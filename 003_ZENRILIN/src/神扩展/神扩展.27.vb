@@ -245,9 +245,9 @@ Partial Public Module 神扩展
                 End If
 
                 ' Plain values that are neither generic nor arrays are written through CStr with
-                ' no prefix.
+                ' the prefix.
                 If Not 类型.IsGenericType AndAlso Not 类型.IsArray Then
-                    核心.输出文字(CStr(S))
+                    核心.输出文字(String.Format(JoinWith加密(2362, UNSTA), 前缀, CStr(S)))
                     Exit Sub
                 End If
 
@@ -341,7 +341,7 @@ Partial Public Module 神扩展
     ''' <param name="前缀">前缀</param>
     ''' <param name="分割符">当输出内容是List或数组时，列表项的相隔符</param>
     <Extension> Public Sub 输出到控制台(ByVal S As Object, Optional ByVal 前缀 As String = "", Optional 分割符 As String = vbCrLf, Optional 判断条件 As Func(Of Boolean) = Nothing)
-        输出(S, 前缀, 分割符, Nothing)
+        输出(S, 前缀, 分割符, 判断条件)
     End Sub
 
 #End Region
@@ -365,8 +365,8 @@ Partial Public Module 神扩展
     ''' <param name="Bt">需要转换的字节</param>
     ''' <param name="补足指定长度">长度不足指定长度这补充“0”</param>
     <Extension> Public Function 转二进制(ByVal Bt As ULong, Optional ByVal 补足指定长度 As Integer = 8) As String
-        ' The value is narrowed to Byte first, so only 0 to 255 convert. Larger values overflow.
-        Return Convert.ToString(CType(Bt, Byte), 2).PadLeft(补足指定长度, "0"c)
+        ' The bits are reinterpreted as Long so the full unsigned range converts.
+        Return Convert.ToString(BitConverter.ToInt64(BitConverter.GetBytes(Bt), 0), 2).PadLeft(补足指定长度, "0"c)
     End Function
 
     ''' <summary>
@@ -384,8 +384,8 @@ Partial Public Module 神扩展
     ''' <param name="Bt">需要转换的字节</param>
     ''' <param name="补足指定长度">长度不足指定长度这补充“0”</param>
     <Extension> Public Function 转二进制(ByVal Bt As Long, Optional ByVal 补足指定长度 As Integer = 8) As String
-        ' The value is narrowed to SByte first, so only -128 to 127 convert.
-        Return Convert.ToString(CType(Bt, SByte), 2).PadLeft(补足指定长度, "0"c)
+        ' The full Long range converts; negative values give the 64-digit two's complement form.
+        Return Convert.ToString(Bt, 2).PadLeft(补足指定长度, "0"c)
     End Function
 
     ''' <summary>
@@ -515,6 +515,7 @@ Partial Public Module 神扩展
 
         If Not Found Then
             '介于两个键值之间时，取较小的键值
+            TargetValue = ValueAry(ValueAry.Count - 1)
             For I As Integer = 0 To ValueAry.Count - 2
                 ' Equal values were handled above, so this finds the first pair that brackets
                 ' Value and keeps the lower one.
