@@ -69,7 +69,7 @@ Partial Module 神扩展
                     If V Is Nothing OrElse IsDBNull(V) Then
                         Fif.SetValue(要赋值的对象, Nothing)
                     Else
-                        Dim tn = Fif.FieldType.Name
+                        Dim tn = Fif.FieldType.FullName
 
                         Select Case tn
                             Case "System.Boolean"
@@ -122,7 +122,7 @@ Partial Module 神扩展
                     If V Is Nothing OrElse IsDBNull(V) Then
                         Pif.SetValue(要赋值的对象, Nothing, Nothing)
                     Else
-                        Dim tn = Pif.PropertyType.Name
+                        Dim tn = Pif.PropertyType.FullName
                         Select Case tn
                             Case "System.Boolean"
                                 Pif.SetValue(要赋值的对象, V.ToString.ToLower = "true" OrElse V.ToString = "1", Nothing)
