@@ -160,8 +160,8 @@ Partial Public Module 神扩展
         End If
 
         If List.HasChildren Then
-          Dim node As Control = 找到控件(List, 控件名称)
-          If node IsNot Nothing Then Return CType(CObj(node), T)
+          Dim node As Object = 找到控件(Of T)(List, 控件名称)
+          If node IsNot Nothing Then Return CType(node, T)
 
         End If
       Next
@@ -216,8 +216,8 @@ Partial Public Module 神扩展
       For Each List In C.Controls
         If TypeOf List Is T AndAlso 查找条件(List) Then Return CType(CObj(List), T)
         If 查找时也从子级控件查找 AndAlso List.HasChildren Then
-          Dim node As Control = 找到控件(List, 查找条件, True)
-          If node IsNot Nothing Then Return CType(CObj(node), T)
+          Dim node As Object = 找到控件(Of T)(List, 查找条件, True)
+          If node IsNot Nothing Then Return CType(node, T)
         End If
       Next
       Return Nothing
@@ -296,10 +296,10 @@ Partial Public Module 神扩展
       For Each List In C
         If TypeOf List Is T Then
           If 查找条件(List) Then Return CType(CObj(List), T)
-          If 查找时也从子级控件查找 AndAlso List.HasChildren Then
-            Dim node As Control = 找到控件(List.Controls, 查找条件, True)
-            If node IsNot Nothing Then Return CType(CObj(node), T)
-          End If
+        End If
+        If 查找时也从子级控件查找 AndAlso List.HasChildren Then
+          Dim node As Object = 找到控件(Of T)(List.Controls, 查找条件, True)
+          If node IsNot Nothing Then Return CType(node, T)
         End If
       Next
       Return Nothing
@@ -323,11 +323,11 @@ Partial Public Module 神扩展
       For Each List In C
         If TypeOf List Is T Then
           If LCase(Trim(List.Name)) = LCase(Trim(控件名称)) Then Return CType(CObj(List), T)
+        End If
 
-          If List.HasChildren Then
-            Dim node As Control = 找到控件(List.Controls, 控件名称)
-            If node IsNot Nothing Then Return CType(CObj(node), T)
-          End If
+        If List.HasChildren Then
+          Dim node As Object = 找到控件(Of T)(List.Controls, 控件名称)
+          If node IsNot Nothing Then Return CType(node, T)
         End If
       Next
       Return Nothing
