@@ -60,11 +60,10 @@ Namespace ZENRILIN.神扩展
             If 遍历对象.Count = 0 Then Return
             For Each Item As Control In 遍历对象
                 Dim control As Control = Item
-                ' A True result ends only this collection's loop. It is not passed up from a
-                ' nested call, so after a match deep in the tree the parent level keeps visiting
-                ' its remaining controls.
+                ' A True result ends the walk, including a True from a nested collection, so the
+                ' parent level stops after a match deep in the tree.
                 If 执行过程(control) Then Exit Sub
-                If 包含所有子控件 AndAlso control.HasChildren Then control.Controls.遍历控件(执行过程, 包含所有子控件)
+                If 包含所有子控件 AndAlso control.HasChildren AndAlso control.Controls.遍历控件并判断条件(Of Control)(执行过程, 包含所有子控件) Then Exit Sub
             Next
         End Sub
         <Extension>
@@ -152,7 +151,7 @@ Namespace ZENRILIN.神扩展
                     控件 = control
                     If 执行过程(控件) Then Exit Sub
                 End If
-                If 包含所有子控件 AndAlso control.HasChildren Then control.Controls.遍历控件(Of 控件类型)(执行过程, 包含所有子控件)
+                If 包含所有子控件 AndAlso control.HasChildren AndAlso control.Controls.遍历控件并判断条件(Of 控件类型)(执行过程, 包含所有子控件) Then Exit Sub
             Next
         End Sub
         <Extension>
