@@ -18,13 +18,13 @@ Partial Public Module 神扩展
         Dim 文件大小&
         Dim 计数% = 0
         If 文件路径.带("*", True) Then
-            ' Lists the files in the text before the first "*". That prefix must name an existing
-            ' directory, or GetFiles throws.
-            Dim 文件数组() As String = Directory.GetFiles(文件路径.Substring(0, 文件路径.IndexOf("*")))
-            ' If no listed path equals 文件路径 exactly, the loop ends and the size is read from 文件路径
-            ' itself.
+            ' Lists the files in the directory part of 文件路径 that match its file-name pattern. That
+            ' directory must exist, or GetFiles throws.
+            Dim 文件数组() As String = Directory.GetFiles(Path.GetDirectoryName(文件路径), Path.GetFileName(文件路径))
+            ' The size of the first listed file that still exists is returned. If none does, the loop
+            ' ends and the size is read from 文件路径 itself.
             Do Until 计数 >= 文件数组.Length
-                If 文件数组(计数) = 文件路径 Then
+                If File.Exists(文件数组(计数)) Then
                     文件大小 = New FileInfo(文件数组(计数)).Length()
                     Return 文件大小
                 End If
