@@ -141,6 +141,8 @@ Partial Public Module 神扩展
             ' InvalidCastException.
             If 类型 = "System.String" Then
                 当前数据数值 = 当前数据
+            ElseIf TypeOf 当前数据 Is Date Then
+                当前数据数值 = CDate(当前数据).Ticks
             ElseIf 当前数据.GetType.IsValueType Then
                 当前数据数值 = CType(当前数据, Decimal)
             Else
@@ -188,9 +190,8 @@ Partial Public Module 神扩展
             ' The collection is enumerated again for each index, and that order must match the one
             ' used at the end when reading back.
             Dim 当前数据 = 排序依据(CType(DirectCast(排序对象, IEnumerable).Cast(Of Object)()(i), T)) '获取待排序数据
-            ' Only value-type keys pass this check. A String key throws here before the string
-            ' branch below is reached.
-            If Not 当前数据.GetType.IsValueType Then Throw New Exception("数据类型不正确")
+            ' Only value-type and String keys pass this check.
+            If Not 当前数据.GetType.IsValueType AndAlso Not TypeOf 当前数据 Is String Then Throw New Exception("数据类型不正确")
             Dim 当前数据数值 As Decimal = Nothing
             Dim 类型 = 当前数据.GetType.ToString
             If 类型 = "System.String" Then
