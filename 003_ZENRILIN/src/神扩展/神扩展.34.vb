@@ -190,15 +190,15 @@ Partial Module 神扩展
         ' Each element is read as a string. Exactly "-" becomes a separator. An empty collection
         ' still returns a menu, with no items.
         For i As Integer = 0 To 对象数组.Count - 1
-            Dim 目前节点数据 As String = (对象数组(i))
+            Dim 目前节点数据 As String = CStr(对象数组.Cast(Of Object)().ElementAt(i))
             ' Only an exact "-" makes a separator. Longer "-" prefixed strings take the header
             ' branch.
-            If 目前节点数据 = "-" Then
+            If 目前节点数据 Is Nothing OrElse 目前节点数据 = "-" Then
                 菜单对象.Items.Add(New ToolStripSeparator)
             ElseIf 目前节点数据.StartsWith("-") = True Then
 
                 ' Header items get no Click handler, so clicking them does nothing.
-                Dim 节点 As New ToolStripMenuItem(目前节点数据.Substring(4))
+                Dim 节点 As New ToolStripMenuItem(目前节点数据.Substring(1))
                 节点.Tag = 传递Tag
                 节点.ShowShortcutKeys = False
                 菜单对象.Items.Add(节点)
@@ -246,11 +246,11 @@ Partial Module 神扩展
         ' the top level.
         Dim 父目录 As ContextMenuStrip = 菜单对象
         For i As Integer = 0 To 对象数组.Count - 1
-            Dim 目前节点数据 As String = (对象数组(i))
+            Dim 目前节点数据 As String = CStr(对象数组.Cast(Of Object)().ElementAt(i))
             If 目前节点数据 = "-" Then
                 父目录.Items.Add(New ToolStripSeparator)
             ElseIf 目前节点数据.StartsWith("-") = True Then
-                Dim 节点 As New ToolStripMenuItem(目前节点数据.Substring(4)) With {
+                Dim 节点 As New ToolStripMenuItem(目前节点数据.Substring(1)) With {
                     .ShowShortcutKeys = False
                 }
                 父目录.Items.Add(节点)
@@ -264,6 +264,7 @@ Partial Module 神扩展
                 End If
             End If
         Next
+        AddHandler 菜单对象.Closed, Sub(s, e) 菜单对象.BeginInvoke(New Action(AddressOf 菜单对象.Dispose))
         菜单对象.Show(显示坐标)
     End Sub
 
