@@ -137,7 +137,9 @@ Partial Public Module 神扩展
         ' Clone() returns Object, so Clone(rectangle, format) is resolved at run time and works
         ' only when the source is a Bitmap. The result is a full copy that is then cropped into a
         ' second new image.
-        Return CType(源图像.Clone().Clone(克隆区域, 源图像.PixelFormat), Drawing.Image)
+        Using 完整副本 As Drawing.Image = CType(源图像.Clone(), Drawing.Image)
+            Return CType(CObj(完整副本).Clone(克隆区域, 源图像.PixelFormat), Drawing.Image)
+        End Using
     End Function
 
     ''' <summary>
@@ -150,7 +152,9 @@ Partial Public Module 神扩展
     <Extension> Public Function 克隆副本(源图像 As Drawing.Image, ByVal 克隆区域 As Rectangle, ByVal 像素格式 As System.Drawing.Imaging.PixelFormat) As Drawing.Image
         ' The region is copied in the requested pixel format rather than the source format. A
         ' region outside the image makes the call throw.
-        Return CType(源图像.Clone().Clone(克隆区域, 像素格式), Drawing.Image)
+        Using 完整副本 As Drawing.Image = CType(源图像.Clone(), Drawing.Image)
+            Return CType(CObj(完整副本).Clone(克隆区域, 像素格式), Drawing.Image)
+        End Using
     End Function
 
     ''' <summary>
@@ -161,7 +165,9 @@ Partial Public Module 神扩展
     ''' <returns></returns>
     ''' <remarks></remarks>
     <Extension> Public Function 克隆副本(源图像 As Drawing.Image, ByVal 克隆区域 As Drawing.RectangleF, ByVal 像素格式 As System.Drawing.Imaging.PixelFormat) As Drawing.Image
-        Return CType(源图像.Clone().Clone(克隆区域, 像素格式), Drawing.Image)
+        Using 完整副本 As Drawing.Image = CType(源图像.Clone(), Drawing.Image)
+            Return CType(CObj(完整副本).Clone(克隆区域, 像素格式), Drawing.Image)
+        End Using
     End Function
 
     ''' <summary>
