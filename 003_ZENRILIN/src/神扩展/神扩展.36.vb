@@ -155,7 +155,9 @@ Namespace ZENRILIN.神扩展
         ''' </summary>
         <Extension>
         Public Sub 填充颜色(画布 As Graphics, 填充颜色 As Drawing.Color)
-            画布.FillRectangle(New System.Drawing.SolidBrush(填充颜色), 画布.VisibleClipBounds())
+            Using 画刷 As New System.Drawing.SolidBrush(填充颜色)
+                画布.FillRectangle(画刷, 画布.VisibleClipBounds())
+            End Using
         End Sub
         ''' <summary>
         ''' 用指定颜色填充画布
