@@ -121,6 +121,7 @@ Namespace ZENRILIN.神扩展
                         Clipboard.SetText(合并成字符串(数组, ""))
                         Return
                     End If
+                    Return
                 End If
             End If
 
@@ -128,7 +129,7 @@ Namespace ZENRILIN.神扩展
 
             ' The key name's last character stands for the key, e.g. Keys.D5 gives "5",
             ' Keys.NumPad7 gives "7" and Keys.A gives "A".
-            If Not 内容字符串.StartsWith("UNREADABLE_B") AndAlso Not 内容字符串.StartsWith("UNREADABLE_C") AndAlso Not _allowedCharacters.Contains(按键) Then
+            If (Not 内容字符串.StartsWith("UNREADABLE_B") AndAlso Not 内容字符串.StartsWith("UNREADABLE_C") AndAlso Not _allowedCharacters.Contains(按键)) OrElse (e.Shift AndAlso Char.IsDigit(CChar(按键))) Then
                 e.SuppressKeyPress = True
                 e.Handled = True
                 Return
