@@ -199,9 +199,8 @@ Partial Public Module 神扩展
 
     <Runtime.CompilerServices.Extension>
     Public Function 不包含(Of T)(Item As Generic.ICollection(Of T), 查询项() As T) As Boolean
-        If Item Is Nothing OrElse Item.Count = 0 Then Return False
+        If Item Is Nothing OrElse Item.Count = 0 Then Return True
         If 查询项 Is Nothing Then Return False
-        If 查询项.Length > Item.Count Then Return False
         For Each i As T In 查询项
             If Item.Contains(i) Then Return False
         Next
@@ -265,7 +264,7 @@ Partial Public Module 神扩展
                 For o = 0 To 已有行.Cells.Count - 1
                     ' Only listed columns are compared, trimmed and case-insensitive, so " Abc"
                     ' matches "abc".
-                    If 判断依据列号.Contains(o) AndAlso CStr(已有行.Cells(o).Value).Trim.ToLower <> CStr(行.Cells(o).Value).Trim.ToLower Then
+                    If 判断依据列号.Contains(o) AndAlso Convert.ToString(已有行.Cells(o).Value).Trim.ToLower <> Convert.ToString(行.Cells(o).Value).Trim.ToLower Then
                         不同 = True
                         Exit For
                     End If
