@@ -42,7 +42,7 @@ Namespace ZENRILIN.神扩展
             End If
             '将时间各部分构成一个字符串
             If 时分秒分割符 = vbNullChar OrElse 时分秒分割符 = "" Then
-                时间 = 小时 & 分 & 秒 & If(包含毫秒部分, 时分秒分割符 & 毫秒, "")
+                时间 = 小时 & 分 & 秒 & If(包含毫秒部分, 毫秒, "")
             Else
                 时间 = 小时 & 时分秒分割符 & 分 & 时分秒分割符 & 秒 & If(包含毫秒部分, 时分秒分割符 & 毫秒, "")
             End If
@@ -58,10 +58,9 @@ Namespace ZENRILIN.神扩展
             ' local time. A UTC Dt comes out off by the local offset.
             Dim unix时间戳的起始时间 As Date = TimeZone.CurrentTimeZone.ToLocalTime(New DateTime(1970, 1, 1))
             Dim interval As TimeSpan = Dt - unix时间戳的起始时间
-            ' CInt rounds to the nearest second, with ties going to even, so 1.5 s becomes 2. It
-            ' throws OverflowException outside the Int32 range, even though the return type is
-            ' Long.
-            Return CInt(interval.TotalSeconds)
+            ' The fractional part of a second is dropped, so 1.5 s becomes 1. The result covers
+            ' the full Long return type.
+            Return CLng(Math.Truncate(interval.TotalSeconds))
         End Function
         ''' <summary>
         ''' 由Unix时间戳转换
