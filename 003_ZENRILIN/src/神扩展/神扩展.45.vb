@@ -154,7 +154,7 @@ Namespace ZENRILIN.神扩展
             Dim DT = Cl.Table
             For i As Integer = 0 To DT.Rows.Count - 1
                 ' Each cell is converted to String as it is added; row order is kept.
-                List.Add(DT.Rows(i)(Cl.Ordinal))
+                List.Add(DT.Rows(i)(Cl.Ordinal).ToString())
             Next
             ' An empty table gives "" without calling 合并成字符串.
             If List.Count = 0 Then Return ""
@@ -256,6 +256,7 @@ Namespace ZENRILIN.神扩展
                         Return BitConverter.ToInt64(List.ToArray, 0)
                 End Select
             End If
+            Throw New Exception("有效的字节数组长度只能为1、2、4或8")
         End Function
 
         Public Function 转10进制值(Bts As List(Of Byte), Optional 无符号 As Boolean = True, Optional 转为单精度浮点 As Boolean = False) As Decimal
@@ -278,8 +279,8 @@ Namespace ZENRILIN.神扩展
         Public Function 所有项都满足条件(Of T)(查找对象 As ICollection, 满足条件 As Func(Of T, Boolean)) As Boolean
             Dim Num As Integer = 查找对象.Count - 1
             For index As Integer = 0 To Num
-                If TypeOf 查找对象(index) Is T Then
-                    If 满足条件(查找对象(index)) = False Then Return False
+                If TypeOf 查找对象.Cast(Of Object)().ElementAt(index) Is T Then
+                    If 满足条件(查找对象.Cast(Of Object)().ElementAt(index)) = False Then Return False
                 End If
             Next
             Return True
