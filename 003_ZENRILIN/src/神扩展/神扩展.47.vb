@@ -135,10 +135,10 @@ Partial Public Module 神扩展
             ' overhangs both sides equally.
             Ct.Left = CInt((居中Rect.Width - Ct.Width) / 2) '得到新的坐标
         Else
-            ' Without a parent, the screen is the one Screen.FromControl picks. Only the working
-            ' area's size is used; its Left and Top are not added.
+            ' Without a parent, the screen is the one Screen.FromControl picks. The working
+            ' area's offset is added so the control stays on that screen.
             Dim 屏幕Rect = Screen.FromControl(Ct).WorkingArea
-            Ct.Left = CInt((屏幕Rect.Width - Ct.Width) / 2)
+            Ct.Left = 屏幕Rect.Left + CInt((屏幕Rect.Width - Ct.Width) / 2)
         End If
     End Sub
     ''' <summary>
@@ -155,7 +155,7 @@ Partial Public Module 神扩展
             Ct.Top = CInt((居中Rect.Height - Ct.Height) / 2)
         Else
             Dim 屏幕Rect = Screen.FromControl(Ct).WorkingArea
-            Ct.Top = CInt((屏幕Rect.Height - Ct.Height) / 2)
+            Ct.Top = 屏幕Rect.Top + CInt((屏幕Rect.Height - Ct.Height) / 2)
         End If
     End Sub
 
@@ -172,7 +172,7 @@ Partial Public Module 神扩展
             Ct.Location = New Point(CInt((居中Rect.Width - Ct.Width) / 2), CInt((居中Rect.Height - Ct.Height) / 2))
         Else
             Dim 屏幕Rect = Screen.FromControl(Ct).WorkingArea
-            Ct.Location = New Point(CInt((屏幕Rect.Width - Ct.Width) / 2), CInt((屏幕Rect.Height - Ct.Height) / 2))
+            Ct.Location = New Point(屏幕Rect.Left + CInt((屏幕Rect.Width - Ct.Width) / 2), 屏幕Rect.Top + CInt((屏幕Rect.Height - Ct.Height) / 2))
         End If
     End Sub
 
