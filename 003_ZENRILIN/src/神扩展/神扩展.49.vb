@@ -78,6 +78,7 @@ Namespace ZENRILIN.神扩展
           curr.Tag = LvItem.Tag
           curr.Text = LvItem.Text
           curr.Name = LvItem.Name
+          curr.Group = LvItem.Group
           For n1 As Integer = 1 To LvItem.SubItems.Count - 1
             curr.SubItems.Add(LvItem.SubItems(n1))
           Next
