@@ -49,7 +49,7 @@ Partial Public Module 神扩展
             子节点 = New List(Of 字典项节点)
             值 = Text
             完整分支 = FullPath
-            分支级别 = FullPath.Split("\").Length
+            分支级别 = FullPath.Split("\").Length - 1
         End Sub
 
     End Class
@@ -225,7 +225,7 @@ Partial Public Module 神扩展
             If TypeOf obj Is 三态值 = False Then
                 Throw New Exception("““obj””必须为 三态值 类型")
             End If
-            Return CInt(_state = CType(obj, 三态值)._state)
+            Return _state.CompareTo(CType(obj, 三态值)._state)
         End Function
 
         Public Overloads Shared Operator =(A As String, B As 三态值) As Boolean
@@ -268,7 +268,7 @@ Partial Public Module 神扩展
                         Case 3
                             Return "是" <> A
                         Case Else
-                            Return False
+                            Return True
                     End Select
                 Else
                     Return False
@@ -282,7 +282,7 @@ Partial Public Module 神扩展
                 Case 3
                     Return "" <> A.ToLower()
                 Case Else
-                    Return False
+                    Return True
             End Select
         End Operator
     End Structure
