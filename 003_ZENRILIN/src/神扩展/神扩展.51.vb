@@ -156,14 +156,20 @@ Partial Public Module 神扩展
             Return S._state
         End Operator
         Public Shared Widening Operator CType(ByVal S As 三态值) As String
-            ' This gives the code digits, for example "2" for false, not the "0" that Parse and
-            ' the String conversion read as false.
-            Return CStr(S._state)
+            ' This gives the digits that Parse and the String conversion read, for example "0"
+            ' for false and "-1" for unknown.
+            Select Case S._state
+                Case 2
+                    Return "0"
+                Case 3
+                    Return "-1"
+                Case Else
+                    Return CStr(S._state)
+            End Select
         End Operator
         Public Function CompareTo(other As 三态值) As Integer Implements IComparable(Of 三态值).CompareTo
-            ' CInt of a Boolean gives -1 for True in VB, so this returns -1 when the states match
-            ' and 0 when they differ.
-            Return CInt(Me._state = other._state)
+            ' This orders by the internal code and returns 0 when the states match.
+            Return Me._state.CompareTo(other._state)
         End Function
 
         Public Overrides Function ToString() As String
