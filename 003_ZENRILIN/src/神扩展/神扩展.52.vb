@@ -19,7 +19,7 @@ Namespace ZENRILIN.神扩展
         Public Overloads Function CompareTo(ByVal obj As Object) As Integer Implements IComparable.CompareTo
             If obj Is Nothing Then Return 0
             If Not TypeOf obj Is 是否 Then Throw New Exception("obj must be Tristate object")
-            Return CInt(Me.def_value = CType(obj, 是否).def_value)
+            Return Me.def_value.CompareTo(CType(obj, 是否).def_value)
         End Function
 #Region "两个是否互转"
         Public Shared Operator =(ByVal A As Boolean, ByVal B As 是否) As Boolean
@@ -36,19 +36,19 @@ Namespace ZENRILIN.神扩展
         End Operator
         Public Shared Operator =(ByVal A As Integer, ByVal B As 是否) As Boolean
             If A = Nothing Then Return Not B.def_value
-            Return False
+            Return B.def_value
         End Operator
         Public Shared Operator <>(ByVal A As Integer, ByVal B As 是否) As Boolean
             If A = Nothing Then Return If(B.def_value = False, False, True)
-            Return False
+            Return Not B.def_value
         End Operator
         Public Shared Operator =(ByVal B As 是否, ByVal A As Integer) As Boolean
             If A = Nothing Then Return Not B.def_value
-            Return False
+            Return B.def_value
         End Operator
         Public Shared Operator <>(ByVal B As 是否, ByVal A As Integer) As Boolean
             If A = Nothing Then Return If(B.def_value = False, False, True)
-            Return False
+            Return Not B.def_value
         End Operator
 #End Region
         ''' <summary>
@@ -125,7 +125,7 @@ Namespace ZENRILIN.神扩展
             Return If(S.def_value = True, "True", "False")
         End Operator
         Public Overloads Function CompareTo(ByVal other As 是否) As Integer Implements IComparable(Of 是否).CompareTo
-            Return CInt(Me.def_value = other.def_value)
+            Return Me.def_value.CompareTo(other.def_value)
         End Function
         Public Overrides Function ToString() As String
             Return If(def_value = True, "True", "False")
