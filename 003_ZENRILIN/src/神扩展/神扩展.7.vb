@@ -8,7 +8,7 @@ Partial Public Module 神扩展
         ' A missing table gives Nothing rather than an empty array.
         If IsNothing(Dt) Then Return Nothing
         Dim RowCount, ColumnCount As Integer
-        Dim Rs = New List(Of String)
+        Dim Rs = New List(Of Dictionary(Of String, Object))
         ' An empty table gives 0 To -1, so no rows are added.
         RowCount = Dt.Rows.Count - 1
         ColumnCount = Dt.Columns.Count - 1
@@ -19,7 +19,7 @@ Partial Public Module 神扩展
             For j = 0 To ColumnCount
                 Dir.Add(Dt.Columns(j).ColumnName, Row(j))
             Next
-            Rs.Add(Dir.Json序列化(True, True))
+            Rs.Add(Dir)
         Next
         Str = Rs.Json序列化(True, True)
         Return Str
@@ -36,6 +36,7 @@ Partial Public Module 神扩展
         ' Result blocks until the task ends and rethrows its failure wrapped in an
         ' AggregateException. A Nothing result throws on ToString. A Boolean True prints as
         ' "True".
+        If TypeOf CObj(Tsk.Result) Is Net.Http.HttpResponseMessage Then Return DirectCast(CObj(Tsk.Result), Net.Http.HttpResponseMessage).Content.ReadAsStringAsync.Result.ToString = "True"
         Return Tsk.Result.ToString = "True"
     End Function
 
@@ -47,6 +48,7 @@ Partial Public Module 神扩展
     ''' <returns></returns>
     <Extension>
     Public Function 是False(Of T)(Tsk As Task(Of T)) As Boolean
+        If TypeOf CObj(Tsk.Result) Is Net.Http.HttpResponseMessage Then Return DirectCast(CObj(Tsk.Result), Net.Http.HttpResponseMessage).Content.ReadAsStringAsync.Result.ToString = "False"
         Return Tsk.Result.ToString = "False"
     End Function
 
@@ -58,6 +60,7 @@ Partial Public Module 神扩展
     ''' <returns></returns>
     <Extension>
     Public Function 是OK(Of T)(Tsk As Task(Of T)) As Boolean
+        If TypeOf CObj(Tsk.Result) Is Net.Http.HttpResponseMessage Then Return DirectCast(CObj(Tsk.Result), Net.Http.HttpResponseMessage).Content.ReadAsStringAsync.Result.ToString = "OK"
         Return Tsk.Result.ToString = "OK"
     End Function
 
@@ -69,6 +72,7 @@ Partial Public Module 神扩展
     ''' <returns></returns>
     <Extension>
     Public Function 是Error(Of T)(Tsk As Task(Of T)) As Boolean
+        If TypeOf CObj(Tsk.Result) Is Net.Http.HttpResponseMessage Then Return DirectCast(CObj(Tsk.Result), Net.Http.HttpResponseMessage).Content.ReadAsStringAsync.Result.ToString.Equals("Error")
         Return Tsk.Result.ToString.Equals("Error")
     End Function
 
