@@ -4,7 +4,7 @@ Partial Module 神扩展
     <Runtime.CompilerServices.Extension> Public Function 从键名称取值(S As String, 键名称 As String) As String
         Try
             If S Is Nothing Then Return Nothing
-            Const 值名称 As String = "value"""":"""
+            Const 值名称 As String = ":"""
             Dim 标偏移, 值起始索引, 值结束索引 As Int32, 标签名称 As String = """" & 键名称 & """", 值 As String
 
             Do
@@ -17,9 +17,9 @@ Partial Module 神扩展
                     值结束索引 = 值.IndexOf(""",""")
                     If 值结束索引 = -1 Then
                         ' With no "," after the value, it is taken only when the text ends with
-                        ' "}, and the final brace is dropped.
+                        ' "}, and the closing quote and final brace are dropped.
                         If 值.EndsWith("""}") Then
-                            Return 值.Substring(0, 值.Length - 1)
+                            Return 值.Substring(0, 值.Length - 2)
                         Else
                             Return Nothing
                         End If
@@ -29,7 +29,7 @@ Partial Module 神扩展
 
                 ElseIf 值.StartsWith(标签名称 & ":") Then
                     值起始索引 = 值.IndexOf("[")
-                    If 值起始索引 = 8 Then
+                    If 值起始索引 = 标签名称.Length + 1 Then
                         值结束索引 = 值.IndexOf("]", 值起始索引 + 1)
                         If 值结束索引 <> -1 Then Return 值.Substring(值起始索引 + 1, 值结束索引 - 值起始索引 - 1)
                     End If
