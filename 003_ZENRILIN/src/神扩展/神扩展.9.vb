@@ -130,11 +130,12 @@ Partial Public Module 神扩展
 	<Extension()>
 	Public Function 满足所有条件(Of T)(ByVal IC As System.Collections.Generic.ICollection(Of T), ByVal ParamArray 判断依据 As Func(Of T, Boolean)()) As Boolean
 		For i = 0 To 判断依据.Length - 1
-			' Condition i is tested only against element i. A missing element is passed as its
-			' default value, and elements past the last condition are never checked.
-			If (判断依据(i).Invoke(IC.ElementAtOrDefault(i)) = False) Then
-				Return False
-			End If
+			' Every condition is tested against every element.
+			For Each 项 As T In IC
+				If (判断依据(i).Invoke(项) = False) Then
+					Return False
+				End If
+			Next
 		Next
 		' With no conditions, the result is True.
 		Return True
@@ -369,6 +370,8 @@ Partial Public Module 神扩展
 	''' <summary> 所有TextBox显示为下划线 </summary>
 	<Extension()>
 	Public Sub 所有TextBox显示为下划线(ByVal 控件 As Control, 下划线 As Pen, Optional ByVal 包括所有子容器 As Boolean = True)
+		RemoveHandler 控件.Paint, AddressOf OnControlPaint
+		RemoveHandler 控件.Disposed, AddressOf OnControlDestroyed
 		AddHandler 控件.Paint, AddressOf OnControlPaint
 		AddHandler 控件.Disposed, AddressOf OnControlDestroyed
 
