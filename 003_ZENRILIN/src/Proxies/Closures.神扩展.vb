@@ -65,38 +65,6 @@ Namespace ZENRILIN.神扩展
         End Class
 
         ''' <summary>The shared selector: the item (值2) of a position/item pair.</summary>
-        Friend NotInheritable Class LateBoundReader(Of T)
-            Public Shared Converter As Func(Of Object, Object)
-            Public Shared ReadOnly Instance As New LateBoundReader(Of T)
-            Friend Function Read(pair As Object) As Object
-                Return pair.值2
-            End Function
-        End Class
-
-        Friend NotInheritable Class MinPositionSelectorCache(Of T)
-            Public Shared Converter As Func(Of Object, Object)
-            Public Shared ReadOnly Instance As New MinPositionSelectorCache(Of T)
-            Friend Function Read(pair As Object) As Object
-                Return pair.值2
-            End Function
-        End Class
-
-        Friend NotInheritable Class DynamicReader(Of T)
-            Public Shared Converter As Func(Of Object, Object)
-            Public Shared ReadOnly Instance As New DynamicReader(Of T)
-            Friend Function Read(pair As Object) As Object
-                Return pair.值2
-            End Function
-        End Class
-
-        Friend NotInheritable Class GenericMinPositionSelectorCache(Of T)
-            Public Shared Converter As Func(Of Object, Object)
-            Public Shared ReadOnly Instance As New GenericMinPositionSelectorCache(Of T)
-            Friend Function Read(pair As Object) As Object
-                Return pair.值2
-            End Function
-        End Class
-
         Friend NotInheritable Class MaxPositionPlainSelectorCache(Of T)
             Public Shared Converter As Func(Of Object, Object)
             Public Shared ReadOnly Instance As New MaxPositionPlainSelectorCache(Of T)

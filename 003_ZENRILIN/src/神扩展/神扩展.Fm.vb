@@ -169,14 +169,8 @@ ByVal Fm As Form
         遍历(Of Object)(V, New Action(Of Object, Integer)(AddressOf 状态.AddEntry))
         Dim 列表 As List(Of DORVAZO.键值II(Of Integer, T)) = 状态._entries.键值列表
         Dim 选择器 As Func(Of Object, Object)
-        ' The selector delegate is built once per T and kept in a shared field, so later calls
-        ' with the same T reuse it instead of creating a new one.
-        If LateBoundReader(Of T).Converter IsNot Nothing Then
-            选择器 = LateBoundReader(Of T).Converter
-        Else
-            选择器 = New Func(Of Object, Object)(AddressOf LateBoundReader(Of T).Instance.Read)
-            LateBoundReader(Of T).Converter = 选择器
-        End If
+        ' The caller's selector is applied to the item (值2) of each position/item pair.
+        选择器 = Function(对 As Object) 比较目标(CType(对, DORVAZO.键值II(Of Integer, T)).值2)
         ' Elements are first paired with their positions by 遍历. 最大值 then picks the pair with the
         ' largest selected value, and the position is read back by late-bound property access and
         ' converted with CInt.
@@ -189,12 +183,7 @@ ByVal Fm As Form
         遍历(Of Object)(V, New Action(Of Object, Integer)(AddressOf 状态.AddEntry))
         Dim 列表 As List(Of DORVAZO.键值II(Of Integer, T)) = 状态._entries.键值列表
         Dim 选择器 As Func(Of Object, Object)
-        If MinPositionSelectorCache(Of T).Converter IsNot Nothing Then
-            选择器 = MinPositionSelectorCache(Of T).Converter
-        Else
-            选择器 = New Func(Of Object, Object)(AddressOf MinPositionSelectorCache(Of T).Instance.Read)
-            MinPositionSelectorCache(Of T).Converter = 选择器
-        End If
+        选择器 = Function(对 As Object) 比较目标(CType(对, DORVAZO.键值II(Of Integer, T)).值2)
         Return CInt(CallByName(最小值(Of Object)(列表, 选择器), SlotHolder107.Invoke(9222, SlotHolder107.Slot01), CallType.Get))
     End Function
 
@@ -204,12 +193,7 @@ ByVal Fm As Form
         遍历(Of T)(V, New Action(Of T, Integer)(AddressOf 状态.AddValue))
         Dim 列表 As List(Of DORVAZO.键值II(Of Integer, T)) = 状态._entries.键值列表
         Dim 选择器 As Func(Of Object, Object)
-        If DynamicReader(Of T).Converter IsNot Nothing Then
-            选择器 = DynamicReader(Of T).Converter
-        Else
-            选择器 = New Func(Of Object, Object)(AddressOf DynamicReader(Of T).Instance.Read)
-            DynamicReader(Of T).Converter = 选择器
-        End If
+        选择器 = Function(对 As Object) 比较目标(CType(对, DORVAZO.键值II(Of Integer, T)).值2)
         Return CInt(CallByName(最大值(Of Object)(列表, 选择器), SlotHolder107.Invoke(9222, SlotHolder107.Slot01), CallType.Get))
     End Function
 
@@ -219,12 +203,7 @@ ByVal Fm As Form
         遍历(Of T)(V, New Action(Of T, Integer)(AddressOf 状态.AddValue))
         Dim 列表 As List(Of DORVAZO.键值II(Of Integer, T)) = 状态._entries.键值列表
         Dim 选择器 As Func(Of Object, Object)
-        If GenericMinPositionSelectorCache(Of T).Converter IsNot Nothing Then
-            选择器 = GenericMinPositionSelectorCache(Of T).Converter
-        Else
-            选择器 = New Func(Of Object, Object)(AddressOf GenericMinPositionSelectorCache(Of T).Instance.Read)
-            GenericMinPositionSelectorCache(Of T).Converter = 选择器
-        End If
+        选择器 = Function(对 As Object) 比较目标(CType(对, DORVAZO.键值II(Of Integer, T)).值2)
         Return CInt(CallByName(最小值(Of Object)(列表, 选择器), SlotHolder107.Invoke(9222, SlotHolder107.Slot01), CallType.Get))
     End Function
 
