@@ -123,11 +123,11 @@ Partial Public Module 神扩展
     ''' <param name="TB">原始表</param>
     ''' <param name="列名s">仅复制指定列的数据，不复制未指定的列</param>
     <Extension> Public Function 提取新表(TB As DataTable, 列名s As String) As DataTable
-        ' Only a string containing "*.*" is split on commas. Otherwise the whole string is one
-        ' column name, so "A,B" gives a single column named "A,B".
-        Dim 要复制列名s = If(列名s.Contains("*.*"), 列名s.Split(","), New String() {列名s})
-        For Each 列 In 要复制列名s
-            列.Trim()
+        ' The string is split on commas, so "A,B" gives the columns "A" and "B". Each name is
+        ' trimmed.
+        Dim 要复制列名s = If(列名s.Contains(","), 列名s.Split(","), New String() {列名s})
+        For i = 0 To 要复制列名s.Length - 1
+            要复制列名s(i) = 要复制列名s(i).Trim()
         Next
 
         Dim 结果表 As New DataTable, 索引组 As New List(Of String), 列名组 As New List(Of String)
@@ -266,11 +266,11 @@ Partial Public Module 神扩展
     ''' <param name="TB">原始表</param>
     ''' <param name="列名s">仅复制指定列的数据，不复制未指定的列</param>
     <Extension> Public Function 提取新表(TB As DataTable, 列名s As String, 筛选条件 As Func(Of DataRow, Boolean)) As DataTable
-        ' Same splitting rule as the overload without a filter: commas count only when the string
-        ' contains "*.*".
-        Dim 要复制列名s = If(列名s.Contains("*.*"), 列名s.Split(","), New String() {列名s})
-        For Each 列 In 要复制列名s
-            列.Trim()
+        ' Same splitting rule as the overload without a filter: names are split on commas and
+        ' trimmed.
+        Dim 要复制列名s = If(列名s.Contains(","), 列名s.Split(","), New String() {列名s})
+        For i = 0 To 要复制列名s.Length - 1
+            要复制列名s(i) = 要复制列名s(i).Trim()
         Next
 
         Dim 结果表 As New DataTable, 索引组 As New List(Of String), 列名组 As New List(Of String)
