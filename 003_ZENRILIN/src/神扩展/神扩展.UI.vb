@@ -71,7 +71,7 @@ Namespace ZENRILIN.神扩展
                     ' Manual input wins over the choice list. The combo text is used only when
                     ' choices exist and manual input is off. An empty or missing list falls back
                     ' to the text box.
-                    If Me.手动输入 Then
+                    If 编辑窗口.手动输入复选框.Checked Then
                         Me.编辑后的文本 = 编辑窗口.文本框.Text
                     ElseIf Me.自动完成列表 IsNot Nothing AndAlso Me.自动完成列表.Count <> 0 Then
                         Me.编辑后的文本 = 编辑窗口.下拉框.Text
@@ -79,6 +79,7 @@ Namespace ZENRILIN.神扩展
                         Me.编辑后的文本 = 编辑窗口.文本框.Text
                     End If
                 End If
+                编辑窗口.Dispose()
                 Return 结果
             End Function
 
