@@ -101,8 +101,7 @@ Namespace ZENRILIN.神扩展
             If Not 包含非公开 Then BF = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public
             Dim BB As New DORVAZO.IniDictionary(Of Object)
             For Each oi As PropertyInfo In Obj.GetType.GetProperties(BF)
-                ' A type with an indexed property, such as Item, makes this throw, because
-                ' GetValue gets no index arguments.
+                If Not oi.CanRead OrElse oi.GetIndexParameters().Length > 0 Then Continue For
                 BB.添加或设置(oi.Name, oi.GetValue(Obj, Nothing))
             Next
             Return BB
@@ -112,6 +111,7 @@ Namespace ZENRILIN.神扩展
             If Not 包含非公开 Then BF = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public
             Dim BB As New DORVAZO.DualValueEntryCollection(Of PropertyInfo, Object)
             For Each oi As PropertyInfo In Obj.GetType.GetProperties(BF)
+                If Not oi.CanRead OrElse oi.GetIndexParameters().Length > 0 Then Continue For
                 BB.添加或设置(oi.Name, oi, oi.GetValue(Obj, Nothing))
             Next
             Return BB
