@@ -56,11 +56,11 @@ Partial Public Module 神扩展
             Dim NewString As New List(Of String)
             Dim Ss() As String = Sr.Split(vbLf)
             For I As Integer = 0 To Ss.Length - 1
-                ' Lines that are empty or only whitespace are dropped here, before any trimming.
-                If Ss(I).Trim = String.Empty Then Continue For
+                ' When 去除空行 is set, lines that are empty or only whitespace are dropped here, before any trimming.
+                If 去除空行 AndAlso Ss(I).Trim = String.Empty Then Continue For
                 Dim V As String = Ss(I)
                 If 去除首尾空格 Then V = V.Trim
-                If V = String.Empty Then
+                If 去除空行 AndAlso V = String.Empty Then
                     Continue For
                 End If
                 NewString.Add(V)
@@ -106,7 +106,7 @@ Partial Public Module 神扩展
         For Index As Integer = 0 To 连续个数 - 1
             NL.Add(字符)
         Next
-        Return 合并成字符串(Of String)(NL, "")
+        Return S & 合并成字符串(Of String)(NL, "")
     End Function
     <Extension> Public Function 转Base64(ByVal S As String, ByVal 编码 As Text.Encoding) As String
         Return Convert.ToBase64String(编码.GetBytes(S))
