@@ -113,7 +113,7 @@ Partial Public Module 神扩展
     <Extension()>
     Public Function 移除后几位(ByVal S As String, ByVal 移除字符数量 As Integer) As String
         '获取字符串的长度，然后取指定开始长度
-        Return S.截取(0, S.Length - 移除字符数量 - 1)
+        Return S.截取(0, S.Length - 移除字符数量)
     End Function
 
     ''' <summary>
@@ -235,7 +235,7 @@ Partial Public Module 神扩展
                 v = Convert.ToInt16(X)
         End Select
 
-        Return v.ToString("0")
+        Return v.ToString("X2")
     End Function
 
     <Extension()>
