@@ -2,6 +2,8 @@ Imports System.Runtime.CompilerServices
 
 Namespace ZENRILIN.神扩展
 Partial Public Module 神扩展
+    Private ReadOnly 共享随机数 As New Random()
+
     ''' <summary>
     '''     截取指定范围 起始位置 + 截取长度 的 ICollection数组, 截取值不会改变原始集合中的内容，
     ''' </summary>
@@ -50,11 +52,14 @@ Partial Public Module 神扩展
     ''' <returns></returns>
     <Extension()>
     Public Function 随机提取(Of T)(ByVal S As ICollection(Of T)) As T
-        ' Each call builds a new Random seeded from the current time's hash, so calls within one
-        ' clock tick get the same seed and return the same item. Random.Next(0, 0) returns 0, so
-        ' an empty collection asks for index 0.
-        Dim r As New Random(Now.GetHashCode)
-        Return S(r.Next(0, S.Count))
+        ' All calls share one Random, so calls within one clock tick still draw independently.
+        ' Random.Next(0, 0) returns 0, so an empty collection asks for index 0.
+        Dim r As Random = 共享随机数
+        Dim 位置 As Integer
+        SyncLock r
+            位置 = r.Next(0, S.Count)
+        End SyncLock
+        Return S(位置)
     End Function
 
     ''' <summary>
@@ -74,22 +79,24 @@ Partial Public Module 神扩展
         If 提取数量 = 0 Then Return Nothing
 
         '产生一个随机数集合， 因为是随机的所以集合中的值可能会重复
-        Dim r As New Random(Now.GetHashCode)
+        Dim r As Random = 共享随机数
         Dim r1 As New List(Of Integer)
         Dim r2 As New List(Of T)
-        For i As Integer = 0 To 提取数量 - 1
-            Dim dd = r.Next(0, S.Count)
-            If Not 允许重复 Then
-                '如果不允许重复，循环一直随机，直到值不存在在 r1 中
-                While r1.Contains(dd)
-                    dd = r.Next(0, S.Count)
-                End While
-            End If
-            ' Indices are recorded even when repeats are allowed; r1 is only consulted in the
-            ' no-repeat case.
-            r1.Add(dd)
-            r2.Add(S(dd))
-        Next
+        SyncLock r
+            For i As Integer = 0 To 提取数量 - 1
+                Dim dd = r.Next(0, S.Count)
+                If Not 允许重复 Then
+                    '如果不允许重复，循环一直随机，直到值不存在在 r1 中
+                    While r1.Contains(dd)
+                        dd = r.Next(0, S.Count)
+                    End While
+                End If
+                ' Indices are recorded even when repeats are allowed; r1 is only consulted in the
+                ' no-repeat case.
+                r1.Add(dd)
+                r2.Add(S(dd))
+            Next
+        End SyncLock
         Return r2
     End Function
 
