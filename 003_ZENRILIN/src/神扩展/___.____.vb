@@ -37,7 +37,7 @@ Partial Public Module 神扩展
             ' element raises NullReferenceException here.
             r = S.包含(Function(U) U.IndexOf(要查找的字符串) > -1)
         End If
-        Return r
+        Return Not r
     End Function
 
     ''' <summary>
