@@ -100,7 +100,7 @@ Partial Module 神扩展
     ''' </summary>
     <Extension()> Function 取字符串值(T As DORVAZO.键值II(Of FieldInfo, Object), Optional 默认值 As String = "", Optional 非值类型加上单引号 As Boolean = False, Optional True类型值表示为 As String = "True", Optional False类型值表示为 As String = "False", Optional 日期类型表示为 As Func(Of DateTime, String) = Nothing, Optional 图像类型表示为 As Func(Of Bitmap, String) = Nothing) As String
         Dim V = T.[值2]
-        If V Is Nothing Then Return If(非值类型加上单引号, "'无'", "") '强空类型
+        If V Is Nothing Then Return If(Not String.IsNullOrEmpty(默认值), 默认值, If(非值类型加上单引号, "'无'", "")) '强空类型
         If T.[值].FieldType = GetType(DateTime) Then
             ' Without a formatter, dates and images are always prefixed with a single quote,
             ' whatever 非值类型加上单引号 says.
@@ -122,7 +122,7 @@ Partial Module 神扩展
 
     <Extension()> Function 取字符串值(T As DORVAZO.键值II(Of PropertyInfo, Object), Optional 默认值 As String = "", Optional 非值类型加上单引号 As Boolean = False, Optional True类型值表示为 As String = "True", Optional False类型值表示为 As String = "False", Optional 日期类型表示为 As Func(Of DateTime, String) = Nothing, Optional 图像类型表示为 As Func(Of Bitmap, String) = Nothing) As String
         Dim V = T.[值2]
-        If V Is Nothing Then Return If(非值类型加上单引号, "'无'", "") '强空类型
+        If V Is Nothing Then Return If(Not String.IsNullOrEmpty(默认值), 默认值, If(非值类型加上单引号, "'无'", "")) '强空类型
         If T.[值].PropertyType = GetType(DateTime) Then
             Return If(日期类型表示为 IsNot Nothing, 日期类型表示为(CType(V, DateTime)), "'" & CType(V, DateTime).ToYyyyMMddHHmmssString(True, False, "-"c, ":"c))
         ElseIf T.[值].PropertyType = GetType(Bitmap) Then
