@@ -107,10 +107,10 @@ Partial Module 神扩展
             End If
             Return Back
         Else
-            ' Takes the same first 到第几个 pieces as the forward branch, in reverse order. For 到第几个 =
-            ' 3 the pieces are 2, 1, 0.
-            For i As Integer = 起始位置 To 0 Step -1
-                If i <= S.Length - 1 Then
+            ' Takes the last 到第几个 pieces in their original order. For 到第几个 = 3 on 5 pieces the
+            ' pieces are 2, 3, 4.
+            For i As Integer = S.Length - 到第几个 To S.Length - 1
+                If i >= 0 Then
                     k.Add(S(i))
                 End If
             Next
