@@ -119,7 +119,7 @@ Partial Module 神扩展
     ''' <returns></returns>
     <Runtime.CompilerServices.Extension>
     Public Function 取位(D As Integer, 位置 As Short) As Short
-        Return (D >> 16 >> 位置) And 1
+        Return (D >> 位置) And 1
     End Function
 
     ''' <summary>
@@ -130,7 +130,7 @@ Partial Module 神扩展
     ''' <returns></returns>
     <Runtime.CompilerServices.Extension>
     Public Function 取位(D As Short, 位置 As Short) As Short
-        Return (D >> 8 >> 位置) And 1
+        Return (D >> 位置) And 1
     End Function
 
     ''' <summary>
@@ -152,7 +152,7 @@ Partial Module 神扩展
     ''' <returns></returns>
     <Runtime.CompilerServices.Extension>
     Public Function 取位(D As Long, 位置 As Short) As Short
-        Return (D >> 8 >> 位置) And 1
+        Return (D >> 位置) And 1
     End Function
 #End Region
 
@@ -166,7 +166,7 @@ Partial Module 神扩展
     ''' <returns></returns>
     <Runtime.CompilerServices.Extension>
     Public Function 取位(D As UInt32, 位置 As Short) As Short
-        Return (D >> 16 >> 位置) And 1
+        Return (D >> 位置) And 1
     End Function
 
     ''' <summary>
@@ -177,7 +177,7 @@ Partial Module 神扩展
     ''' <returns></returns>
     <Runtime.CompilerServices.Extension>
     Public Function 取位(D As UInt16, 位置 As Short) As Short
-        Return (D >> 8 >> 位置) And 1
+        Return (D >> 位置) And 1
     End Function
 
     ''' <summary>
@@ -199,7 +199,7 @@ Partial Module 神扩展
     ''' <returns></returns>
     <Runtime.CompilerServices.Extension>
     Public Function 取位(D As UInt64, 位置 As Short) As Short
-        Return (D >> 8 >> 位置) And 1
+        Return (D >> 位置) And 1
     End Function
 
 #End Region
@@ -353,13 +353,14 @@ Partial Module 神扩展
     End Sub
     Sub 清理注册表(应用程序名称 As String)
         Try
-            Dim Key1 = Registry.CurrentUser.OpenSubKey("Console\HKEY_CURRENT_USER\Software\Microsoft", True)
-            Dim Key2 = Key1.OpenSubKey(应用程序名称)
-            If 不存在(Key2) Then Return
-            ' The subkey handle is closed before DeleteSubKeyTree removes that subtree under Key1.
-            Key2.Close()
-            Key1.DeleteSubKeyTree(应用程序名称)
-            Key1.Close()
+            Using Key1 = Registry.CurrentUser.OpenSubKey("Console\HKEY_CURRENT_USER\Software\Microsoft", True)
+                Dim Key2 = Key1.OpenSubKey(应用程序名称)
+                If 不存在(Key2) Then Return
+                ' The subkey handle is closed before DeleteSubKeyTree removes that subtree under Key1.
+                Key2.Close()
+                Key1.DeleteSubKeyTree(应用程序名称)
+                Key1.Close()
+            End Using
         Catch ex As Exception
             Console.WriteLine("清理注册表(String)" & ex.ToString, "", "", Nothing)
         End Try
@@ -382,7 +383,7 @@ Partial Module 神扩展
             If String.IsNullOrEmpty(S) Then Return Nothing
             If S.IndexOf($"[{Key}]") = -1 Then Return Nothing
 
-            Return S.Substring(S.IndexOf($"[{Key}]"), S.IndexOf($"[/{Key}]")).Replace($"[{Key}]", "").Replace($"[/{Key}]", "")
+            Return S.Substring(S.IndexOf($"[{Key}]"), S.IndexOf($"[/{Key}]") - S.IndexOf($"[{Key}]")).Replace($"[{Key}]", "").Replace($"[/{Key}]", "")
         Catch ex As Exception
         End Try
         Return Nothing
