@@ -85,7 +85,7 @@ Partial Public Module 神扩展
                         Return False
                     End If
                 Catch ex As Exception
-                    Return True
+                    Continue For
                 End Try
             Next
             Dim pinfos = uinfo.GetProperties(bf)
@@ -103,7 +103,7 @@ Partial Public Module 神扩展
                         Return False
                     End If
                 Catch ex As Exception
-                    Return True
+                    Continue For
                 End Try
             Next
 
