@@ -129,10 +129,10 @@ Partial Public Module 神扩展
         遍历(Dt.Rows, Sub(每一行 As DataRow)
                          ' Column 0 becomes the item text and the rest become subitems. Tag keeps
                          ' the source DataRow for later lookup.
-                         Dim li As ListViewItem = 列表.Items.Add(每一行(0))
+                         Dim li As ListViewItem = 列表.Items.Add(If(IsDBNull(每一行(0)), "", 每一行(0)))
                          li.Tag = 每一行
                          For i = 1 To 每一行.ItemArray.Length - 1
-                             li.SubItems.Add(每一行(i))
+                             li.SubItems.Add(If(IsDBNull(每一行(i)), "", 每一行(i)))
                          Next
                          If 项操作 IsNot Nothing Then
                              项操作(li)
