@@ -11,21 +11,22 @@ Partial Public Module 神扩展
     <Extension()>
     Public Function 联网翻译为(S As String, 翻译方向 As 翻译语言) As String
         Try
-            Dim WC As New WebClient
-            ' Nothing here bypasses the system proxy settings.
-            WC.Proxy = Nothing
-            ' The target code is the Trs member name whose value equals 翻译方向; an unmatched value
-            ' throws and falls to the Catch.
-            Dim Tres = WC.DownloadString(String.Format("https://translate.example/?to={0}&q={1}", CStr([Enum].Parse(GetType(Trs), CStr(CInt(翻译方向)))), S))
-            ' Only a reply carrying "code":200 counts as a translation; anything else returns the
-            ' input unchanged.
-            If Tres IsNot Nothing AndAlso (Len(Trim(Tres)) <> 0) AndAlso (Tres.Contains("""code"":200")) Then
-                ' Takes the text after result"," up to the next ",", then strips the surrounding
-                ' brackets.
-                Return Tres.提取中间文本("result"",""", """,""").提取中间文本("[", "]")
-            Else
-                Return S
-            End If
+            Using WC As New WebClient
+                ' Nothing here bypasses the system proxy settings.
+                WC.Proxy = Nothing
+                ' The target code is the Trs member name whose value equals 翻译方向; an unmatched value
+                ' throws and falls to the Catch.
+                Dim Tres = WC.DownloadString(String.Format("https://translate.example/?to={0}&q={1}", CStr([Enum].Parse(GetType(Trs), CStr(CInt(翻译方向)))), HttpUtility.UrlEncode(S)))
+                ' Only a reply carrying "code":200 counts as a translation; anything else returns the
+                ' input unchanged.
+                If Tres IsNot Nothing AndAlso (Len(Trim(Tres)) <> 0) AndAlso (Tres.Contains("""code"":200")) Then
+                    ' Takes the text after result"," up to the next ",", then strips the surrounding
+                    ' brackets.
+                    Return Tres.提取中间文本("result"",""", """,""").提取中间文本("[", "]")
+                Else
+                    Return S
+                End If
+            End Using
         Catch ex As Exception
             ' Any failure returns the original text, so callers cannot tell a failure from an
             ' unchanged result.
