@@ -96,7 +96,7 @@ Partial Public Class 图形图像
                     Else
                         ' An unrecognised tag is kept in the text as it was written, with an empty
                         ' style.
-                        _items.Add(New StringItem("", "<c=" & sB & ">" & sBC))
+                        _items.Add(New StringItem("", "<" & sB & ">" & sBC))
                     End If
                 Loop
                 ' The Exit Do paths skip the Add inside the loop, so the last segment is only
@@ -110,7 +110,7 @@ Partial Public Class 图形图像
         Public Sub 提取所有块样式(S As String)
             Try
                 If S Is Nothing Then Return
-                CType(S.Replace("</c>", "<c=").取中间文本集合("</c>", ">", "", False), ICollection(Of String)).遍历(AddressOf ParseText)
+                CType(S.取中间文本集合("<c=", ">", "", False), ICollection(Of String)).遍历(AddressOf ParseText)
             Catch ex As Exception
             End Try
         End Sub
