@@ -39,11 +39,14 @@ Partial Public Class 图形图像
                         ' The layout rectangle is effectively unbounded, so GDI+ never wraps the
                         ' character; wrapping is done by hand below.
                         Regions = G.MeasureCharacterRanges(Source(pos).ToString(), Me.Font, New RectangleF(0, 0, Integer.MaxValue, Integer.MaxValue), sf)
-                        If Source(pos).ToString() = vbCrLf AndAlso RowX <> _OffSet.X Then
+                        If String.CompareOrdinal(Source, pos, vbCrLf, 0, 2) = 0 AndAlso RowX <> _OffSet.X Then
+                            For Each Rg As Region In Regions : Rg.Dispose() : Next
                             RowY += WordSize.Height + 行间距 + 2
                             RowX = _OffSet.X + 2
+                            pos += 1
                         Else
                             首个字符坐标 = Regions(0).GetBounds(G)
+                            For Each Rg As Region In Regions : Rg.Dispose() : Next
                             CharSize = 首个字符坐标.Size
                             ' ToSize truncates, so a 9.8-pixel-wide glyph counts as 9.
                             WordSize = CharSize.ToSize()
@@ -104,9 +107,10 @@ Partial Public Class 图形图像
                     Dim pos As Integer = 0
                     Do While pos <= LastPos
                         Regions = G.MeasureCharacterRanges(Source(pos).ToString(), Me.Font, New RectangleF(0, 0, Integer.MaxValue, Integer.MaxValue), sf)
-                        If Source(pos).ToString() = vbCrLf AndAlso RowX <> _OffSet.X Then
+                        If String.CompareOrdinal(Source, pos, vbCrLf, 0, 2) = 0 AndAlso RowX <> _OffSet.X Then
                             RowY += ChWord.Height + 行间距 + 2
                             RowX = _OffSet.X + 2
+                            pos += 1
                         Else
                             LastWordsBounds = Regions(0).GetBounds(G)
                             CharSize = LastWordsBounds.Size
