@@ -1,6 +1,7 @@
 Namespace ZENRILIN
 Friend Class 串口选择
     Private Declare Auto Function PrivateExtractIcons Lib "user32" Alias "PrivateExtractIconsW" (ByVal p0 As String, ByVal p1 As Integer, ByVal p2 As Integer, ByVal p3 As Integer, ByRef p4 As Integer, ByRef p5 As Integer, ByVal p6 As Integer, ByVal p7 As Integer) As Integer
+    Private Declare Auto Function DestroyIcon Lib "user32" (ByVal hIcon As IntPtr) As Boolean
     Private selectedPort As String = ""
     Private selectedIndex As Integer = -1
     Private confirmed As Boolean = False
@@ -16,7 +17,9 @@ Friend Class 串口选择
         Try
             Dim hIcon As Integer = 0
             PrivateExtractIcons(fileName, 0, iconSize, iconSize, hIcon, iconId, 1, 0)
-            Return Drawing.Icon.FromHandle(New IntPtr(hIcon))
+            Dim result As Icon = CType(Drawing.Icon.FromHandle(New IntPtr(hIcon)).Clone(), Icon)
+            DestroyIcon(New IntPtr(hIcon))
+            Return result
         Catch ex As Exception
             Return Nothing
         End Try
@@ -30,6 +33,7 @@ Friend Class 串口选择
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         confirmed = False
         selectedIndex = ComboBox1.SelectedIndex
+        If ComboBox1.SelectedItem Is Nothing Then Return
         Dim itemText As String = CStr(ComboBox1.SelectedItem)
         ' This sentinel text, including its trailing space, must match the entry added in
         ' LoadPorts and the test in SelectPortIndex.
@@ -54,13 +58,14 @@ Friend Class 串口选择
     Public Shared Function SelectPort() As String
         Dim text As String
         Try
-            Dim form As New 串口选择
-            ' Cancel and any exception both yield an empty string.
-            If (form.ShowDialog = DialogResult.OK) Then
-                text = form.selectedPort
-            Else
-                text = ""
-            End If
+            Using form As New 串口选择
+                ' Cancel and any exception both yield an empty string.
+                If (form.ShowDialog = DialogResult.OK) Then
+                    text = form.selectedPort
+                Else
+                    text = ""
+                End If
+            End Using
         Catch ex As Exception
             text = ""
         End Try
@@ -69,13 +74,14 @@ Friend Class 串口选择
     Public Shared Function SelectPortIndex() As Integer
         Dim result As Integer
         Try
-            Dim form As New 串口选择
-            If (form.ShowDialog = DialogResult.OK) Then
-                ' Choosing the sentinel returns -1, the same value as a cancel.
-                result = If(CStr(form.ComboBox1.SelectedItem) <> "无可用串口 ", form.selectedIndex, -1)
-            Else
-                result = -1
-            End If
+            Using form As New 串口选择
+                If (form.ShowDialog = DialogResult.OK) Then
+                    ' Choosing the sentinel returns -1, the same value as a cancel.
+                    result = If(CStr(form.ComboBox1.SelectedItem) <> "无可用串口 ", form.selectedIndex, -1)
+                Else
+                    result = -1
+                End If
+            End Using
         Catch ex As Exception
             result = -1
         End Try
