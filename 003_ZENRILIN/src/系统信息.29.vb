@@ -26,7 +26,9 @@ Namespace ZENRILIN
                         ' Any exception, such as missing write access, is swallowed, and _filePath
                         ' changes only after the registry write succeeds, so a failed set leaves
                         ' the old value.
-                        Dim AppKey As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\App Paths\", RegistryKeyPermissionCheck.ReadWriteSubTree).OpenSubKey(KeyName, RegistryKeyPermissionCheck.ReadWriteSubTree)
+                        Dim AppPathsKey As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\App Paths\", RegistryKeyPermissionCheck.ReadWriteSubTree)
+                        Dim AppKey As RegistryKey = AppPathsKey.OpenSubKey(KeyName, RegistryKeyPermissionCheck.ReadWriteSubTree)
+                        AppPathsKey.Close()
                         ' If the entry's subkey no longer exists, nothing is created and the value
                         ' is left unchanged.
                         If AppKey IsNot Nothing Then
@@ -45,7 +47,9 @@ Namespace ZENRILIN
                 Try
                     ' CreateSubKey opens the subkey if it exists, so this creates or overwrites
                     ' the entry.
-                    Dim AppKey As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\App Paths\", RegistryKeyPermissionCheck.ReadWriteSubTree).CreateSubKey(_programName, RegistryKeyPermissionCheck.ReadWriteSubTree)
+                    Dim AppPathsKey As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\App Paths\", RegistryKeyPermissionCheck.ReadWriteSubTree)
+                    Dim AppKey As RegistryKey = AppPathsKey.CreateSubKey(_programName, RegistryKeyPermissionCheck.ReadWriteSubTree)
+                    AppPathsKey.Close()
                     AppKey.SetValue("", _filePath)
                     AppKey.Close()
                 Catch ex As Exception
@@ -57,20 +61,24 @@ Namespace ZENRILIN
             ''' </summary>
             Public Sub 删除()
                 Try
-                    Dim AppKey As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\App Paths\", RegistryKeyPermissionCheck.ReadWriteSubTree).OpenSubKey(_programName, RegistryKeyPermissionCheck.ReadWriteSubTree)
-                    ' A missing entry makes this a no-op instead of an exception.
-                    If AppKey IsNot Nothing Then
-                        AppKey.Close()
-                        ' The shared cache in 全局程序路径 still lists this entry until it is reloaded.
-                        Registry.LocalMachine.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\App Paths\", RegistryKeyPermissionCheck.ReadWriteSubTree).DeleteSubKeyTree(_programName)
-                    End If
+                    Using AppPathsKey As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\App Paths\", RegistryKeyPermissionCheck.ReadWriteSubTree)
+                        Dim AppKey As RegistryKey = AppPathsKey.OpenSubKey(_programName, RegistryKeyPermissionCheck.ReadWriteSubTree)
+                        ' A missing entry makes this a no-op instead of an exception.
+                        If AppKey IsNot Nothing Then
+                            AppKey.Close()
+                            ' The shared cache in 全局程序路径 still lists this entry until it is reloaded.
+                            AppPathsKey.DeleteSubKeyTree(_programName)
+                        End If
+                    End Using
                 Catch ex As Exception
                 End Try
             End Sub
 
             Friend Sub LoadFromRegistry()
                 ' This has no Try, so callers must handle failures; Load wraps it.
-                Dim AppKey As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\App Paths\").OpenSubKey(_programName)
+                Dim AppPathsKey As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\App Paths\")
+                Dim AppKey As RegistryKey = AppPathsKey.OpenSubKey(_programName)
+                AppPathsKey.Close()
                 If AppKey IsNot Nothing Then
                     ' GetValue expands %...% references in expandable string values before
                     ' returning them.
