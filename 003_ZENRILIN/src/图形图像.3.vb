@@ -36,11 +36,11 @@ Partial Public Class 图形图像
                     ' 0.5, so 200x150 drawn at 0,25.
                     If 源图.Width > 限定宽度 AndAlso 源图.Height > 限定高度 Then
                         '都大于
-                        If 源图.Width > 源图.Height Then
-                            '宽大于高, 则宽度缩放到限定宽度
+                        If 限定宽度 / 源图.Width <= 限定高度 / 源图.Height Then
+                            '宽的缩放比更小, 则宽度缩放到限定宽度
                             缩放比 = 限定宽度 / 源图.Width
                         Else
-                            '高大于等于宽, 则高度缩放到限定高度
+                            '高的缩放比更小, 则高度缩放到限定高度
                             缩放比 = 限定高度 / 源图.Height
                         End If
                     ElseIf 源图.Width > 限定宽度 AndAlso 源图.Height <= 限定高度 Then
@@ -92,8 +92,8 @@ Partial Public Class 图形图像
                 g.Clip = New Region(New Rectangle(0, 0, mainSize.Width, mainSize.Height))
                 g.DrawImage(对比图, New Rectangle(0, 0, mainSize.Width, mainSize.Height), New Rectangle(0, 0, 对比图.Width, 对比图.Height), GraphicsUnit.Pixel)
             End Using
-            map2 = curCompareBmp.LockBits(New Rectangle(0, 0, mainSize.Width, mainSize.Height), ImageLockMode.ReadOnly, 源图.PixelFormat)
-            map = mainBmp.LockBits(New Rectangle(0, 0, mainSize.Width, mainSize.Height), ImageLockMode.ReadOnly, 对比图.PixelFormat)
+            map2 = curCompareBmp.LockBits(New Rectangle(0, 0, mainSize.Width, mainSize.Height), ImageLockMode.ReadOnly, PixelFormat.Format32bppArgb)
+            map = mainBmp.LockBits(New Rectangle(0, 0, mainSize.Width, mainSize.Height), ImageLockMode.ReadOnly, PixelFormat.Format32bppArgb)
             ' ReDim takes an upper bound, so each array has one spare byte. Copying Length - 1
             ' moves exactly Stride * Height bytes.
             ReDim tempValue(map2.Stride * map2.Height)   '源图数据,一维化
@@ -103,6 +103,8 @@ Partial Public Class 图形图像
             ' The bytes are already copied, so the bits can be unlocked before the loop.
             curCompareBmp.UnlockBits(map2) '释放内存
             mainBmp.UnlockBits(map)
+            curCompareBmp.Dispose()
+            mainBmp.Dispose()
             ' For example, a 32bpp image 100 wide has stride 400, giving 4 bytes per pixel.
             w = CInt(map2.Stride / map2.Width)    '每像素字节数
             ' The result is matches divided by width * height, e.g. 750 of 1000 pixels gives 0.75.
