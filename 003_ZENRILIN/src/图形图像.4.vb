@@ -14,7 +14,9 @@ Partial Public Class 图形图像
         Try
             Dim bmp_Image As New Bitmap(int_Size.Width, int_Size.Height)
             Using Graphic As Graphics = Graphics.FromImage(bmp_Image)
-                Graphic.SetClip(New Region(New Rectangle(0, 0, int_Size.Width, int_Size.Height)), CombineMode.Replace)
+                Using clipRegion As New Region(New Rectangle(0, 0, int_Size.Width, int_Size.Height))
+                    Graphic.SetClip(clipRegion, CombineMode.Replace)
+                End Using
                 Graphic.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
                 Using aGraphicsPath_Region As New Drawing2D.GraphicsPath
                     aGraphicsPath_Region.AddLine(New Point(0, 0), New Point(int_Size.Width, 0))
@@ -59,7 +61,9 @@ Partial Public Class 图形图像
         Try
             Dim bmp_Image As New Bitmap(int_Size.Width, int_Size.Height)
             Using Graphic As Graphics = Graphics.FromImage(bmp_Image)
-                Graphic.SetClip(New Region(New Rectangle(0, 0, int_Size.Width, int_Size.Height)), CombineMode.Replace)
+                Using clipRegion As New Region(New Rectangle(0, 0, int_Size.Width, int_Size.Height))
+                    Graphic.SetClip(clipRegion, CombineMode.Replace)
+                End Using
                 Graphic.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
                 Using aGraphicsPath_Region As New Drawing2D.GraphicsPath
                     aGraphicsPath_Region.AddArc(New Rectangle(0, 0, int_Raidus, int_Raidus), 180, 90)
