@@ -7,8 +7,8 @@ Partial Public Class 图形图像
     ''' zero or negative size, returns a 1×1 bitmap instead.
     ''' </summary>
     Private Shared Function 窗体标签背景图1(ByVal 尺寸 As Size, ByVal 边框宽度 As Integer, ByVal 颜色1 As Color, ByVal 颜色2 As Color, ByVal 颜色3 As Color, Optional ByVal 边粗细 As Integer = 1) As Bitmap
+Dim MyBitmap As Bitmap = Nothing
 Try
-Dim MyBitmap As Bitmap
 
 MyBitmap = New Bitmap(尺寸.Width, 尺寸.Height)
 Dim MyBitmapGraphics As Graphics
@@ -44,7 +44,7 @@ End Using
 Return MyBitmap
 Catch ex As Exception
 Debug.Print("窗体标签背景图1" & ex.Message)
-
+If MyBitmap IsNot Nothing Then MyBitmap.Dispose()
 Return New Bitmap(1, 1)
 End Try
 End Function
@@ -52,8 +52,8 @@ End Function
 ''' Same as above, but rounds only the bottom-right corner.
 ''' </summary>
 Private Shared Function CreateGradientBadgeBitmapFallback(ByVal 尺寸 As Size, ByVal 边框宽度 As Integer, ByVal 颜色1 As Color, ByVal 颜色2 As Color, ByVal 颜色3 As Color, Optional ByVal 边粗细 As Integer = 1) As Bitmap
+Dim MyBitmap As Bitmap = Nothing
 Try
-Dim MyBitmap As Bitmap
 
 MyBitmap = New Bitmap(尺寸.Width, 尺寸.Height)
 Dim MyBitmapGraphics As Graphics
@@ -85,6 +85,7 @@ End Using
 Return MyBitmap
 Catch ex As Exception
 Debug.Print("窗体标签背景图2" & ex.Message)
+If MyBitmap IsNot Nothing Then MyBitmap.Dispose()
 Return New Bitmap(1, 1)
 End Try
 End Function
