@@ -9,10 +9,11 @@ Partial Public Class 图形图像
     ''' the returned bitmap and must dispose it.
     ''' </summary>
     Private Shared Function CreateRoundedGradientImage(ByVal 大小 As Size, ByVal 圆角 As Integer, ByVal 填充起始色 As Color, ByVal 填充终止色 As Color, ByVal 边框颜色 As Color, Optional ByVal 边框大小 As Integer = 1) As Bitmap
+        Dim 位图 As Bitmap = Nothing
         Try
             ' A zero or negative width or height throws here, and the method returns the 1×1 image
             ' instead.
-            Dim 位图 As New Bitmap(大小.Width, 大小.Height)
+            位图 = New Bitmap(大小.Width, 大小.Height)
             Using 画布 As Graphics = Graphics.FromImage(位图)
                 画布.Clip = New Region(New Rectangle(0, 0, 大小.Width, 大小.Height))
                 画布.SmoothingMode = SmoothingMode.HighQuality
@@ -39,6 +40,7 @@ Partial Public Class 图形图像
             End Using
             Return 位图
         Catch ex As Exception
+            If 位图 IsNot Nothing Then 位图.Dispose()
             Return New Bitmap(1, 1)
         End Try
     End Function
@@ -47,8 +49,9 @@ Partial Public Class 图形图像
     ''' 圆角 \ 2), where the arc starts.
     ''' </summary>
     Private Shared Function 自定义之旋图标(ByVal 大小 As Size, ByVal 圆角 As Integer, ByVal 填充起始色 As Color, ByVal 填充终止色 As Color, ByVal 边框颜色 As Color, Optional ByVal 边框大小 As Integer = 1) As Bitmap
+        Dim 位图 As Bitmap = Nothing
         Try
-            Dim 位图 As New Bitmap(大小.Width, 大小.Height)
+            位图 = New Bitmap(大小.Width, 大小.Height)
             Using 画布 As Graphics = Graphics.FromImage(位图)
                 画布.Clip = New Region(New Rectangle(0, 0, 大小.Width, 大小.Height))
                 画布.SmoothingMode = SmoothingMode.HighQuality
@@ -70,6 +73,7 @@ Partial Public Class 图形图像
             End Using
             Return 位图
         Catch ex As Exception
+            If 位图 IsNot Nothing Then 位图.Dispose()
             Return New Bitmap(1, 1)
         End Try
     End Function
