@@ -20,10 +20,11 @@ Namespace ZENRILIN
                                             ByVal _borderColor As Color,
                                              Optional ByVal borderWidth As Integer = 1) As Bitmap
 
+            Dim bitMap As Bitmap = Nothing
             Try
                 ' New Bitmap throws when either dimension is zero or negative; the Catch below
                 ' turns that into the 1×1 fallback.
-                Dim bitMap As Bitmap = New Bitmap(size.Width, size.Height) ''底图
+                bitMap = New Bitmap(size.Width, size.Height) ''底图
                 Using Graphics As Graphics = Graphics.FromImage(bitMap)
                     Graphics.Clip = New Region(New Rectangle(0, 0, size.Width, size.Height))
                     ''设置高质量,低速度呈现平滑程度
@@ -72,6 +73,7 @@ Namespace ZENRILIN
                 ' The caller owns the returned bitmap and must dispose it.
                 Return bitMap
             Catch ex As Exception
+                If bitMap IsNot Nothing Then bitMap.Dispose()
                 ' Any failure returns a 1×1 image instead of throwing, so a caller only sees
                 ' failure by checking the size.
                 Dim bit As New Bitmap(1, 1)
@@ -98,8 +100,9 @@ Namespace ZENRILIN
                                             ByVal _gradientBottomColor As Color,
                                             ByVal _borderColor As Color,
                                              Optional ByVal borderWidth As Integer = 1) As Bitmap
+            Dim bitMap As Bitmap = Nothing
             Try
-                Dim bitMap As Bitmap = New Bitmap(size.Width, size.Height) ''底图
+                bitMap = New Bitmap(size.Width, size.Height) ''底图
 
                 Using Graphics As Graphics = Graphics.FromImage(bitMap)
                     Graphics.Clip = New Region(New Rectangle(0, 0, size.Width, size.Height))
@@ -145,6 +148,7 @@ Namespace ZENRILIN
                 ' The caller owns the returned bitmap and must dispose it.
                 Return bitMap
             Catch ex As Exception
+                If bitMap IsNot Nothing Then bitMap.Dispose()
                 Dim bit As New Bitmap(1, 1)
                 Return bit
             End Try
