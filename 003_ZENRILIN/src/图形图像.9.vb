@@ -14,7 +14,9 @@ Partial Public Class 图形图像
             Dim gfx As Graphics = Graphics.FromImage(bmp)
 
             Try
-                gfx.SetClip(New Region(New Rectangle(0, 0, imageSize.Width, imageSize.Height)), CombineMode.Replace)
+                Using clipRegion As New Region(New Rectangle(0, 0, imageSize.Width, imageSize.Height))
+                    gfx.SetClip(clipRegion, CombineMode.Replace)
+                End Using
                 gfx.SmoothingMode = SmoothingMode.HighQuality
                 Dim borderPen As Pen
                 Dim outline As GraphicsPath = Nothing
@@ -72,7 +74,9 @@ Partial Public Class 图形图像
             Dim gfx As Graphics = Graphics.FromImage(bmp)
 
             Try
-                gfx.SetClip(New Region(New Rectangle(0, 0, imageSize.Width, imageSize.Height)), CombineMode.Replace)
+                Using clipRegion As New Region(New Rectangle(0, 0, imageSize.Width, imageSize.Height))
+                    gfx.SetClip(clipRegion, CombineMode.Replace)
+                End Using
                 gfx.SmoothingMode = SmoothingMode.HighQuality
                 Dim outline As GraphicsPath = Nothing
                 Try
