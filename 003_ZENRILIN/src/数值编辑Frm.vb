@@ -36,9 +36,9 @@ Class 数值编辑Frm
     Private Sub 数值编辑Frm_限制整数(sender As Object, e As KeyEventArgs) Handles NumericUpDown1.KeyDown
         Dim kvs As Keys = e.KeyCode
 
-        ' When the flag is set, keypad decimal-point presses and IME ProcessKey presses are
+        ' When the flag is set, keypad and main-keyboard decimal-point presses and IME ProcessKey presses are
         ' swallowed before they reach the box.
-        If IsConfirmed() AndAlso (kvs = Keys.Decimal OrElse kvs = Keys.ProcessKey) Then
+        If IsConfirmed() AndAlso (kvs = Keys.Decimal OrElse kvs = Keys.OemPeriod OrElse kvs = Keys.ProcessKey) Then
             e.Handled = True
             e.SuppressKeyPress = True
         End If
