@@ -76,6 +76,7 @@ Public Class 文件选择属性编辑器
             ' value.
             ap = value
         End If
+        ifsd.Dispose()
 
         Return ap
     End Function
@@ -116,6 +117,7 @@ Public Class 图片文件选择属性编辑器
         Else
             ap = value
         End If
+        ifsd.Dispose()
         Return ap
     End Function
 End Class
@@ -140,10 +142,10 @@ Public Class 音频文件选择属性编辑器
     ByVal value As Object) As Object
 
         Dim ap As Object
-        ' This works as in the image editor: if the default file exists, its full path replaces
-        ' the "*.mp3" pattern from then on.
+        ' This works as in the image editor: if the default file exists, the "*.mp3" pattern is
+        ' placed in that file's full folder from then on.
         If IO.File.Exists("Libraries\Media\default.mp3") Then
-            initialPath = IO.Path.GetFullPath("Libraries\Media\default.mp3")
+            initialPath = IO.Path.Combine(IO.Path.GetDirectoryName(IO.Path.GetFullPath("Libraries\Media\default.mp3")), "*.mp3")
         End If
         Dim ifsd As New System.Windows.Forms.OpenFileDialog
         ifsd.Title = "选择文件"
@@ -153,6 +155,7 @@ Public Class 音频文件选择属性编辑器
         Else
             ap = value
         End If
+        ifsd.Dispose()
 
         Return ap
     End Function
