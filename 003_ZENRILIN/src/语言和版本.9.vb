@@ -93,9 +93,11 @@ Partial Public Class 语言和版本
         Public Shared Function 从语言或标识名称获取(语言或标识名称 As String) As 多国语言
             Try
                 Dim r As New 多国语言
-                ' Lower-cases the input, maps the full-width "（" to "(" and trims, then drops
-                ' everything from the first "(". For example, "ZH-CN（中国）" becomes "zh-cn".
-                Dim n As String = Trim(LCase(语言或标识名称).Replace("（", "("))
+                ' Lower-cases the input, maps the full-width "（" and "）" to "(" and ")" and trims.
+                ' Names are compared with that whole text; identifiers with the part before the
+                ' first "(". For example, "ZH-CN（中国）" becomes "zh-cn" for identifiers.
+                Dim n As String = Trim(LCase(语言或标识名称).Replace("（", "(").Replace("）", ")"))
+                Dim 全称 As String = n
                 If n.Contains("(") Then
                     n = n.Substring(0, n.IndexOf("("))
                 End If
@@ -114,7 +116,7 @@ Partial Public Class 语言和版本
                         Dim v As 多国语言 = CType(rp.GetValue(r, Nothing), 多国语言)
                         ' The first property that matches wins, and reflection order is not fixed,
                         ' so names and identifiers should stay unique across entries.
-                        If LCase(v.名称) = n Then
+                        If LCase(v.名称) = 全称 Then
                             Return v
                         End If
                         If LCase(v.标识) = n Then
