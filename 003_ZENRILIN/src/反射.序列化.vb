@@ -104,11 +104,13 @@ Partial Public Class 反射
                         IO.Directory.CreateDirectory(FilePath.Substring(0, FilePath.LastIndexOf("\")))
                     End If
                 End If
-                Dim fs As New IO.FileStream(FilePath, IO.FileMode.Create, IO.FileAccess.Write, IO.FileShare.None)
-                Dim sw As New IO.StreamWriter(fs, System.Text.Encoding.UTF8) '使用UTF-8编码
-                myXmlSerializer.Serialize(sw, Obj) '序列化并写入
-                sw.Close()
-                fs.Close() '关闭文件
+                Using fs As New IO.FileStream(FilePath, IO.FileMode.Create, IO.FileAccess.Write, IO.FileShare.None)
+                    Using sw As New IO.StreamWriter(fs, System.Text.Encoding.UTF8) '使用UTF-8编码
+                        myXmlSerializer.Serialize(sw, Obj) '序列化并写入
+                        sw.Close()
+                    End Using
+                    fs.Close() '关闭文件
+                End Using
             Catch ex As Exception
                 Throw New Exception(ex.获取报错)
             End Try
