@@ -55,6 +55,7 @@ Namespace ZENRILIN
                         posY = CInt((尺寸.Height - textHeight) / 2)
                     End If
                     LinkList.Clear()
+                    LinkEditorList.Clear()
                     ClearImageLinks(LinkImgList)
                     ClearIntegers(所有行Y坐标位置)
                     所有行Y坐标位置.Add(0)
@@ -119,6 +120,7 @@ Namespace ZENRILIN
                                     blockVisible = block IsNot Nothing AndAlso block.可见
                                 ElseIf 是文本块结束(scope.Item.Tag) Then
                                     block = Nothing
+                                    blockVisible = True
                                 ElseIf 是颜色结束(scope.Item.Tag) Then
                                     _Color = 文本颜色
                                     If _绘制禁用颜色 Then
@@ -127,25 +129,25 @@ Namespace ZENRILIN
                                     _ColorStart = False
                                 ElseIf 是粗体开始(scope.Item.Tag) Then
                                     _Bold = True
-                                    TextFont2 = New Font(TextFont2.Name, TextFont2.Size, TextFont2.Style Or FontStyle.Bold)
+                                    ReplaceTextFont2(New Font(TextFont2.Name, TextFont2.Size, TextFont2.Style Or FontStyle.Bold))
                                 ElseIf 是粗体结束(scope.Item.Tag) Then
                                     _Bold = False
-                                    ' Closing uses Xor, which toggles the style. It is cleared
-                                    ' only if it is currently set, and an unmatched end tag turns
-                                    ' the style on instead.
-                                    TextFont2 = New Font(TextFont2.Name, TextFont2.Size, TextFont2.Style Xor FontStyle.Bold)
+                                    ' Closing bold clears the style whether or not it is set.
+                                    ' Italic and underline closing use Xor, which toggles the
+                                    ' style, so an unmatched end tag turns it on instead.
+                                    ReplaceTextFont2(New Font(TextFont2.Name, TextFont2.Size, TextFont2.Style And Not FontStyle.Bold))
                                 ElseIf 是斜体开始(scope.Item.Tag) Then
                                     _Italic = True
-                                    TextFont2 = New Font(TextFont2.Name, TextFont2.Size, TextFont2.Style Or FontStyle.Italic)
+                                    ReplaceTextFont2(New Font(TextFont2.Name, TextFont2.Size, TextFont2.Style Or FontStyle.Italic))
                                 ElseIf 是斜体结束(scope.Item.Tag) Then
                                     _Italic = False
-                                    TextFont2 = New Font(TextFont2.Name, TextFont2.Size, TextFont2.Style Xor FontStyle.Italic)
+                                    ReplaceTextFont2(New Font(TextFont2.Name, TextFont2.Size, TextFont2.Style Xor FontStyle.Italic))
                                 ElseIf 是下划线开始(scope.Item.Tag) Then
                                     _Underline = True
-                                    TextFont2 = New Font(TextFont2.Name, TextFont2.Size, TextFont2.Style Or FontStyle.Underline)
+                                    ReplaceTextFont2(New Font(TextFont2.Name, TextFont2.Size, TextFont2.Style Or FontStyle.Underline))
                                 ElseIf 是下划线结束(scope.Item.Tag) Then
                                     _Underline = False
-                                    TextFont2 = New Font(TextFont2.Name, TextFont2.Size, TextFont2.Style Xor FontStyle.Underline)
+                                    ReplaceTextFont2(New Font(TextFont2.Name, TextFont2.Size, TextFont2.Style Xor FontStyle.Underline))
                                 ElseIf 是链接开始(scope.Item.Tag) Then
                                     _Link = True
                                 ElseIf 是链接结束(scope.Item.Tag) Then
@@ -155,14 +157,14 @@ Namespace ZENRILIN
                                 ElseIf 是链接编辑结束(scope.Item.Tag) Then
                                     _LinkEditor = False
                                 ElseIf 是字体开始(scope.Item.Tag) Then
-                                    TextFont2 = New Font(取字体名称(scope.Item.Tag), TextFont2.Size, TextFont2.Style)
+                                    ReplaceTextFont2(New Font(取字体名称(scope.Item.Tag), TextFont2.Size, TextFont2.Style))
                                     _FontStart = True
                                 ElseIf 是字体结束(scope.Item.Tag) Then
                                     _FontStart = False
                                     ' Closing a font returns to the base font. Bold, italic and
                                     ' underline set earlier are dropped from TextFont2 even though
                                     ' _Bold, _Italic and _Underline keep their values.
-                                    TextFont2 = 字体
+                                    ReplaceTextFont2(字体)
                                 ElseIf 是横线(scope.Item.Tag) Then
                                     drawRule = True
                                 ElseIf 是数值调整(scope.Item.Tag) Then
@@ -234,7 +236,9 @@ Namespace ZENRILIN
                                             valueAdjust.初始化()
                                         End If
                                         绘制数值调整(g, valueAdjust, posX, posY)
-                                        ChValueList.Add(valueAdjust)
+                                        If Not ChValueList.Contains(valueAdjust) Then
+                                            ChValueList.Add(valueAdjust)
+                                        End If
                                         ' The display text goes in front of the item's text, so
                                         ' the character loop draws it and it is included in
                                         ' _OutputText.
@@ -554,7 +558,9 @@ Namespace ZENRILIN
                                             ' Each character gets its own underline segment, from
                                             ' 字距 left of it to 2 pixels past its width. Adjacent
                                             ' segments overlap into one continuous line.
-                                            g.DrawLine(New Pen(If(_绘制禁用颜色 OrElse Not _LastLink.可用, 禁用颜色, If(_LastLink.颜色 <> Color.Empty, _LastLink.颜色, 链接下划线颜色))), New Point(posX - 字距, lineY), New Point(posX + charSize.Width + 2, lineY))
+                                            Using underlinePen As New Pen(If(_绘制禁用颜色 OrElse Not _LastLink.可用, 禁用颜色, If(_LastLink.颜色 <> Color.Empty, _LastLink.颜色, 链接下划线颜色)))
+                                                g.DrawLine(underlinePen, New Point(posX - 字距, lineY), New Point(posX + charSize.Width + 2, lineY))
+                                            End Using
                                         ElseIf underlineMode = _下划线.鼠标悬浮时显示 Then
                                             If _LastLink.鼠标悬浮 Then
                                                 If _LastLink.可用 Then
@@ -582,7 +588,9 @@ Namespace ZENRILIN
                                         If _绘制禁用颜色 OrElse Not _LastLink.可用 Then
                                             charColor = 禁用颜色
                                         End If
-                                        g.DrawString(ch, TextFont2, New SolidBrush(charColor), New Point(posX, posY))
+                                        Using linkBrush As New SolidBrush(charColor)
+                                            g.DrawString(ch, TextFont2, linkBrush, New Point(posX, posY))
+                                        End Using
                                     End If
 
                                     If _LastLinkEditor IsNot Nothing Then
@@ -615,7 +623,9 @@ Namespace ZENRILIN
                                     ' Only plain text uses _Color, the colour set by colour tags.
                                     ' Link and link-editor text ignore it.
                                     If Not _Link AndAlso Not _LinkEditor Then
-                                        g.DrawString(ch, TextFont2, New SolidBrush(_Color), New Point(posX, posY))
+                                        Using textBrush As New SolidBrush(_Color)
+                                            g.DrawString(ch, TextFont2, textBrush, New Point(posX, posY))
+                                        End Using
                                     End If
 
                                     ' The last character of the last item never advances posX.
@@ -659,6 +669,13 @@ Namespace ZENRILIN
                     End If
                 Catch ex As Exception
                 End Try
+            End Sub
+
+            Private Sub ReplaceTextFont2(newFont As Font)
+                If TextFont2 IsNot Nothing AndAlso TextFont2 IsNot 字体 AndAlso TextFont2 IsNot newFont Then
+                    TextFont2.Dispose()
+                End If
+                TextFont2 = newFont
             End Sub
         End Class
     End Class
