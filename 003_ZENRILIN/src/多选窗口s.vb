@@ -50,7 +50,7 @@ Friend Class 多选窗口s
                                   Dim index = CheckedListBox1.Items.Add(x)
                                   If GetSelectedItems().包含(x) Then CheckedListBox1.SetItemChecked(index, True)
                               End Sub)
-        CALNONOR1.Text = _selectedText
+        If Not String.IsNullOrEmpty(_selectedText) Then CALNONOR1.Text = _selectedText
         Me.KeyPreview = True
         Me.Activate()
         If GetMultiSelectEnabled() Then
