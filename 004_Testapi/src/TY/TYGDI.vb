@@ -212,6 +212,8 @@ Public Module TYGDI
         Dim 开始位置 = New PointF(位置X, 位置Y)
         '将描绘的字符串放置位置
         画布.DrawString(内容, 字体对象, 颜色笔刷, 开始位置)
+        颜色笔刷.Dispose()
+        字体对象.Dispose()
     End Sub
 
 
