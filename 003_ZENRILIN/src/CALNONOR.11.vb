@@ -29,7 +29,7 @@ Partial Friend Class CALNONOR
 
                         Using canvas As Graphics = Graphics.FromImage(DirectCast(_image, Image))
 
-                            canvas.Clip = New Region(New Rectangle(0, 0, Me.Width, Me.Height))
+                            canvas.SetClip(New Rectangle(0, 0, Me.Width, Me.Height))
 
                             canvas.TextRenderingHint = _textRenderingHint
 
