@@ -54,27 +54,27 @@ Partial Public Class 图形图像
                     G.DrawImage(原图, New Rectangle(0, 0, _边距.Left, _边距.Top), New Rectangle(0, 0, _边距.Left, _边距.Top), GraphicsUnit.Pixel)
 
                     '右上
-                    G.DrawImage(原图, New Rectangle(目标图尺寸.Width - _边距.Right - 1, 0, _边距.Right, _边距.Top), New Rectangle(原图.Width - _边距.Right, 0, _边距.Right, _边距.Top), GraphicsUnit.Pixel)
+                    G.DrawImage(原图, New Rectangle(目标图尺寸.Width - _边距.Right, 0, _边距.Right, _边距.Top), New Rectangle(原图.Width - _边距.Right, 0, _边距.Right, _边距.Top), GraphicsUnit.Pixel)
 
                     '左下
-                    G.DrawImage(原图, New Rectangle(0, 目标图尺寸.Height - _边距.Bottom - 1, _边距.Left, _边距.Bottom), New Rectangle(0, 原图.Height - _边距.Bottom, _边距.Left, _边距.Bottom), GraphicsUnit.Pixel)
+                    G.DrawImage(原图, New Rectangle(0, 目标图尺寸.Height - _边距.Bottom, _边距.Left, _边距.Bottom), New Rectangle(0, 原图.Height - _边距.Bottom, _边距.Left, _边距.Bottom), GraphicsUnit.Pixel)
 
                     '中间
-                    G.DrawImage(原图, New Rectangle(_边距.Left, _边距.Top, 目标图尺寸.Width - _边距.Left - _边距.Right - 1, 目标图尺寸.Height - _边距.Top - _边距.Bottom - 1), New Rectangle(_边距.Left, _边距.Top, 原图.Width - _边距.Left - _边距.Right, 原图.Height - _边距.Top - _边距.Bottom), GraphicsUnit.Pixel)
+                    G.DrawImage(原图, New Rectangle(_边距.Left, _边距.Top, 目标图尺寸.Width - _边距.Left - _边距.Right, 目标图尺寸.Height - _边距.Top - _边距.Bottom), New Rectangle(_边距.Left, _边距.Top, 原图.Width - _边距.Left - _边距.Right, 原图.Height - _边距.Top - _边距.Bottom), GraphicsUnit.Pixel)
 
                     '右下
-                    G.DrawImage(原图, New Rectangle(目标图尺寸.Width - _边距.Right - 1, 目标图尺寸.Height - _边距.Bottom - 1, _边距.Right, _边距.Bottom), New Rectangle(原图.Width - _边距.Right, 原图.Height - _边距.Bottom, _边距.Right, _边距.Bottom), GraphicsUnit.Pixel)
+                    G.DrawImage(原图, New Rectangle(目标图尺寸.Width - _边距.Right, 目标图尺寸.Height - _边距.Bottom, _边距.Right, _边距.Bottom), New Rectangle(原图.Width - _边距.Right, 原图.Height - _边距.Bottom, _边距.Right, _边距.Bottom), GraphicsUnit.Pixel)
 
                     '上中
-                    G.DrawImage(原图, New Rectangle(_边距.Left, 0, 目标图尺寸.Width - _边距.Left - _边距.Right - 1, _边距.Top), New Rectangle(_边距.Left, 0, 原图.Width - _边距.Left - _边距.Right, _边距.Top), GraphicsUnit.Pixel)
+                    G.DrawImage(原图, New Rectangle(_边距.Left, 0, 目标图尺寸.Width - _边距.Left - _边距.Right, _边距.Top), New Rectangle(_边距.Left, 0, 原图.Width - _边距.Left - _边距.Right, _边距.Top), GraphicsUnit.Pixel)
                     '下中
-                    G.DrawImage(原图, New Rectangle(_边距.Left, 目标图尺寸.Height - _边距.Bottom - 1, 目标图尺寸.Width - _边距.Left - _边距.Right - 1, _边距.Bottom), New Rectangle(_边距.Left, 原图.Height - _边距.Bottom, 原图.Width - _边距.Left - _边距.Right, _边距.Bottom), GraphicsUnit.Pixel)
+                    G.DrawImage(原图, New Rectangle(_边距.Left, 目标图尺寸.Height - _边距.Bottom, 目标图尺寸.Width - _边距.Left - _边距.Right, _边距.Bottom), New Rectangle(_边距.Left, 原图.Height - _边距.Bottom, 原图.Width - _边距.Left - _边距.Right, _边距.Bottom), GraphicsUnit.Pixel)
 
                     '左中
-                    G.DrawImage(原图, New Rectangle(0, _边距.Top, _边距.Left, 目标图尺寸.Height - _边距.Bottom - _边距.Top - 1), New Rectangle(0, _边距.Top, _边距.Left, 原图.Height - _边距.Bottom - _边距.Top), GraphicsUnit.Pixel)
+                    G.DrawImage(原图, New Rectangle(0, _边距.Top, _边距.Left, 目标图尺寸.Height - _边距.Bottom - _边距.Top), New Rectangle(0, _边距.Top, _边距.Left, 原图.Height - _边距.Bottom - _边距.Top), GraphicsUnit.Pixel)
 
                     '右中
-                    G.DrawImage(原图, New Rectangle(目标图尺寸.Width - _边距.Right - 1, _边距.Top, _边距.Right, 目标图尺寸.Height - _边距.Top - _边距.Bottom - 1), New Rectangle(原图.Width - _边距.Right, _边距.Top, _边距.Right, 原图.Height - _边距.Top - _边距.Bottom), GraphicsUnit.Pixel)
+                    G.DrawImage(原图, New Rectangle(目标图尺寸.Width - _边距.Right, _边距.Top, _边距.Right, 目标图尺寸.Height - _边距.Top - _边距.Bottom), New Rectangle(原图.Width - _边距.Right, _边距.Top, _边距.Right, 原图.Height - _边距.Top - _边距.Bottom), GraphicsUnit.Pixel)
                 Finally
                     ' G stays Nothing if Graphics.FromImage throws, so it is checked before
                     ' disposal.

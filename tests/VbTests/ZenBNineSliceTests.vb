@@ -14,7 +14,7 @@ Public Class ZenBNineSliceTests
                 Assert.Equal(New Size(40, 30), result.Size)
                 Assert.Equal(Color.Red.ToArgb(), result.GetPixel(1, 1).ToArgb())
                 Assert.Equal(Color.Lime.ToArgb(), result.GetPixel(20, 15).ToArgb())
-                ' The right and bottom bands end one pixel short of the edge.
+                ' The bottom-right corner fills the last 4x4 pixels, up to the edge.
                 Assert.Equal(Color.Blue.ToArgb(), result.GetPixel(36, 26).ToArgb())
             End Using
         End Using
