@@ -43,7 +43,7 @@ Partial Public Class 图形图像
     ''' </summary>
     ''' <param name="b">要进行处理的图片</param>
     Friend Shared Sub ClampAlphaChannel(ByRef b As Bitmap)
-        Dim bmData As BitmapData = b.LockBits(New Rectangle(0, 0, b.Width, b.Height), ImageLockMode.WriteOnly, b.PixelFormat)
+        Dim bmData As BitmapData = b.LockBits(New Rectangle(0, 0, b.Width, b.Height), ImageLockMode.ReadWrite, b.PixelFormat)
         Dim z(bmData.Stride * bmData.Height - 1) As Byte
         Marshal.Copy(bmData.Scan0, z, 0, z.Length)
         Try
