@@ -21,6 +21,16 @@ Public Class ZenCalnonorTests
         End Using
     End Sub
 
+    ''' <summary>J13: a variable set by name takes the place of the stored one, so reading the name gives it back.</summary>
+    <Fact>
+    Public Sub Variable_set_by_name_replaces_the_stored_one()
+        Dim 变量集 As New CALNONOR.变量集合()
+        变量集.Add("Count")
+        Dim 新变量 As New CALNONOR.变量("Count", "7")
+        变量集("Count") = 新变量
+        Assert.Same(新变量, 变量集("count"))
+    End Sub
+
     ''' <summary>
     ''' J2: a first run writes the trial record and shows the licence dialog: the full allowance is
     ''' left; a record issued longer ago than its allowance leaves 0 days (the check then ends the program).
