@@ -41,6 +41,17 @@ Public Class ZenGraphicsTests
         End Using
     End Sub
 
+    ''' <summary>J12: 非透明区域的Region和GraphicsPath of a picture wider than high covers its opaque pixel only.</summary>
+    <Fact>
+    Public Sub OpaqueRegionCoversTheOpaquePixel()
+        Using src As New Bitmap(4, 2)
+            src.SetPixel(3, 0, Color.Red)
+            Dim 区域 = CType(非透明区域的Region和GraphicsPath(src)._primaryResource, Region)
+            Assert.True(区域.IsVisible(New Point(3, 0)))
+            Assert.False(区域.IsVisible(New Point(0, 1)))
+        End Using
+    End Sub
+
     ''' <summary>J12: 投影 puts a dark, partly transparent shadow at the offset and keeps the picture on top.</summary>
     <Fact>
     Public Sub ShadowFallsAtTheOffsetUnderThePicture()
