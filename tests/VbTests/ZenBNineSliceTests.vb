@@ -19,4 +19,19 @@ Public Class ZenBNineSliceTests
             End Using
         End Using
     End Sub
+
+    ''' <summary>九宫格拼图 and the copy in CT图形图像 paint the target up to its last column and row.</summary>
+    <Fact>
+    Public Sub NineSliceFillsTheLastColumnAndRow()
+        Using src As New Bitmap(12, 12)
+            Using g = Graphics.FromImage(src)
+                g.Clear(Color.Lime)
+            End Using
+            Using result = 图形图像.九宫格拼图(src, New Size(40, 30), New 图形图像.切割边距(4, 4, 4, 4)),
+                  copy = CT图形图像.DrawNineSlice(src, New Size(40, 30), New 图形图像.切割边距(4, 4, 4, 4))
+                Assert.Equal(Color.Lime.ToArgb(), result.GetPixel(39, 29).ToArgb())
+                Assert.Equal(Color.Lime.ToArgb(), copy.GetPixel(39, 29).ToArgb())
+            End Using
+        End Using
+    End Sub
 End Class
