@@ -128,6 +128,10 @@ Partial Public Class CalteVia
                 End If
             End If
         Catch ex As Exception
+            Try
+                If Httplistenercontext IsNot Nothing Then Httplistenercontext.Response.OutputStream.Close()
+            Catch
+            End Try
         End Try
 
     End Sub
