@@ -180,6 +180,15 @@ Public Class ZenRestTests
         Assert.Equal(7D, 编辑器.编辑后的数值)
     End Sub
 
+    ''' <summary>A number box whose text lies above a new maximum by a fraction is cut back to the maximum.</summary>
+    <Fact>
+    Public Sub NumberBoxCutsFractionAboveMaximum()
+        Using 框 As New DS数字输入框 With {.Text = "100.5"}
+            框.最大值 = 100
+            Assert.Equal("100", 框.Text)
+        End Using
+    End Sub
+
     ''' <summary>J16: the text overlay covers the host's client area with an 80% dark layer, modal to the host, and its task ends when it is closed.</summary>
     <Fact>
     Public Sub TextOverlayDimsHostUntilClosed()
@@ -275,6 +284,45 @@ Public Class ZenRestTests
             Assert.Equal("A>B", 事件)
             Assert.Equal({"B"}, tv.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text))
             Assert.Equal("A", b.Nodes(0).Text)
+        End Using
+    End Sub
+
+    ''' <summary>J18: a drag straight down (no sideways move) from node A onto node B still moves A under B.</summary>
+    <Fact>
+    Public Sub NodeDraggedStraightDownMovesUnderTarget()
+        Using f As New Form With {.Size = New Size(300, 300)}
+            Dim tv As New TreeView With {.Dock = DockStyle.Fill}
+            f.Controls.Add(tv)
+            Dim a = tv.Nodes.Add("A"), b = tv.Nodes.Add("B")
+            f.Show()
+            Dim 拖放 As New TV节点拖放
+            拖放.绑定TV(tv)
+            鼠标(tv, "OnMouseDown", a.Bounds.X + 2, a.Bounds.Y + 2)
+            鼠标(tv, "OnMouseMove", a.Bounds.X + 2, b.Bounds.Y + 8)
+            鼠标(tv, "OnMouseUp", a.Bounds.X + 2, b.Bounds.Y + 2)
+            Assert.Equal({"B"}, tv.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text))
+            Assert.Equal("A", b.Nodes(0).Text)
+        End Using
+    End Sub
+
+    ''' <summary>J18: dropping node A onto its own child leaves A and its subtree where they were.</summary>
+    <Fact>
+    Public Sub NodeDroppedOnOwnChildKeepsSubtree()
+        Using f As New Form With {.Size = New Size(300, 300)}
+            Dim tv As New TreeView With {.Dock = DockStyle.Fill}
+            f.Controls.Add(tv)
+            Dim a = tv.Nodes.Add("A"), b = tv.Nodes.Add("B")
+            Dim a1 = a.Nodes.Add("A1")
+            a.Expand()
+            f.Show()
+            Dim 拖放 As New TV节点拖放
+            拖放.绑定TV(tv)
+            鼠标(tv, "OnMouseDown", a.Bounds.X + 2, a.Bounds.Y + 2)
+            鼠标(tv, "OnMouseMove", a1.Bounds.X + 8, a1.Bounds.Y + 8)
+            鼠标(tv, "OnMouseUp", a1.Bounds.X + 2, a1.Bounds.Y + 2)
+            Assert.Equal({"A", "B"}, tv.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text))
+            Assert.Equal("A1", a.Nodes(0).Text)
+            Assert.Empty(a1.Nodes)
         End Using
     End Sub
 End Class
