@@ -253,8 +253,7 @@ Partial Public Module DORVAZO
         End Sub
 
         Private Function Remove(item As 键值V(Of 值类型1, 值类型2, 值类型3, 值类型4, 值类型5)) As Boolean Implements ICollection(Of 键值V(Of 值类型1, 值类型2, 值类型3, 值类型4, 值类型5)).Remove
-            _items.Remove(item)
-            Return True
+            Return _items.Remove(item)
         End Function
 
         Public Function GetEnumerator() As IEnumerator(Of 键值V(Of 值类型1, 值类型2, 值类型3, 值类型4, 值类型5)) Implements IEnumerable(Of 键值V(Of 值类型1, 值类型2, 值类型3, 值类型4, 值类型5)).GetEnumerator
