@@ -70,7 +70,7 @@ Namespace ZENRILIN.神扩展
             End If
 
             Dim 百分比值 As Double = Math.Round(当前值 / 最大值 * 100, 保留小数位数)
-            Dim 百分比文本 As String = 百分比值.ToString()
+            Dim 百分比文本 As String = 百分比值.ToString(CultureInfo.InvariantCulture)
             '--------整数没有小数点 主动加上
             If Not 百分比文本.Contains(".") Then
                 百分比文本 &= "."
@@ -103,7 +103,7 @@ Namespace ZENRILIN.神扩展
             End If
 
             Dim 百分比值 As Double = Math.Round(当前值 / 最大值 * 100, 保留小数位数)
-            Dim 百分比文本 As String = 百分比值.ToString()
+            Dim 百分比文本 As String = 百分比值.ToString(CultureInfo.InvariantCulture)
             '--------整数没有小数点 主动加上
             If Not 百分比文本.Contains(".") Then
                 百分比文本 &= "."
@@ -139,7 +139,7 @@ Namespace ZENRILIN.神扩展
             End If
 
             Dim 百分比值 As Double = Math.Round(当前值 / 最大值 * 100, 保留小数位数)
-            Dim 百分比文本 As String = 百分比值.ToString()
+            Dim 百分比文本 As String = 百分比值.ToString(CultureInfo.InvariantCulture)
             '--------整数没有小数点 主动加上
             If 百分比文本.Contains(".") = False Then
                 百分比文本 &= "."
