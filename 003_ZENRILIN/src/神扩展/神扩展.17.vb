@@ -63,7 +63,7 @@ Partial Public Module 神扩展
         Dim intDian As Integer = CInt(保留小数位) '小数点 后
         If 最大值 <> 0 Then
             fl_tmp = Math.Round(当前值 / 最大值 * 100, intDian)
-            tmp = fl_tmp.ToString()
+            tmp = fl_tmp.ToString(System.Globalization.CultureInfo.InvariantCulture)
         Else
             Return String.Format(ResourceTextLookup.Resolve(7760, ResourceTextLookup.Handler), If(保留小数位 <> 0, String.Format(ResourceTextLookup.Resolve(5672, ResourceTextLookup.Handler), StrDup(intDian, ResourceTextLookup.Resolve(2934, ResourceTextLookup.Handler))), ""))
         End If
@@ -98,7 +98,7 @@ Partial Public Module 神扩展
         Dim intDian As Integer = CInt(保留小数位) '小数点 后
         If 最大值 <> 0 Then
             fl_tmp = Math.Round(当前值 / 最大值 * 100, intDian)
-            tmp = fl_tmp.ToString()
+            tmp = fl_tmp.ToString(System.Globalization.CultureInfo.InvariantCulture)
         Else
             Return String.Format(ResourceTextLookup.Resolve(7772, ResourceTextLookup.Handler), If(保留小数位 <> 0, String.Format(ResourceTextLookup.Resolve(5672, ResourceTextLookup.Handler), StrDup(intDian, ResourceTextLookup.Resolve(2934, ResourceTextLookup.Handler))), ""), If(追加百分比符号, "%", ""))
         End If
@@ -135,7 +135,7 @@ Partial Public Module 神扩展
         Dim intDian As Integer = CInt(保留小数位) '小数点 后
         If 最大值 <> 0 Then
             fl_tmp = Math.Round(当前值 / 最大值 * 100, intDian)
-            tmp = fl_tmp.ToString()
+            tmp = fl_tmp.ToString(System.Globalization.CultureInfo.InvariantCulture)
         Else
             Return String.Format(ResourceTextLookup.Resolve(7760, ResourceTextLookup.Handler), If(保留小数位 <> 0, String.Format(ResourceTextLookup.Resolve(5672, ResourceTextLookup.Handler), StrDup(intDian, ResourceTextLookup.Resolve(2934, ResourceTextLookup.Handler))), ""))
         End If
