@@ -105,7 +105,7 @@ Namespace ZENRILIN.神扩展
             ' still returns zero in the same format.
             If 最大值 Then
                 d = Math.Round(1.0 * 当前值 / 最大值 * 100, 精度)
-                v = d.ToString()
+                v = d.ToString(System.Globalization.CultureInfo.InvariantCulture)
                 If Not v.Contains(".") Then
                     v = v & "."
                 End If
@@ -162,7 +162,7 @@ Namespace ZENRILIN.神扩展
             ' precision when converted to Double.
             If 最大值 Then
                 d = Math.Round(1.0 * 当前值 / 最大值 * 100, 精度)
-                v = d.ToString()
+                v = d.ToString(System.Globalization.CultureInfo.InvariantCulture)
                 If Not v.Contains(".") Then
                     v = v & "."
                 End If
@@ -230,7 +230,7 @@ Namespace ZENRILIN.神扩展
             ' of 100 gives 200.00.
             If 最大值 Then
                 d = Math.Round(1.0 * 当前值 / 最大值 * 100, 精度)
-                v = d.ToString()
+                v = d.ToString(System.Globalization.CultureInfo.InvariantCulture)
                 If Not v.Contains(".") Then
                     v = v & "."
                 End If
