@@ -20,9 +20,7 @@ Partial Public Module 神扩展
         End If
         Dim 结果 As Decimal = 当前值 / 最大值 * 100D
         结果 = Math.Round(结果, 取小数位数)
-        ' ToString uses the current culture, and the split below assumes it writes "." as the
-        ' decimal point.
-        Dim 结果文本 As String = 结果.ToString()
+        Dim 结果文本 As String = 结果.ToString(System.Globalization.CultureInfo.InvariantCulture)
         ' Appending "." makes Split always return two parts, so index 1 below exists.
         If Not 结果文本.Contains(".") Then
             结果文本 = 结果文本 + "."
@@ -66,7 +64,7 @@ Partial Public Module 神扩展
         ' Double.
         Dim 结果 As Double = 当前值 / 最大值 * 100
         结果 = Math.Round(结果, 取小数位数)
-        Dim 结果文本 As String = 结果.ToString()
+        Dim 结果文本 As String = 结果.ToString(System.Globalization.CultureInfo.InvariantCulture)
         If Not 结果文本.Contains(".") Then
             结果文本 = 结果文本 + "."
         End If
@@ -105,7 +103,7 @@ Partial Public Module 神扩展
         End If
         Dim 结果 As Double = 当前值 / 最大值 * 100
         结果 = Math.Round(结果, 取小数位数)
-        Dim 结果文本 As String = 结果.ToString()
+        Dim 结果文本 As String = 结果.ToString(System.Globalization.CultureInfo.InvariantCulture)
         If Not 结果文本.Contains(".") Then
             结果文本 = 结果文本 + "."
         End If
@@ -144,7 +142,7 @@ Partial Public Module 神扩展
         End If
         Dim 结果 As Double = 当前值 / 最大值 * 100.0
         结果 = Math.Round(结果, 取小数位数)
-        Dim 结果文本 As String = 结果.ToString()
+        Dim 结果文本 As String = 结果.ToString(System.Globalization.CultureInfo.InvariantCulture)
         If Not 结果文本.Contains(".") Then
             结果文本 = 结果文本 + "."
         End If
