@@ -20,6 +20,21 @@ Public Class ZenExt1Tests
         Assert.Equal({"5", "6"}, "<r><a>5</a><a>6</a></r>".XML节点所有值("a"))
     End Sub
 
+    ''' <summary>J23: each CRLF-separated line is visited on its own, blank lines left out when asked.</summary>
+    <Fact>
+    Public Sub EveryLineIsVisitedOnItsOwn()
+        Dim lines As New List(Of String)
+        遍历所有行("a" & vbCrLf & vbCrLf & "b", Sub(x) lines.Add(x), True)
+        Assert.Equal({"a", "b"}, lines.ToArray())
+    End Sub
+
+    ''' <summary>J23: the ordered 包含 finds all items in their order, also when they fill the whole text.</summary>
+    <Fact>
+    Public Sub OrderedContainsKeepsTheOrder()
+        Assert.True("ab".包含({"a", "b"}))
+        Assert.False("abc".包含({"c", "a"}))
+    End Sub
+
     ''' <summary>J25: 24-hour text pads every part; 12-hour text shifts the hour and pads nothing; "年" always pads.</summary>
     <Fact>
     Public Sub DateTextPadsOnlyIn24HourMode()
