@@ -231,9 +231,7 @@ Partial Public Module 神扩展
             http.编码 = 编码
             http.不使用UserAgent = 不使用UserAgent
             Dim Ur As String = Url
-            ' A ParamArray left out by the caller arrives as an empty array, not Nothing, so this
-            ' branch runs unless Nothing is passed explicitly.
-            If 参数 IsNot Nothing Then  '如果存在参数，
+            If 参数 IsNot Nothing AndAlso 参数.Length > 0 Then  '如果存在参数，
                 Ur = String.Format("{0}?{1}", Url, 参数.拼接为字符串)
             End If
             str = http.下载文本(Ur)
@@ -254,9 +252,7 @@ Partial Public Module 神扩展
             ' can send it.
             http.不使用UserAgent = True
             Dim Ur As String = Url
-            ' An omitted ParamArray is an empty array, so the Else branch is taken unless the
-            ' caller passes Nothing.
-            If 参数 Is Nothing Then
+            If 参数 Is Nothing OrElse 参数.Length = 0 Then
             Else
                 Ur = String.Format("{0}?{1}", Url, 参数.拼接为字符串)
             End If
@@ -276,7 +272,7 @@ Partial Public Module 神扩展
             ' This overload always omits the User-Agent and always decodes as UTF-8.
             http.不使用UserAgent = True
             Dim Ur As String = Url
-            If 参数 Is Nothing Then
+            If 参数 Is Nothing OrElse 参数.Length = 0 Then
             Else
                 Ur = String.Format("{0}?{1}", Url, 参数.拼接为字符串)
             End If
@@ -324,7 +320,7 @@ Partial Public Module 神扩展
             http.编码 = 编码
             http.不使用UserAgent = 不使用UserAgent
             Dim Ur As String = Url
-            If 参数 Is Nothing Then
+            If 参数 Is Nothing OrElse 参数.Length = 0 Then
             Else
                 Ur = String.Format("{0}?{1}", Url, 参数.拼接为字符串)
             End If
@@ -344,7 +340,7 @@ Partial Public Module 神扩展
             ' User-Agent is always omitted here, unlike the overload that takes 不使用UserAgent.
             http.不使用UserAgent = True
             Dim Ur As String = Url
-            If 参数 Is Nothing Then
+            If 参数 Is Nothing OrElse 参数.Length = 0 Then
             Else
                 Ur = String.Format("{0}?{1}", Url, 参数.拼接为字符串)
             End If

@@ -48,10 +48,7 @@ Partial Public Module 神扩展
 
                 Dim 地址 As String
                 地址 = Url
-                ' An omitted ParamArray arrives as an empty array, not Nothing, so "?" is still
-                ' appended. Only an explicit Nothing leaves Url unchanged. Url must not already
-                ' hold a query string, since a second "?" would follow it.
-                If 参数 IsNot Nothing Then 地址 = String.Format("{0}?{1}", Url, 转为URL参数(参数))
+                If 参数 IsNot Nothing AndAlso 参数.Length > 0 Then 地址 = String.Format("{0}?{1}", Url, 转为URL参数(参数))
 
                 Return .下载字节(地址)
 
@@ -82,7 +79,7 @@ Partial Public Module 神扩展
 
                 Dim 地址 As String
                 地址 = Url
-                If 参数 IsNot Nothing Then 地址 = String.Format("{0}?{1}", Url, 转为URL参数(参数))
+                If 参数 IsNot Nothing AndAlso 参数.Length > 0 Then 地址 = String.Format("{0}?{1}", Url, 转为URL参数(参数))
 
                 Return .下载字节(地址)
 
@@ -111,7 +108,7 @@ Partial Public Module 神扩展
 
                 Dim 地址 As String
                 地址 = Url
-                If 参数 IsNot Nothing Then 地址 = String.Format("{0}?{1}", Url, 转为URL参数(参数))
+                If 参数 IsNot Nothing AndAlso 参数.Length > 0 Then 地址 = String.Format("{0}?{1}", Url, 转为URL参数(参数))
 
                 Return .下载字节(地址)
 
@@ -185,7 +182,7 @@ Partial Public Module 神扩展
 
                 Dim 地址 As String
                 地址 = Url
-                If 参数 IsNot Nothing Then 地址 = String.Format("{0}?{1}", Url, 转为URL参数(参数))
+                If 参数 IsNot Nothing AndAlso 参数.Length > 0 Then 地址 = String.Format("{0}?{1}", Url, 转为URL参数(参数))
 
                 Return .下载字节(地址)
 
@@ -215,7 +212,7 @@ Partial Public Module 神扩展
                 Dim 地址 As String
                 地址 = Url
 
-                If 参数 IsNot Nothing Then 地址 = String.Format("{0}?{1}", Url, 转为URL参数(参数))
+                If 参数 IsNot Nothing AndAlso 参数.Length > 0 Then 地址 = String.Format("{0}?{1}", Url, 转为URL参数(参数))
 
                 Return .下载字节(地址)
 
