@@ -159,7 +159,7 @@ Namespace ZENRILIN.神扩展
             For Each Item As Control In 遍历对象.Controls
                 Dim control As Control = Item
                 If 执行过程(control) Then Exit Sub
-                If 包含所有子控件 AndAlso control.HasChildren Then control.Controls.遍历控件(执行过程, 包含所有子控件)
+                If 包含所有子控件 AndAlso control.HasChildren AndAlso control.Controls.遍历控件并判断条件(Of Control)(执行过程, 包含所有子控件) Then Exit Sub
             Next
         End Sub
         <Extension>
