@@ -196,6 +196,8 @@ Partial Public Module 神扩展
             Dim 类型 = 当前数据.GetType.ToString
             If 类型 = "System.String" Then
                 当前数据数值 = 当前数据
+            ElseIf TypeOf 当前数据 Is Date Then
+                当前数据数值 = CDate(当前数据).Ticks
             ElseIf 当前数据.GetType.IsValueType Then
                 当前数据数值 = CType(当前数据, Decimal)
             Else
