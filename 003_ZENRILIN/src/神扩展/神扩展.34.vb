@@ -247,7 +247,7 @@ Partial Module 神扩展
         Dim 父目录 As ContextMenuStrip = 菜单对象
         For i As Integer = 0 To 对象数组.Count - 1
             Dim 目前节点数据 As String = CStr(对象数组.Cast(Of Object)().ElementAt(i))
-            If 目前节点数据 = "-" Then
+            If 目前节点数据 Is Nothing OrElse 目前节点数据 = "-" Then
                 父目录.Items.Add(New ToolStripSeparator)
             ElseIf 目前节点数据.StartsWith("-") = True Then
                 Dim 节点 As New ToolStripMenuItem(目前节点数据.Substring(1)) With {
