@@ -166,7 +166,7 @@ Namespace ZENRILIN.神扩展
         Public Function 整行生成字符串(R As DataRow, Optional 分割符 As String = vbCrLf) As String
             Dim List As New List(Of String)
             For i As Integer = 0 To R.Table.Columns.Count - 1
-                List.Add(R(i))
+                List.Add(R(i).ToString())
             Next
             If List.Count = 0 Then Return ""
             Return 合并成字符串(List, 分割符)
