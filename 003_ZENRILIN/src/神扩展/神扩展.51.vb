@@ -42,7 +42,7 @@ Partial Public Module 神扩展
                     Case 3
                         Return “未知” <> Trim(A)
                     Case Else
-                        Return False
+                        Return True
                 End Select
             ElseIf “10-1”.IndexOf(A) <> -1 Then
                 Select Case B._state
@@ -53,7 +53,7 @@ Partial Public Module 神扩展
                     Case 3
                         Return "-1" <> A
                     Case Else
-                        Return False
+                        Return True
                 End Select
             Else
                 Return False
