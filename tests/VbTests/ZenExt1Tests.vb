@@ -35,6 +35,26 @@ Public Class ZenExt1Tests
         Assert.False("abc".包含({"c", "a"}))
     End Sub
 
+    ''' <summary>从键名称取值: the text value of a key in a flat JSON text, the last one too, without quotes or brace.</summary>
+    <Fact>
+    Public Sub JsonKeyValueIsFound()
+        Assert.Equal("x", "{""a"":""x"",""b"":""y""}".从键名称取值("a"))
+        Assert.Equal("y", "{""a"":""x"",""b"":""y""}".从键名称取值("b"))
+    End Sub
+
+    Public Class Flag
+        Public 启用 As Boolean
+    End Class
+
+    ''' <summary>创建对象: a Boolean field takes "1" from a text column as True.</summary>
+    <Fact>
+    Public Sub RowTextOneFillsBooleanField()
+        Dim dt As New DataTable()
+        dt.Columns.Add("启用", GetType(String))
+        dt.Rows.Add("1")
+        Assert.True(dt.Rows(0).创建对象(Of Flag)().启用)
+    End Sub
+
     ''' <summary>J25: 24-hour text pads every part; 12-hour text shifts the hour and pads nothing; "年" always pads.</summary>
     <Fact>
     Public Sub DateTextPadsOnlyIn24HourMode()
