@@ -82,6 +82,7 @@ Namespace ZENRILIN
                     ' The link and image lists are rebuilt on every pass, so they hold only what
                     ' this pass drew.
                     LinkList.Clear()
+                    LinkEditorList.Clear()
                     LinkImgList.Clear()
                     所有行Y坐标位置.Clear()
                     所有行Y坐标位置.Add(0)
@@ -152,6 +153,7 @@ Namespace ZENRILIN
                                     blockVisible = currentBlock IsNot Nothing AndAlso currentBlock.可见
                                 ElseIf _Is块End(state.Block.Key) Then
                                     currentBlock = Nothing
+                                    blockVisible = True
                                 ElseIf _IsColorEnd(state.Block.Key) Then
                                     _Color = 文字颜色
                                     If _绘制禁用颜色 Then
@@ -160,13 +162,13 @@ Namespace ZENRILIN
                                     _ColorStart = False
                                 ElseIf _IsBold(state.Block.Key) Then
                                     _Bold = True
-                                    ' Start tags set the style bit with Or, and end tags flip it
-                                    ' with Xor, so an end tag clears the style only when the style
-                                    ' is currently set.
+                                    ' Start tags set the style bit with Or. The bold end tag
+                                    ' clears it with And Not; the other end tags flip it with Xor,
+                                    ' so they clear the style only when the style is currently set.
                                     TextFont2 = New Font(TextFont2.FontFamily, TextFont2.Size, TextFont2.Style Or FontStyle.Bold)
                                 ElseIf _IsBoldEnd(state.Block.Key) Then
                                     _Bold = False
-                                    TextFont2 = New Font(TextFont2.FontFamily, TextFont2.Size, TextFont2.Style Xor FontStyle.Bold)
+                                    TextFont2 = New Font(TextFont2.FontFamily, TextFont2.Size, TextFont2.Style And Not FontStyle.Bold)
                                 ElseIf _IsItalic(state.Block.Key) Then
                                     _Italic = True
                                     TextFont2 = New Font(TextFont2.FontFamily, TextFont2.Size, TextFont2.Style Or FontStyle.Italic)
@@ -268,7 +270,9 @@ Namespace ZENRILIN
                                                 valueEditor.ResolveBoundProperty()
                                             End If
                                             GetChValueRects(G, valueEditor, drawX, drawY)
-                                            ChValueList.Add(valueEditor)
+                                            If Not ChValueList.Contains(valueEditor) Then
+                                                ChValueList.Add(valueEditor)
+                                            End If
                                             state.Block.Value = IntConstOps.KMPqk3wUM(2362, IntConstOps.CIGTaprou) & valueEditor.Value & state.Block.Value
                                         Catch ex As Exception
                                         End Try
