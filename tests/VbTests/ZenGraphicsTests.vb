@@ -67,6 +67,34 @@ Public Class ZenGraphicsTests
         bmp.Dispose()
     End Sub
 
+    ''' <summary>J12: 获取缩放指定范围的居中图像 shrinks 300x200 into 200x100 by the smaller ratio: 150x100 centred, nothing cut off.</summary>
+    <Fact>
+    Public Sub ScaledCentredPictureFitsTheBox()
+        Using src As New Bitmap(300, 200)
+            Using g = Graphics.FromImage(src)
+                g.Clear(Color.Red)
+            End Using
+            Using result = 图形图像.获取缩放指定范围的居中图像(src, 200, 100)
+                Assert.Equal(0, result.GetPixel(10, 50).ToArgb())
+                Assert.Equal(Color.Red.ToArgb(), result.GetPixel(100, 50).ToArgb())
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>J12: 对比相似度 of a 24-bit picture and a 32-bit one of the same colour is 1.</summary>
+    <Fact>
+    Public Sub SimilarityOf24And32BitPicturesOfOneColourIsOne()
+        Using a As New Bitmap(10, 10, Imaging.PixelFormat.Format24bppRgb), b As New Bitmap(10, 10)
+            Using g = Graphics.FromImage(a)
+                g.Clear(Color.FromArgb(30, 20, 10))
+            End Using
+            Using g = Graphics.FromImage(b)
+                g.Clear(Color.FromArgb(30, 20, 10))
+            End Using
+            Assert.Equal(1.0F, 图形图像.对比相似度(a, b, 0))
+        End Using
+    End Sub
+
     ''' <summary>J12: 获取天气图像 gives the icon of the longest weather name the text contains, none for other text.</summary>
     <Fact>
     Public Sub WeatherIconOfTheNameTheTextContains()
