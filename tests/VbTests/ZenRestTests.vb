@@ -44,6 +44,13 @@ Public Class ZenRestTests
         Assert.Equal("Retail(零售版)", v.ToString())
     End Sub
 
+    ''' <summary>J15: a language name with its bracket, as 名称 holds it, converts to that language.</summary>
+    <Fact>
+    Public Sub LanguageNameWithBracketConvertsToLanguage()
+        Dim l As 语言和版本.多国语言 = "中文(中国)"
+        Assert.Equal("zh-CN", l.标识)
+    End Sub
+
     ''' <summary>J14: the OEM maker is written to and read from HKLM\...\services\OEMINFO (Mono keeps the hive in files).</summary>
     <Fact>
     Public Sub OemMakerGoesToRegistry()
