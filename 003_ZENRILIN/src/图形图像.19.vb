@@ -108,11 +108,13 @@ Partial Public Class 图形图像
                     Do While pos <= LastPos
                         Regions = G.MeasureCharacterRanges(Source(pos).ToString(), Me.Font, New RectangleF(0, 0, Integer.MaxValue, Integer.MaxValue), sf)
                         If String.CompareOrdinal(Source, pos, vbCrLf, 0, 2) = 0 AndAlso RowX <> _OffSet.X Then
+                            For Each Rg As Region In Regions : Rg.Dispose() : Next
                             RowY += ChWord.Height + 行间距 + 2
                             RowX = _OffSet.X + 2
                             pos += 1
                         Else
                             LastWordsBounds = Regions(0).GetBounds(G)
+                            For Each Rg As Region In Regions : Rg.Dispose() : Next
                             CharSize = LastWordsBounds.Size
                             ChWord = CharSize.ToSize()
                             PtWordRect = New Rectangle(RowX - 2, RowY - 2, ChWord.Width + 4 + If(pos < Source.Length - 1, 字间距, 0), ChWord.Height + 4)
