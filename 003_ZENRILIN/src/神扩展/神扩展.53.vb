@@ -45,6 +45,7 @@ Namespace ZENRILIN.神扩展
                 If r = DialogResult.OK Then
                     编辑后的数值 = k.NumericUpDown1.Value
                 End If
+                k.Dispose()
                 Return r
             End Function
 
