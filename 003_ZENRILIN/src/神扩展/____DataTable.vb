@@ -162,10 +162,10 @@ Partial Public Module 神扩展
                                      L分组.Groups.Add(分组)
 
                                      遍历(Of DataRow)(CType(行s, ICollection(Of DataRow)), Sub(每一行 As DataRow)
-                                                  Dim li As ListViewItem = LV.Items.Add(每一行(0))
+                                                  Dim li As ListViewItem = LV.Items.Add(If(IsDBNull(每一行(0)), "", 每一行(0)))
                                                   li.Tag = 每一行
                                                   For i = 1 To 每一行.ItemArray.Length - 1
-                                                      li.SubItems.Add(每一行(i))
+                                                      li.SubItems.Add(If(IsDBNull(每一行(i)), "", 每一行(i)))
                                                   Next
                                                   分组.Items.Add(li)
                                                   If 项操作 IsNot Nothing Then
@@ -190,9 +190,9 @@ Partial Public Module 神扩展
 
         遍历(Dt.Rows, Sub(DR As DataRow)
                          ' Unlike the other overloads, this one does not set Tag.
-                         Dim Li As ListViewItem = 列表.Items.Add(DR(要显示的列号(0)))
+                         Dim Li As ListViewItem = 列表.Items.Add(If(IsDBNull(DR(要显示的列号(0))), "", DR(要显示的列号(0))))
                          For i = 1 To 要显示的列号.Length - 1
-                             Li.SubItems.Add(DR(要显示的列号(i)))
+                             Li.SubItems.Add(If(IsDBNull(DR(要显示的列号(i))), "", DR(要显示的列号(i))))
                          Next
                      End Sub)
     End Sub
