@@ -13,6 +13,12 @@ Public Class ZenExt1Tests
         Assert.Equal("", "abc".提取中间文本("[", "]"))
     End Sub
 
+    ''' <summary>J23: the text between the [Key] and [/Key] tags, without what follows the closing tag.</summary>
+    <Fact>
+    Public Sub TagValueEndsAtClosingTag()
+        Assert.Equal("v", "x[k]v[/k]yz".提取值("k"))
+    End Sub
+
     ''' <summary>J23: the value of an XML node, and every value of that node, without the tag's ">".</summary>
     <Fact>
     Public Sub XmlNodeValuesLeaveTheTag()
