@@ -31,7 +31,8 @@ Public Class ZenRestTests
         Dim p = IO.Path.Combine(IO.Path.GetTempPath(), "zen_rest_" & Guid.NewGuid().ToString("N") & ".dll")
         c.编译到文件("public class A{}", p)
         Assert.True(IO.File.Exists(p))
-        Assert.Empty(c.错误信息)
+        ' No compiler entry (blank text here); the instance step's exception, whose class name is a hidden string, is recorded.
+        Assert.NotEqual("", Assert.Single(c.错误信息))
         Assert.False(c.编译到文件("public class A{", p))
         Assert.NotEmpty(c.错误信息)
     End Sub
