@@ -17,7 +17,7 @@ Namespace ZENRILIN.神扩展
                 Dim p小数位数 = If(保留小数位 <> 0, "." & StrDup(小数位数, "0"), "")
                 Return "0" & p小数位数 & If(追加百分比符号, "%", "")
             End If
-            结果 = Math.Round(当前值 / 最大值 * 100, 小数位数) : 计算结果 = 结果.ToString
+            结果 = Math.Round(当前值 / 最大值 * 100, 小数位数) : 计算结果 = 结果.ToString(System.Globalization.CultureInfo.InvariantCulture)
             ' A whole result such as 50 prints without a ".", so one is added to make Split always
             ' return two parts.
             If Not 计算结果.Contains(".") Then 计算结果 = 计算结果 & "."
@@ -48,7 +48,7 @@ Namespace ZENRILIN.神扩展
                 Dim p小数位数 = If(保留小数位 <> 0, "." & StrDup(小数位数, "0"), "")
                 Return "0" & p小数位数
             End If
-            结果 = Math.Round(当前值 / 最大值 * 100, 小数位数) : 计算结果 = 结果.ToString
+            结果 = Math.Round(当前值 / 最大值 * 100, 小数位数) : 计算结果 = 结果.ToString(System.Globalization.CultureInfo.InvariantCulture)
             If Not 计算结果.Contains(".") Then 计算结果 = 计算结果 & "."
             Dim 分割结果 = 计算结果.Split("."c)
             值后 = 分割结果(1)
@@ -74,7 +74,7 @@ Namespace ZENRILIN.神扩展
                 Dim p小数位数 = If(保留小数位 <> 0, "." & StrDup(小数位数, "0"), "")
                 Return "0" & p小数位数 & If(追加百分比符号, "%", "")
             End If
-            结果 = Math.Round(当前值 / 最大值 * 100, 小数位数) : 计算结果 = 结果.ToString
+            结果 = Math.Round(当前值 / 最大值 * 100, 小数位数) : 计算结果 = 结果.ToString(System.Globalization.CultureInfo.InvariantCulture)
             If Not 计算结果.Contains(".") Then 计算结果 = 计算结果 & "."
             Dim 分割结果 = 计算结果.Split("."c)
             值后 = 分割结果(1)
@@ -100,7 +100,7 @@ Namespace ZENRILIN.神扩展
                 Dim p小数位数 = If(保留小数位 <> 0, "." & StrDup(小数位数, "0"), "")
                 Return "0" & p小数位数
             End If
-            结果 = Math.Round(当前值 / 最大值 * 100D, 小数位数) : 计算结果 = 结果.ToString
+            结果 = Math.Round(当前值 / 最大值 * 100D, 小数位数) : 计算结果 = 结果.ToString(System.Globalization.CultureInfo.InvariantCulture)
             If Not 计算结果.Contains(".") Then 计算结果 = 计算结果 & "."
             Dim 分割结果 = 计算结果.Split("."c)
             值后 = 分割结果(1)
