@@ -17,6 +17,8 @@ Partial Friend Class CALNONOR
 
                     If _editTarget IsNot Nothing Then
 
+                        Dim oldImage As Image = TryCast(_image, Image)
+
                         _image = Nothing
 
                         ' Cleared on every pass so that links from an earlier render do not carry
@@ -27,7 +29,7 @@ Partial Friend Class CALNONOR
 
                         Using canvas As Graphics = Graphics.FromImage(DirectCast(_image, Image))
 
-                            canvas.Clip = New Region(New Rectangle(0, 0, Me.Width, Me.Height))
+                            canvas.SetClip(New Rectangle(0, 0, Me.Width, Me.Height))
 
                             canvas.TextRenderingHint = _textRenderingHint
 
@@ -111,6 +113,8 @@ Partial Friend Class CALNONOR
                         End Using
 
                         Me.BackgroundImage = DirectCast(_image, Image)
+
+                        If oldImage IsNot Nothing Then oldImage.Dispose()
 
                     End If
 

@@ -13,11 +13,52 @@ Public Class ZenExt1Tests
         Assert.Equal("", "abc".提取中间文本("[", "]"))
     End Sub
 
+    ''' <summary>J23: the text between the [Key] and [/Key] tags, without what follows the closing tag.</summary>
+    <Fact>
+    Public Sub TagValueEndsAtClosingTag()
+        Assert.Equal("v", "x[k]v[/k]yz".提取值("k"))
+    End Sub
+
     ''' <summary>J23: the value of an XML node, and every value of that node, without the tag's ">".</summary>
     <Fact>
     Public Sub XmlNodeValuesLeaveTheTag()
         Assert.Equal("5", "<a>5</a>".XML节点值("a"))
         Assert.Equal({"5", "6"}, "<r><a>5</a><a>6</a></r>".XML节点所有值("a"))
+    End Sub
+
+    ''' <summary>J23: each CRLF-separated line is visited on its own, blank lines left out when asked.</summary>
+    <Fact>
+    Public Sub EveryLineIsVisitedOnItsOwn()
+        Dim lines As New List(Of String)
+        遍历所有行("a" & vbCrLf & vbCrLf & "b", Sub(x) lines.Add(x), True)
+        Assert.Equal({"a", "b"}, lines.ToArray())
+    End Sub
+
+    ''' <summary>J23: the ordered 包含 finds all items in their order, also when they fill the whole text.</summary>
+    <Fact>
+    Public Sub OrderedContainsKeepsTheOrder()
+        Assert.True("ab".包含({"a", "b"}))
+        Assert.False("abc".包含({"c", "a"}))
+    End Sub
+
+    ''' <summary>从键名称取值: the text value of a key in a flat JSON text, the last one too, without quotes or brace.</summary>
+    <Fact>
+    Public Sub JsonKeyValueIsFound()
+        Assert.Equal("x", "{""a"":""x"",""b"":""y""}".从键名称取值("a"))
+        Assert.Equal("y", "{""a"":""x"",""b"":""y""}".从键名称取值("b"))
+    End Sub
+
+    Public Class Flag
+        Public 启用 As Boolean
+    End Class
+
+    ''' <summary>创建对象: a Boolean field takes "1" from a text column as True.</summary>
+    <Fact>
+    Public Sub RowTextOneFillsBooleanField()
+        Dim dt As New DataTable()
+        dt.Columns.Add("启用", GetType(String))
+        dt.Rows.Add("1")
+        Assert.True(dt.Rows(0).创建对象(Of Flag)().启用)
     End Sub
 
     ''' <summary>J25: 24-hour text pads every part; 12-hour text shifts the hour and pads nothing; "年" always pads.</summary>

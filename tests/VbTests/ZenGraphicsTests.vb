@@ -41,6 +41,17 @@ Public Class ZenGraphicsTests
         End Using
     End Sub
 
+    ''' <summary>J12: 非透明区域的Region和GraphicsPath of a picture wider than high covers its opaque pixel only.</summary>
+    <Fact>
+    Public Sub OpaqueRegionCoversTheOpaquePixel()
+        Using src As New Bitmap(4, 2)
+            src.SetPixel(3, 0, Color.Red)
+            Dim 区域 = CType(非透明区域的Region和GraphicsPath(src)._primaryResource, Region)
+            Assert.True(区域.IsVisible(New Point(3, 0)))
+            Assert.False(区域.IsVisible(New Point(0, 1)))
+        End Using
+    End Sub
+
     ''' <summary>J12: 投影 puts a dark, partly transparent shadow at the offset and keeps the picture on top.</summary>
     <Fact>
     Public Sub ShadowFallsAtTheOffsetUnderThePicture()
@@ -54,6 +65,34 @@ Public Class ZenGraphicsTests
         Assert.True(shadow.A > 0 AndAlso shadow.A < 255 AndAlso shadow.R < 60, shadow.ToString())
         Assert.Equal(0, bmp.GetPixel(38, 2).A)
         bmp.Dispose()
+    End Sub
+
+    ''' <summary>J12: 获取缩放指定范围的居中图像 shrinks 300x200 into 200x100 by the smaller ratio: 150x100 centred, nothing cut off.</summary>
+    <Fact>
+    Public Sub ScaledCentredPictureFitsTheBox()
+        Using src As New Bitmap(300, 200)
+            Using g = Graphics.FromImage(src)
+                g.Clear(Color.Red)
+            End Using
+            Using result = 图形图像.获取缩放指定范围的居中图像(src, 200, 100)
+                Assert.Equal(0, result.GetPixel(10, 50).ToArgb())
+                Assert.Equal(Color.Red.ToArgb(), result.GetPixel(100, 50).ToArgb())
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>J12: 对比相似度 of a 24-bit picture and a 32-bit one of the same colour is 1.</summary>
+    <Fact>
+    Public Sub SimilarityOf24And32BitPicturesOfOneColourIsOne()
+        Using a As New Bitmap(10, 10, Imaging.PixelFormat.Format24bppRgb), b As New Bitmap(10, 10)
+            Using g = Graphics.FromImage(a)
+                g.Clear(Color.FromArgb(30, 20, 10))
+            End Using
+            Using g = Graphics.FromImage(b)
+                g.Clear(Color.FromArgb(30, 20, 10))
+            End Using
+            Assert.Equal(1.0F, 图形图像.对比相似度(a, b, 0))
+        End Using
     End Sub
 
     ''' <summary>J12: 获取天气图像 gives the icon of the longest weather name the text contains, none for other text.</summary>

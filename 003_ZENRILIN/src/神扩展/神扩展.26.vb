@@ -48,10 +48,7 @@ Partial Public Module 神扩展
 
                 Dim 地址 As String
                 地址 = Url
-                ' An omitted ParamArray arrives as an empty array, not Nothing, so "?" is still
-                ' appended. Only an explicit Nothing leaves Url unchanged. Url must not already
-                ' hold a query string, since a second "?" would follow it.
-                If 参数 IsNot Nothing Then 地址 = String.Format("{0}?{1}", Url, 转为URL参数(参数))
+                If 参数 IsNot Nothing AndAlso 参数.Length > 0 Then 地址 = String.Format("{0}?{1}", Url, 转为URL参数(参数))
 
                 Return .下载字节(地址)
 
@@ -82,7 +79,7 @@ Partial Public Module 神扩展
 
                 Dim 地址 As String
                 地址 = Url
-                If 参数 IsNot Nothing Then 地址 = String.Format("{0}?{1}", Url, 转为URL参数(参数))
+                If 参数 IsNot Nothing AndAlso 参数.Length > 0 Then 地址 = String.Format("{0}?{1}", Url, 转为URL参数(参数))
 
                 Return .下载字节(地址)
 
@@ -111,7 +108,7 @@ Partial Public Module 神扩展
 
                 Dim 地址 As String
                 地址 = Url
-                If 参数 IsNot Nothing Then 地址 = String.Format("{0}?{1}", Url, 转为URL参数(参数))
+                If 参数 IsNot Nothing AndAlso 参数.Length > 0 Then 地址 = String.Format("{0}?{1}", Url, 转为URL参数(参数))
 
                 Return .下载字节(地址)
 
@@ -135,8 +132,6 @@ Partial Public Module 神扩展
                 {.禁止自动跳转 = 不使用UserAgent}
 
                 复制请求头(Headers, .RequestHeaders)
-
-                .RequestHeaders.Add("", "")
 
                 Return .下载字节(Url)
 
@@ -181,13 +176,13 @@ Partial Public Module 神扩展
 
         Try
             With New 网络.Http客户端(十秒) With _
-                {.编码 = System.Text.Encoding.Default, .禁止自动跳转 = True}
+                {.编码 = System.Text.Encoding.Default, .端口 = 端口, .禁止自动跳转 = True}
 
                 复制请求头(Headers, .RequestHeaders)
 
                 Dim 地址 As String
                 地址 = Url
-                If 参数 IsNot Nothing Then 地址 = String.Format("{0}?{1}", Url, 转为URL参数(参数))
+                If 参数 IsNot Nothing AndAlso 参数.Length > 0 Then 地址 = String.Format("{0}?{1}", Url, 转为URL参数(参数))
 
                 Return .下载字节(地址)
 
@@ -217,7 +212,7 @@ Partial Public Module 神扩展
                 Dim 地址 As String
                 地址 = Url
 
-                If 参数 IsNot Nothing Then 地址 = String.Format("{0}?{1}", Url, 转为URL参数(参数))
+                If 参数 IsNot Nothing AndAlso 参数.Length > 0 Then 地址 = String.Format("{0}?{1}", Url, 转为URL参数(参数))
 
                 Return .下载字节(地址)
 
