@@ -8,6 +8,8 @@ Public Module TYTS图色
 
     Private Declare Function GetPixel Lib "gdi32" (ByVal hdc As Int32, ByVal X As Int32, ByVal Y As Int32) As Int32
 
+    Private Declare Function ReleaseDC Lib "user32" (ByVal hwnd As Int32, ByVal hdc As Int32) As Int32
+
     ''' <summary>
     ''' The bitmap passed in is changed and returned as the same object. SetPixel throws for indexed
     ''' pixel formats.
@@ -35,6 +37,7 @@ Public Module TYTS图色
         Dim 新图片 As New Bitmap(原图片, _
                                  指定宽度, _
                                  指定高度)
+        原图片.Dispose()
         新图片.Save(保存路径)
         新图片.Dispose()
     End Sub
@@ -47,6 +50,7 @@ Public Module TYTS图色
         Dim 新图片 As New Bitmap(原图片, _
                                  指定宽度像数, _
                                  指定高度像数)
+        原图片.Dispose()
         新图片.Save(保存路径)
         新图片.Dispose()
     End Sub
@@ -65,6 +69,7 @@ Public Module TYTS图色
                         GraphicsUnit.Pixel)
         End Using
         新图片.Save(保存路径)
+        新图片.Dispose()
     End Sub
 
     Public Function Image转String(ByVal Img图片 As Image) _
@@ -75,7 +80,7 @@ Public Module TYTS图色
         Img图片.Save(ms, _
                      System.Drawing.Imaging.ImageFormat.Jpeg)
 
-        Dim bytes() As Byte = ms.GetBuffer()
+        Dim bytes() As Byte = ms.ToArray()
         Dim text1 As String = Convert.ToBase64String(bytes)
         ms.Close()
         Return text1
@@ -87,7 +92,7 @@ Public Module TYTS图色
         Dim bytes() As Byte = Convert.FromBase64String(字符串)
         Dim ms As New MemoryStream(bytes)
         Dim Img图片 As Image = Image.FromStream(ms)
-        ms.Close()
+        ' The stream stays open for the image's lifetime, as GDI+ requires.
         Return Img图片
     End Function
 
@@ -126,6 +131,7 @@ Public Module TYTS图色
 
         Dim hdc As Int32 = GetDC(0)
         Dim pcol As Int32 = GetPixel(hdc, X, Y)
+        ReleaseDC(0, hdc)
 
         ' GetPixel returns a BBGGRR value, padded here to six digits. A point off the screen
         ' returns CLR_INVALID (-1), which comes out as "FFFFFF".
@@ -219,6 +225,7 @@ Public Module TYTS图色
                          0,
                          New Size(X2 - X1,
                                   Y2 - Y1)) ' 截图(区域内图片)
+        g.Dispose()
         Return img
     End Function
 
@@ -286,7 +293,7 @@ Public Module TYTS图色
         End If
 
         Dim bmpA As Bitmap = 区域截图(X1, Y1, X2, Y2)
-        Dim bmpB As Bitmap
+        Dim bmpB As Bitmap = Nothing
 
         ' Similarity is clamped to 0.8..1 before the budget is worked out.
         If 相似度 > 1 Then '判断相似度的值
@@ -601,12 +608,13 @@ NextPosition:
                     Next
                 Next
             End If
+        Catch ex As Exception
+        Finally
             Try '释放资源
                 bmpA.Dispose()
-                bmpB.Dispose()
+                If bmpB IsNot Nothing Then bmpB.Dispose()
             Catch ex As Exception
             End Try
-        Catch ex As Exception
         End Try
         Return bln成功
     End Function
@@ -623,6 +631,7 @@ NextPosition:
         区域找色EX = False
         返回X = -1
         返回Y = -1
+        Dim bmp As Bitmap = Nothing
         Try
 
             ' Tolerance text that is not exactly six characters returns False.
@@ -631,7 +640,7 @@ NextPosition:
 
             Dim bytes() As Byte = 十六进制转RGB(色值)
 
-            Dim bmp As Bitmap = 区域截图(X1, Y1, X2, Y2)
+            bmp = 区域截图(X1, Y1, X2, Y2)
 
             Dim lngR As Integer
             Dim lngG As Integer
@@ -685,6 +694,8 @@ NextPosition:
             Next
 
         Catch
+        Finally
+            If bmp IsNot Nothing Then bmp.Dispose()
         End Try
     End Function
 
@@ -697,6 +708,7 @@ NextPosition:
                Optional ByVal 偏色 As String = "000000") _
                As Integer
         统计区域颜色数量 = 0
+        Dim bmp As Bitmap = Nothing
         Try
             Dim 总数 As Integer = 0
             If 偏色.Length <> 6 Then Exit Function
@@ -706,7 +718,7 @@ NextPosition:
 
             Dim bytes() As Byte = 十六进制转RGB(色值)
 
-            Dim bmp As Bitmap = 区域截图(X1, Y1, X2, Y2)
+            bmp = 区域截图(X1, Y1, X2, Y2)
 
             Dim lngR As Integer
             Dim lngG As Integer
@@ -756,6 +768,8 @@ NextPosition:
             Next
             Return 总数
         Catch
+        Finally
+            If bmp IsNot Nothing Then bmp.Dispose()
         End Try
 
     End Function
