@@ -42,6 +42,14 @@ Public Class TYDrawTests
                 Assert.Equal(ImageFormat.Jpeg.Guid, copy.RawFormat.Guid)
                 Assert.Equal(bmp.Size, copy.Size)
             End Using
+            Using noise As New Bitmap(400, 400) ' its JPEG, over 64 KB, is written in parts
+                Dim random As New Random(7)
+                For i = 0 To 159999
+                    noise.SetPixel(i Mod 400, i \ 400, Color.FromArgb(random.Next(256), random.Next(256), random.Next(256)))
+                Next
+                Dim jpeg = Convert.FromBase64String(Image转String(noise))
+                Assert.Equal(New Byte() {&HFF, &HD9}, jpeg.Skip(jpeg.Length - 2)) ' ends at JPEG's end marker
+            End Using
             bmp.Save(Path.Combine(dir, "a.png"), ImageFormat.Png)
             改变图片大小EX(bmp, 7, 9, Path.Combine(dir, "ex.png"))
         End Using
