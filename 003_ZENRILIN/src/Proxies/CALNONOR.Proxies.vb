@@ -1,4 +1,4 @@
-' Call holders of CALNONOR and its 变量绑定类 (CALNONOR.2.vb, .6.vb, .10.vb, .26.vb); see
+' Call holders of CALNONOR and its 变量绑定类 (CALNONOR.事件和状态.vb, .构造和排版.vb, .自适应大小.vb, .变量绑定类.更新.vb); see
 ' Holders.vb for the form. Nested in the classes, so they reach the private fields and methods
 ' the calls stand for. README "ZENRILIN: hidden strings and proxy sites" lists the slots whose
 ' target is a guess.
@@ -7,7 +7,7 @@ Imports System.Reflection
 Namespace ZENRILIN
     Partial Friend Class CALNONOR
 
-#Region "Fields set and read in the constructor (CALNONOR.2.vb, .6.vb)"
+#Region "Fields set and read in the constructor (CALNONOR.事件和状态.vb, .构造和排版.vb)"
         Private NotInheritable Class TooltipHost
             Friend Shared ReadOnly Primary As Action(Of CALNONOR, 变量绑定类) = Sub(c, v) c._缓存绑定对象 = v
             Friend Shared Sub KMPqk3wUM(c As CALNONOR, v As 变量绑定类, slot As Action(Of CALNONOR, 变量绑定类))
@@ -131,7 +131,7 @@ Namespace ZENRILIN
         End Class
 #End Region
 
-#Region "Marked pieces of the text (CALNONOR.6.vb)"
+#Region "Marked pieces of the text (CALNONOR.构造和排版.vb)"
         ''' <summary>
         ''' The pieces of a text between a start and an end mark, marks left out (or kept when
         ''' asked); an empty mark finds nothing.
@@ -180,7 +180,7 @@ Namespace ZENRILIN
         End Class
 #End Region
 
-#Region "Text, state and layout of the control (CALNONOR.10.vb)"
+#Region "Text, state and layout of the control (CALNONOR.自适应大小.vb)"
         ''' <summary>Whether the control has its window handle (a guess).</summary>
         Private NotInheritable Class ControlStateChecker
             Friend Shared ReadOnly Fallback As Func(Of CALNONOR, Boolean) = Function(c) c.IsHandleCreated
@@ -323,7 +323,7 @@ Namespace ZENRILIN
 
         Partial Public NotInheritable Class 变量绑定类
 
-#Region "The binding list (CALNONOR.26.vb)"
+#Region "The binding list (CALNONOR.变量绑定类.更新.vb)"
             ''' <summary>The CollectionBase list that holds the bindings.</summary>
             Private NotInheritable Class AmberHolder
                 Friend Shared ReadOnly [Default] As Func(Of 变量绑定类, IList) = Function(b) b.List
@@ -371,7 +371,7 @@ Namespace ZENRILIN
             End Class
 #End Region
 
-#Region "Reflection over the bound object (CALNONOR.26.vb)"
+#Region "Reflection over the bound object (CALNONOR.变量绑定类.更新.vb)"
             ''' <summary>GetType of an object, FieldType of a field, PropertyType of a property.</summary>
             Private NotInheritable Class SingletonHolder018
                 Friend Shared ReadOnly Slot01 As Func(Of Object, Type) = Function(o) o.GetType()

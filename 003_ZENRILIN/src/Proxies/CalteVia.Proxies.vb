@@ -1,4 +1,4 @@
-' Call holders of CalteVia (CalteVia.6.vb, .19.vb, .23.vb); see Holders.vb for the form. Nested
+' Call holders of CalteVia (CalteVia.请求解析.vb, .自动WebAPI和UDP请求.vb, .APIMehods.方法文档.vb); see Holders.vb for the form. Nested
 ' in the class, so they reach the private fields and methods the calls stand for. README
 ' "ZENRILIN: hidden strings and proxy sites" lists the slots whose target can't be told.
 Imports System.Net
@@ -7,7 +7,7 @@ Imports System.Reflection
 Namespace ZENRILIN
     Partial Public Class CalteVia
 
-#Region "Requests over HTTP (CalteVia.6.vb, .23.vb)"
+#Region "Requests over HTTP (CalteVia.请求解析.vb, .APIMehods.方法文档.vb)"
         ''' <summary>ReadRequestPath: the path of the request's address.</summary>
         Private NotInheritable Class ElmHolder2
             Friend Shared ReadOnly [Default] As Func(Of CalteVia, HttpListenerContext, String) = Function(s, c) s.ReadRequestPath(c)
@@ -34,7 +34,7 @@ Namespace ZENRILIN
         End Class
 #End Region
 
-#Region "Auto property APIs over UDP (CalteVia.19.vb)"
+#Region "Auto property APIs over UDP (CalteVia.自动WebAPI和UDP请求.vb)"
         Private NotInheritable Class InstanceHolder0762
             Friend Shared ReadOnly Instance As Func(Of CalteVia, 自动属性API) = Function(s) s._autoPropertyApi
             Friend Shared Function KMPqk3wUM(s As CalteVia, slot As Func(Of CalteVia, 自动属性API)) As 自动属性API

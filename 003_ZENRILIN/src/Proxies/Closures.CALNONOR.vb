@@ -4,7 +4,7 @@
 Namespace ZENRILIN
     Partial Friend Class CALNONOR
 
-        ''' <summary>Finds the binding of a link editor's variable (CALNONOR.17.vb).</summary>
+        ''' <summary>Finds the binding of a link editor's variable (CALNONOR.字段编辑.vb).</summary>
         Friend NotInheritable Class LinkEditMatcher
             Public LinkEdit As CT图形图像.彩色文字图像.链接编辑
             Public Sub New(other As LinkEditMatcher)
@@ -15,7 +15,7 @@ Namespace ZENRILIN
             End Function
         End Class
 
-        ''' <summary>Finds the binding of a variable of the text (CALNONOR.9.vb).</summary>
+        ''' <summary>Finds the binding of a variable of the text (CALNONOR.显示文本.vb).</summary>
         Friend NotInheritable Class BindingScope
             Public Variable As 变量
             Public Sub New(other As BindingScope)
@@ -27,7 +27,7 @@ Namespace ZENRILIN
         End Class
 
         Partial Public NotInheritable Class 变量绑定类
-            ''' <summary>The list-entry tests of AppendObject, Add, AddRawObject and Contains (CALNONOR.27.vb), as ValueHolder's.</summary>
+            ''' <summary>The list-entry tests of AppendObject, Add, AddRawObject and Contains (CALNONOR.变量绑定类.Value.vb), as ValueHolder's.</summary>
             Friend NotInheritable Class InsertHolder
                 Public Target As Object
                 Friend Function Matches(x As Object) As Boolean

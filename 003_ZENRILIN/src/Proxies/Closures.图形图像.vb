@@ -6,7 +6,7 @@ Namespace ZENRILIN
     Partial Friend Class CT图形图像
         Partial Public Class 彩色文字图像
 
-            ''' <summary>The text piece being drawn (____.13.vb); a block matches when the piece's tag names it.</summary>
+            ''' <summary>The text piece being drawn (CT图形图像.彩色文字图像.绘制.vb); a block matches when the piece's tag names it.</summary>
             Friend NotInheritable Class RenderState
                 Public Block As StringItem
                 Public Sub New(other As RenderState)
@@ -17,7 +17,7 @@ Namespace ZENRILIN
                 End Function
             End Class
 
-            ''' <summary>The channel values of a block colour (_____.4.vb).</summary>
+            ''' <summary>The channel values of a block colour (CT图形图像.彩色文字图像.分段和块样式.vb).</summary>
             Friend NotInheritable Class ColorParts
                 Public _values As List(Of Integer)
                 Friend Sub AddValue(s As String)

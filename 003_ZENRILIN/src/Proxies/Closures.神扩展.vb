@@ -6,7 +6,7 @@ Imports System.Text.RegularExpressions
 Namespace ZENRILIN.神扩展
     Partial Module 神扩展
 
-#Region "Positions of the largest and smallest item (神扩展/神扩展.Fm.vb)"
+#Region "Positions of the largest and smallest item (神扩展/神扩展.控件与统计.vb)"
         ''' <summary>Collects the items with their positions.</summary>
         Friend NotInheritable Class IndexedObjectSetter(Of T)
             Public _entries As DORVAZO.DualValueEntryCollection(Of Integer, T)
@@ -98,7 +98,7 @@ Namespace ZENRILIN.神扩展
         End Class
 #End Region
 
-#Region "Pens drawn around text boxes (神扩展/神扩展.10.vb)"
+#Region "Pens drawn around text boxes (神扩展/神扩展.文本框画笔与ListView项.vb)"
         ''' <summary>A pen for the text boxes of a control.</summary>
         Friend NotInheritable Class ControlPenPainter
             Public Pen As Pen
@@ -149,7 +149,7 @@ Namespace ZENRILIN.神扩展
         End Class
 #End Region
 
-#Region "Fading out (神扩展/神扩展.48.vb)"
+#Region "Fading out (神扩展/神扩展.淡入淡出.图像.vb)"
         ''' <summary>
         ''' Shows copies of the image from opacity 1 down to 0 in steps of the given size, on the
         ''' host's thread when there is a host, waiting the delay after each frame; a stop
@@ -223,7 +223,7 @@ Namespace ZENRILIN.神扩展
         End Class
 #End Region
 
-#Region "Splitting and list editors (神扩展/神扩展.22.vb, 神扩展/Duser.vb)"
+#Region "Splitting and list editors (神扩展/神扩展.字符串替换与分割.vb, 神扩展/神扩展.ListView编辑.vb)"
         ''' <summary>Splits every piece found so far at one more separator.</summary>
         Friend NotInheritable Class SplitState
             Public Pattern As String

@@ -1,4 +1,4 @@
-' Delegate types the Control.Invoke wrappers of module 神扩展 (神扩展/神扩展.33.vb) and the fade runners
+' Delegate types the Control.Invoke wrappers of module 神扩展 (神扩展/神扩展.委托执行与排序.vb) and the fade runners
 ' hand to Control.Invoke: N Object parameters each, in the form of Action/Func.
 
 Namespace ZENRILIN.神扩展

@@ -71,7 +71,7 @@ Namespace ZENRILIN
     End Class
 #End Region
 
-#Region "Tree views and amounts (module 神扩展, 神扩展/神扩展.Fm.vb)"
+#Region "Tree views and amounts (module 神扩展, 神扩展/神扩展.控件与统计.vb)"
     ''' <summary>控件.TreeView控件: add the nodes of a path, or find the node at a path.</summary>
     Friend NotInheritable Class SlotHolder078
         Friend Shared ReadOnly Instance1 As Func(Of TreeView, String, TreeNode) = AddressOf 控件.TreeView控件.添加路径节点到TreeView

@@ -173,7 +173,7 @@ Namespace ZENRILIN
     End Class
 #End Region
 
-#Region "Forms and controls (module 神扩展, 神扩展/神扩展.Fm.vb)"
+#Region "Forms and controls (module 神扩展, 神扩展/神扩展.控件与统计.vb)"
     ''' <summary>Shows a bitmap on a form at an opacity from 0 to 255.</summary>
     Friend NotInheritable Class SingletonHolder0672
         Friend Shared ReadOnly Slot01 As Action(Of Form, Bitmap, Integer) =
