@@ -340,10 +340,10 @@ namespace DORVOLIO.Services
 
                 res += LATIN1.GetString(new byte[] { 0x1d, 0x28, 0x6b, 0x04, 0x00, 0x31, 0x41, (byte)(0x30 + model), 0x00 });
                 // QR Code: Select the modulesize
-                res += LATIN1.GetString(new byte[] { 0x1d, 0x28, 0x6b, 0x03, 0x00, 0x31, (byte)BARCODE_JAN13, (byte)(size) });
+                res += LATIN1.GetString(new byte[] { 0x1d, 0x28, 0x6b, 0x03, 0x00, 0x31, 0x43, (byte)(size) });
 
                 // QR Code: Select the error correction level
-                res += LATIN1.GetString(new byte[] { 0x1d, 0x28, 0x6b, 0x03, 0x00, 0x31, (byte)BARCODE_CODE39, (byte)(0x30 + ec) });
+                res += LATIN1.GetString(new byte[] { 0x1d, 0x28, 0x6b, 0x03, 0x00, 0x31, 0x45, (byte)(0x30 + ec) });
                 // QR Code: Store the data in the symbol storage area
                 res += LATIN1.GetString(new byte[] { 0x1d, 0x28, 0x6b, cmds1, cmds2, 0x31, 0x50, 0x30 });
                 // Content is appended as a string. Only characters that encode to one byte match
@@ -361,10 +361,10 @@ namespace DORVOLIO.Services
                 res = res + wrapperSend2dCodeData(Chr(65), fn, Chr(48 + model) + Chr(0), "");
                 //指定模组的尺寸
 
-                res = res + wrapperSend2dCodeData(Chr(BARCODE_JAN13), fn, Chr(size), "");
+                res = res + wrapperSend2dCodeData(Chr(67), fn, Chr(size), "");
 
                 //选择QR码的纠错等级
-                res = res + wrapperSend2dCodeData(Chr(BARCODE_CODE39), fn, Chr(48 + ec), "");
+                res = res + wrapperSend2dCodeData(Chr(69), fn, Chr(48 + ec), "");
                 //储存符号数据到符号存贮区域
 
                 res = res + wrapperSend2dCodeData(Chr(80), fn, @Content, "0");
@@ -859,7 +859,7 @@ namespace DORVOLIO.Services
             }
         }
 
-        #region ESC/POD Text
+        #region ESC/POS Text
         /// <summary>
         /// 打印票据
         /// </summary>
@@ -1030,7 +1030,7 @@ namespace DORVOLIO.Services
             // lines between 0 and 255
             OutputData = OutputData + FeedD(lines);
         }
-        #endregion ESC/POD Text
+        #endregion ESC/POS Text
 
         public static void Titlebig(string text1)
         {
