@@ -124,8 +124,7 @@ namespace DORVOLIO.Restaurant
         /// <summary>Submits the signed XML of an invoice.</summary>
         public async Task<string> VeriactuFactura(string data)
         {
-            var c = urlTicketBAI + "/verifactu";
-            return await _restService.fetch(c, data, "POST", "application/json", "access-token", "", "Bearer", "", true, true);
+            return await _restService.fetch(urlTicketBAI + "/verifactu", data, "POST", "application/json", "access-token", "", "Bearer", "", true, true);
         }
 
         public Task<string> SaveFacturaSimplificada(string data) => FacturaAlta(data);

@@ -128,8 +128,7 @@ namespace DORVOLIO.Restaurant
                 }
                 catch
                 {
-                    var tmp = value.ToObject<string>();
-                    var boolValue = tmp == "1";
+                    var boolValue = value.ToObject<string>() == "1";
                     SetConfig(keyname, boolValue.ToString());
                     var jobj = new JObject();
                     jobj.Add(new JProperty(keyname, boolValue.ToString()));
@@ -434,32 +433,27 @@ namespace DORVOLIO.Restaurant
 
         public async Task<string> FacturaAlta(string data)
         {
-            var c = urlTicketBAI + "/factura/alta";
-            return await _restService.fetch(c, data, "POST", "application/json", "access-token", "", "Bearer", "", true, true);
+            return await _restService.fetch(urlTicketBAI + "/factura/alta", data, "POST", "application/json", "access-token", "", "Bearer", "", true, true);
         }
 
         public async Task<string> FacturaAnulacion(string data)
         {
-            var c = urlTicketBAI + "/factura/anulacion";
-            return await _restService.fetch(c, data, "POST", "application/json", "access-token", "", "Bearer", "", true, true);
+            return await _restService.fetch(urlTicketBAI + "/factura/anulacion", data, "POST", "application/json", "access-token", "", "Bearer", "", true, true);
         }
 
         public async Task<string> Verification(string data)
         {
-            var c = urlTicketBAI + "/verificacion_presencial";
-            return await _restService.fetch(c, data, "POST", "application/json", "access-token", "", "Bearer", "", true, true);
+            return await _restService.fetch(urlTicketBAI + "/verificacion_presencial", data, "POST", "application/json", "access-token", "", "Bearer", "", true, true);
         }
 
         public async Task<string> VerificarFactura(string data)
         {
-            var c = urlTicketBAI + "/factura/datos";
-            return await _restService.fetch(c, data, "POST", "application/json", "access-token", "", "Bearer", "", true, true);
+            return await _restService.fetch(urlTicketBAI + "/factura/datos", data, "POST", "application/json", "access-token", "", "Bearer", "", true, true);
         }
 
         public async Task<string> VerificationNIF(string data)
         {
-            var c = urlTicketBAI + "/comprobar_nif";
-            return await _restService.fetch(c, data, "POST", "text/plain", "access-token", "", "Bearer", "", true, true);
+            return await _restService.fetch(urlTicketBAI + "/comprobar_nif", data, "POST", "text/plain", "access-token", "", "Bearer", "", true, true);
         }
 
         public E_Invoice 查询TicketBAI_不含退单(int OrderID)
