@@ -392,17 +392,17 @@ namespace DORVOLIO.Restaurant
                 // form is 4 + 8 + 8 + 10 = 30 characters, and the surcharge form is 4 + 8 + 7 + 7
                 // + 7 + 9 = 42. Change a header pad and its row width together.
                 ObjectUtils.AddNewLine(ref strOutputData, "Tipo" + "   Base ".PadLeft(8) + "   IVA  ".PadLeft(8) + "   Total".PadLeft(10));
-                foreach (var ll in einvoice.ResponseTbai.ivas.OrderBy(a => a.tipo_iva))
+                foreach (var iva in einvoice.ResponseTbai.ivas.OrderBy(a => a.tipo_iva))
                 {
-                    ObjectUtils.AddNewLine(ref strOutputData, ll.tipo_iva.Format2Num(3, 0) + "%" + ll._base.Format2Num(8, 2) + ll.cuota_iva.Format2Num(8, 2) + ll.total.Format2Num(10, 2));
+                    ObjectUtils.AddNewLine(ref strOutputData, iva.tipo_iva.Format2Num(3, 0) + "%" + iva._base.Format2Num(8, 2) + iva.cuota_iva.Format2Num(8, 2) + iva.total.Format2Num(10, 2));
                 }
             }
             else
             {
                 ObjectUtils.AddNewLine(ref strOutputData, "Tipo" + "  Base ".PadLeft(8) + " IVA ".PadLeft(7) + " REQ ".PadLeft(7) + " C.REQ".PadLeft(7) + " Total ".PadLeft(9));
-                foreach (var ll in einvoice.ResponseTbai.ivas.OrderBy(a => a.tipo_iva))
+                foreach (var iva in einvoice.ResponseTbai.ivas.OrderBy(a => a.tipo_iva))
                 {
-                    ObjectUtils.AddNewLine(ref strOutputData, ll.tipo_iva.Format2Num(3, 0) + "%" + ll._base.Format2Num(8, 2) + ll.cuota_iva.Format2Num(7, 2) + ll.tipo_re.Format2Num(7, 2) + ll.cuota_re.Format2Num(7, 2) + ll.total.Format2Num(9, 2));
+                    ObjectUtils.AddNewLine(ref strOutputData, iva.tipo_iva.Format2Num(3, 0) + "%" + iva._base.Format2Num(8, 2) + iva.cuota_iva.Format2Num(7, 2) + iva.tipo_re.Format2Num(7, 2) + iva.cuota_re.Format2Num(7, 2) + iva.total.Format2Num(9, 2));
                 }
             }
 
@@ -445,19 +445,19 @@ namespace DORVOLIO.Restaurant
 
             // One layout is chosen for the whole summary, so every row has the same column count
             // as the header.
-            var sw = result.Sum(a => a.cuota_re) == decimal.Zero;
+            var withoutSurcharge = result.Sum(a => a.cuota_re) == decimal.Zero;
 
-            if (sw)
+            if (withoutSurcharge)
                 ObjectUtils.AddNewLine(ref res, "Tipo" + "   Base ".PadLeft(8) + "   IVA  ".PadLeft(8) + "   Total".PadLeft(10), false);
             else
                 ObjectUtils.AddNewLine(ref res, "Tipo" + "  Base ".PadLeft(8) + " IVA ".PadLeft(7) + " REQ ".PadLeft(7) + " C.REQ".PadLeft(7) + " Total ".PadLeft(9), false);
 
-            foreach (var ll in result.OrderBy(a => a.tipo_iva))
+            foreach (var iva in result.OrderBy(a => a.tipo_iva))
             {
-                if (sw)
-                    ObjectUtils.AddNewLine(ref res, ll.tipo_iva.Format2Num(3, 0) + "%" + ll._base.Format2Num(8, 2) + ll.cuota_iva.Format2Num(8, 2) + ll.total.Format2Num(10, 2));
+                if (withoutSurcharge)
+                    ObjectUtils.AddNewLine(ref res, iva.tipo_iva.Format2Num(3, 0) + "%" + iva._base.Format2Num(8, 2) + iva.cuota_iva.Format2Num(8, 2) + iva.total.Format2Num(10, 2));
                 else
-                    ObjectUtils.AddNewLine(ref res, ll.tipo_iva.Format2Num(3, 0) + "%" + ll._base.Format2Num(8, 2) + ll.cuota_iva.Format2Num(7, 2) + ll.tipo_re.Format2Num(7, 2) + ll.cuota_re.Format2Num(7, 2) + ll.total.Format2Num(9, 2));
+                    ObjectUtils.AddNewLine(ref res, iva.tipo_iva.Format2Num(3, 0) + "%" + iva._base.Format2Num(8, 2) + iva.cuota_iva.Format2Num(7, 2) + iva.tipo_re.Format2Num(7, 2) + iva.cuota_re.Format2Num(7, 2) + iva.total.Format2Num(9, 2));
             }
 
             return res;
