@@ -120,8 +120,7 @@ namespace DORVOLIO.Restaurant
             {
                 // HisTotal is only raised to SubTotal, never lowered, so it keeps the highest
                 // subtotal the order has reached.
-                var sqlStr = $"Update  Orders set  HisTotal=SubTotal where (HisTotal<SubTotal or HisTotal is null) and OrderID={somethins.OrderID}";
-                SQL_quiry1(sqlStr);
+                SQL_quiry1($"Update  Orders set  HisTotal=SubTotal where (HisTotal<SubTotal or HisTotal is null) and OrderID={somethins.OrderID}");
             }
 
             小票抬头(somethins, ref prnNVlogo, ref 小票标题, null, null);
@@ -282,8 +281,7 @@ namespace DORVOLIO.Restaurant
                 orderType = "";
                 // A missing or unknown ship type counts as takeaway, which also decides whether a
                 // copy is printed at the end.
-                var od = somethins.ShipType ?? "takeaway";
-                switch (od)
+                switch (somethins.ShipType ?? "takeaway")
                 {
                     case "takeaway": orderType = "外卖"; break;
                     case "inside": orderType = "店内"; break;
@@ -293,8 +291,7 @@ namespace DORVOLIO.Restaurant
 
 
                 paymentType = "";
-                var paym = somethins.PaymentType ?? "cash";
-                switch (paym)
+                switch (somethins.PaymentType ?? "cash")
                 {
                     case "cash": paymentType = "现金"; break;
                     case "vor": paymentType = "饭票"; break;
@@ -441,8 +438,8 @@ namespace DORVOLIO.Restaurant
                     // instead of a null result.
                     if (fasRetornoRespone == null)
                         return new FacturaExistRespone() { ErrorCodigo = 1, ErrorDescripcion = "La operación falló, verifique la información. 操作失败,请检查." };
-                    var tmpMsgErr = JsonConvert.SerializeObject(fasRetornoRespone, Formatting.Indented);
-                    Console.WriteLine(tmpMsgErr.Orange());
+                    var replyJson = JsonConvert.SerializeObject(fasRetornoRespone, Formatting.Indented);
+                    Console.WriteLine(replyJson.Orange());
                     return fasRetornoRespone;
                 }
             }
@@ -494,10 +491,10 @@ namespace DORVOLIO.Restaurant
                 var fasRetornoRespone = JsonConvert.DeserializeObject<FormatoRetornoRespone>(info);
                 if (fasRetornoRespone == null)
                     return new FormatoRetornoRespone() { ErrorCodigo = 1, ErrorDescripcion = $"La operación falló, verifique la información. 操作失败,请检查.\r\n{info}" };
-                var tmpMsgErr = JsonConvert.SerializeObject(fasRetornoRespone, Formatting.Indented);
-                Console.WriteLine(tmpMsgErr.Orange());
+                var replyJson = JsonConvert.SerializeObject(fasRetornoRespone, Formatting.Indented);
+                Console.WriteLine(replyJson.Orange());
                 //结果回写数据库
-                e_Invoice.responserTbaiJson = tmpMsgErr;
+                e_Invoice.responserTbaiJson = replyJson;
                 // The reply JSON is attached to the invoice record before it is inserted, so the
                 // service answer is kept with the invoice.
                 await EntityExtension.InsertReturnSnowflakeIdAsync(Startup.fsql, e_Invoice);
