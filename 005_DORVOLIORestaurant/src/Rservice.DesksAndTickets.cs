@@ -49,12 +49,11 @@ namespace DORVOLIO.Restaurant
             if (_reportOptions.PageLimit != null)
                 desks = desks.Take((int)_reportOptions.PageLimit).ToList();
 
-            DeskRes r = new DeskRes
+            return new DeskRes
             {
                 DeskList = desks,
                 DeskConut = deskCount,
             };
-            return r;
         }
         public int TestAddCustomers()
         {
@@ -172,22 +171,22 @@ namespace DORVOLIO.Restaurant
                          .Select(g =>
                          {
                              //Type
-                             string Line2 = string.Format("{0:N0}%    ", (g.Key ?? 0.1) * 100);
+                             string line = string.Format("{0:N0}%    ", (g.Key ?? 0.1) * 100);
                              //Base
-                             Line2 += string.Format("{0:N2}    ", g.Sum(a => a.BaseTotal));
+                             line += string.Format("{0:N2}    ", g.Sum(a => a.BaseTotal));
                              //IVA
-                             Line2 += string.Format("{0:N2}    ", g.Sum(a => a.TaxTotal));
+                             line += string.Format("{0:N2}    ", g.Sum(a => a.TaxTotal));
                              //Total
-                             Line2 += string.Format("{0:N2}", g.Sum(a => a.Total));
-                             return Line2;
+                             line += string.Format("{0:N2}", g.Sum(a => a.Total));
+                             return line;
                          })
                          .ToList();
-            string Line1 = "Tipo    Base    IVA    Total" + Environment.NewLine;
+            string text = "Tipo    Base    IVA    Total" + Environment.NewLine;
             taxLines.ForEach(a =>
             {
-                Line1 += a + Environment.NewLine;
+                text += a + Environment.NewLine;
             });
-            return Line1;
+            return text;
         }
         public string 单据税率(List<DORVOLIO.Models.Restaurant.Orders_hitory_Details> items)
         {
@@ -195,22 +194,22 @@ namespace DORVOLIO.Restaurant
                          .Select(g =>
                          {
                              //Type
-                             string Line2 = string.Format("{0:N0}%    ", (g.Key ?? 0.1) * 100);
+                             string line = string.Format("{0:N0}%    ", (g.Key ?? 0.1) * 100);
                              //Base
-                             Line2 += string.Format("{0:N2}    ", g.Sum(a => a.BaseTotal));
+                             line += string.Format("{0:N2}    ", g.Sum(a => a.BaseTotal));
                              //IVA
-                             Line2 += string.Format("{0:N2}    ", g.Sum(a => a.TaxTotal));
+                             line += string.Format("{0:N2}    ", g.Sum(a => a.TaxTotal));
                              //Total
-                             Line2 += string.Format("{0:N2}", g.Sum(a => a.Total));
-                             return Line2;
+                             line += string.Format("{0:N2}", g.Sum(a => a.Total));
+                             return line;
                          })
                          .ToList();
-            string Line1 = "Tipo    Base    IVA    Total" + Environment.NewLine;
+            string text = "Tipo    Base    IVA    Total" + Environment.NewLine;
             taxLines.ForEach(a =>
             {
-                Line1 += a + Environment.NewLine;
+                text += a + Environment.NewLine;
             });
-            return Line1;
+            return text;
         }
 
         public long OrderUnFinishCount() => Startup.fsql.Select<DORVOLIO.Models.Restaurant.ResOrders>().Where(a => a.Status == "服务中" || a.Status == "结账中").Count();
