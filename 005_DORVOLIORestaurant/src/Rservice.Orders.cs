@@ -62,21 +62,21 @@ WHERE OrderID in (select max(OrderID) as OrderID from Orders WHERE   (CustomerID
         public decimal OrderDetailsCount(int orderID, string userCode) => Startup.fsql.Select<ResOrderDetails>().Where(a => a.OrderID == orderID && a.UserCode == userCode).Count();
         public decimal OrderTotal(int orderID, bool update = true)
         {
-            decimal T = 0;
+            decimal total = 0;
             try
             {
                 var disc = OrderDiscount(orderID);
                 // A null line Discount counts as 0% and a null Quantity as 0. The order-level
                 // discount is then subtracted once as an amount. Example: price 5, quantity 3,
                 // line discount 10 gives 0.9 × 5 × 3 = 13.5; an order discount of 2 leaves 11.5.
-                T = Startup.fsql.Select<ResOrderDetails>().Where(a => a.OrderID == orderID)
+                total = Startup.fsql.Select<ResOrderDetails>().Where(a => a.OrderID == orderID)
                 .Sum(g => (100 - (g.Discount == null ? 0 : (decimal)g.Discount)) / 100 * (g.UnitPrice) * (g.Quantity ?? 0)) - disc;
             }
             catch { }
-            // If the query throws, T stays 0, and that 0 is still written to SubTotal when update
+            // If the query throws, total stays 0, and that 0 is still written to SubTotal when update
             // is true.
-            if (update) Startup.fsql.Update<ResOrders>().Set(a => a.SubTotal, T).Where(a => a.OrderID == orderID).ExecuteAffrows();
-            return T;
+            if (update) Startup.fsql.Update<ResOrders>().Set(a => a.SubTotal, total).Where(a => a.OrderID == orderID).ExecuteAffrows();
+            return total;
         }
         public void RecordHisTotal(int orderID)
         {
@@ -190,7 +190,7 @@ HAVING(SUM(Quantity) <> 0)";
             // Both fragments depend on the same flag: PrintGroup must appear in GROUP BY only when
             // it is selected as a real column rather than null.
             string prgroup = GetConfigBool(ConfigKey.启用厨单分组打印) ? "Categories.PrintGroup," : "";
-            string order = GetConfigBool(ConfigKey.启用厨单分组打印) ? "Categories.PrintGroup" : "null";
+            string printGroupColumn = GetConfigBool(ConfigKey.启用厨单分组打印) ? "Categories.PrintGroup" : "null";
 
             string T_sql = $@"SELECT 
     Products.ProductID,
@@ -207,7 +207,7 @@ HAVING(SUM(Quantity) <> 0)";
     null as [action], 
     CAST(Products.Picture AS varchar(MAX)) AS Picture,
     Categories.CategoryName,
-    {order} as PrintGroup 
+    {printGroupColumn} as PrintGroup 
 FROM Products " +
                  "  LEFT OUTER JOIN" +
                  "  Categories ON Products.CategoryID = Categories.CategoryID " + sql_wh;
@@ -252,7 +252,7 @@ where Customers.CustomerID = (select CustomerID from Orders where OrderID ={orde
     CAST(Products.Picture AS varchar(MAX)) AS Picture, 
     Products.Color,
     Categories.CategoryName,
-    {order} as PrintGroup  
+    {printGroupColumn} as PrintGroup  
 FROM Products LEFT OUTER JOIN
     Categories ON Products.CategoryID = Categories.CategoryID {olj}
     (SELECT top(100) percent SUM(Quantity) AS Quantity, UserCode, Remark ,[action]
