@@ -347,15 +347,15 @@ namespace DORVOLIO.Restaurant
                 int? AlbaranID = DBRes.fsql.Select<ResOrders>().Where(a => a.OrderID == OrderID && a.AlbaranID > 0).First(a => a.AlbaranID);
                 if (AlbaranID == null && fid == null)
                 {
-                    var d1 = Convert.ToDecimal(SQL_quiry1($"SELECT   case when sum( SubTotal)is null then 0 else sum( SubTotal) end FROM Orders where ([Status]='结账中' or [Status]='已结账') and CONVERT(varchar(100), RequiredDate, 23) =CONVERT(varchar(100), GETDATE (), 23)"));
-                    var d2 = Convert.ToDecimal(SQL_quiry1($"SELECT  case when sum( SubTotal)is null then 0 else sum( SubTotal) end   FROM Orders where ([Status]='结账中' or [Status]='已结账') and FacturaID<>0 and CONVERT(varchar(100), RequiredDate, 23) =CONVERT(varchar(100), GETDATE (), 23)"));
-                    // pad is the percentage of today's closed or closing sales that already has an
+                    var todaySales = Convert.ToDecimal(SQL_quiry1($"SELECT   case when sum( SubTotal)is null then 0 else sum( SubTotal) end FROM Orders where ([Status]='结账中' or [Status]='已结账') and CONVERT(varchar(100), RequiredDate, 23) =CONVERT(varchar(100), GETDATE (), 23)"));
+                    var invoicedSales = Convert.ToDecimal(SQL_quiry1($"SELECT  case when sum( SubTotal)is null then 0 else sum( SubTotal) end   FROM Orders where ([Status]='结账中' or [Status]='已结账') and FacturaID<>0 and CONVERT(varchar(100), RequiredDate, 23) =CONVERT(varchar(100), GETDATE (), 23)"));
+                    // invoicedPercent is the percentage of today's closed or closing sales that already has an
                     // invoice number. For example, 300 out of 1000 gives 30. With no sales today
                     // the division throws, and the outer catch returns false.
-                    var pad = d2 / d1 * 100;
+                    var invoicedPercent = invoicedSales / todaySales * 100;
                     // While invoiced sales stay below the miniFace percentage this order gets an
                     // invoice number. Otherwise it gets a delivery-note number.
-                    if (pad < miniFace)
+                    if (invoicedPercent < miniFace)
                     {
                         int newFID = DBRes.fsql.Select<ResOrders>().Max(a => a.FacturaID ?? 0) + 1;
                         if (使用三联小票)
@@ -413,8 +413,7 @@ namespace DORVOLIO.Restaurant
             {
                 try
                 {
-                    var s = DBRes.fsql.Select<ResOrders>().Where(a => a.OrderID == options.OrderID).Count();
-                    if (s == 0)
+                    if (DBRes.fsql.Select<ResOrders>().Where(a => a.OrderID == options.OrderID).Count() == 0)
                     {
                         // A missing order returns null, unlike the message string returned for
                         // invalid input.
