@@ -635,17 +635,16 @@ namespace DORVOLIO.Restaurant
 
             try
             {
-                string tmp = Orders_.txtInvoice;
+                string txtInvoice = Orders_.txtInvoice;
                 // txtInvoice is read as colon-separated fields, at least six of them. A shorter
                 // value throws, the catch skips it, and InvoiceInfo keeps whatever the caller
                 // passed.
-                if (!string.IsNullOrWhiteSpace(tmp) && tmp.Contains(":"))
+                if (!string.IsNullOrWhiteSpace(txtInvoice) && txtInvoice.Contains(":"))
                 {
-                    var pcs = tmp.Split(':');
+                    var pcs = txtInvoice.Split(':');
                     // Fields are placed by index: 0 is the name, 1 is the CIF, 2 and 5+3 form the
                     // address line, and 4 is the phone.
-                    string s=$"Cliente: \r\n  {pcs[0]}\r\n  CIF: {pcs[1]}\r\n  {pcs[2]}   {pcs[5]}{pcs[3]}\r\n  Tlf: {pcs[4]}\r\n";
-                    somethins.InvoiceInfo = s;
+                    somethins.InvoiceInfo = $"Cliente: \r\n  {pcs[0]}\r\n  CIF: {pcs[1]}\r\n  {pcs[2]}   {pcs[5]}{pcs[3]}\r\n  Tlf: {pcs[4]}\r\n";
                 }
             }
             catch { }
@@ -708,9 +707,9 @@ namespace DORVOLIO.Restaurant
             char chr = ' ';
             // Product column width is the total width minus 4 for quantity, 6 for price and 6 for
             // total. At 48 columns that gives 32.
-            int fill = columns - 4 - 6 - 6;
+            int nameWidth = columns - 4 - 6 - 6;
             push += GetConfig(EnumsRes.ConfigKey.kColQuantity).PadRight(4, chr);
-            push += GetConfig(EnumsRes.ConfigKey.kColProduct).PadRight(fill, chr);
+            push += GetConfig(EnumsRes.ConfigKey.kColProduct).PadRight(nameWidth, chr);
             push += GetConfig(EnumsRes.ConfigKey.kColPrice).PadRight(5, chr);
             push += GetConfig(EnumsRes.ConfigKey.kColTotal).PadLeft(6, chr);
             push += Environment.NewLine;
@@ -742,11 +741,11 @@ namespace DORVOLIO.Restaurant
                 // character takes two columns. For example, "鱼" counts as 2 under a double-byte
                 // code page.
                 int byteCount = Encoding.Default.GetByteCount(detail.ProductName);
-                if (byteCount > fill)
+                if (byteCount > nameWidth)
                 {
-                    // Truncating to fill bytes can split a double-byte character. Any '?' in the
+                    // Truncating to nameWidth bytes can split a double-byte character. Any '?' in the
                     // decoded result is blanked, which also replaces any '?' that was in the name.
-                    char[] chars = Encoding.Default.GetChars(Encoding.Default.GetBytes(detail.ProductName), 0, fill);
+                    char[] chars = Encoding.Default.GetChars(Encoding.Default.GetBytes(detail.ProductName), 0, nameWidth);
                     detail.ProductName = (new string(chars)).Replace("?", " ");
                 }
                 else
@@ -754,15 +753,15 @@ namespace DORVOLIO.Restaurant
                     string padding = " ";
                     try
                     {
-                        // The pad starts from one space and only widens when fill minus the byte
-                        // count is above 1, so a name one byte short of fill still gets one space.
-                        padding = padding.PadRight(fill - byteCount, chr);
+                        // The pad starts from one space and only widens when nameWidth minus the byte
+                        // count is above 1, so a name one byte short of nameWidth still gets one space.
+                        padding = padding.PadRight(nameWidth - byteCount, chr);
                     }
                     catch
                     {
                         try
                         {
-                            padding = padding.PadRight(fill - byteCount);
+                            padding = padding.PadRight(nameWidth - byteCount);
                         }
                         catch { }
                     }
