@@ -47,12 +47,12 @@ namespace DORVOLIO.Restaurant
                 var jsonForPrint = JsonConvert.SerializeObject(Anu, setting2);
                 Console.WriteLine(jsonForPrint.Green());
                 var response = await FacturaAnulacion(json);
-                var m = JsonConvert.DeserializeObject<FormatoRetornoRespone>(response);
+                var reply = JsonConvert.DeserializeObject<FormatoRetornoRespone>(response);
                 // The record is saved only when the reply deserializes; an empty or "null" reply
                 // gives the generic error result below.
-                if (m != null)
+                if (reply != null)
                 {
-                    jsonForPrint = JsonConvert.SerializeObject(m, Newtonsoft.Json.Formatting.Indented);
+                    jsonForPrint = JsonConvert.SerializeObject(reply, Newtonsoft.Json.Formatting.Indented);
                     // CustomerName "Retorno" marks this row as a cancellation record.
                     var e = new E_Invoice
                     {
@@ -60,12 +60,12 @@ namespace DORVOLIO.Restaurant
                         CustomerName = "Retorno"
                     };
 
-                    e.serie = m.factura.serie ?? "";
-                    e.numero = m.factura.numero.ToString() ?? "";
-                    e.Error = m.factura.estado;
+                    e.serie = reply.factura.serie ?? "";
+                    e.numero = reply.factura.numero.ToString() ?? "";
+                    e.Error = reply.factura.estado;
                     Startup.fsql.Insert<E_Invoice>().AppendData(e).ExecuteIdentity();
                     Console.WriteLine(jsonForPrint.Orange());
-                    return m;
+                    return reply;
                 }
                 return new FormatoRetornoRespone { ErrorCodigo = 1, ErrorDescripcion = "La operación falló, verifique la información. 操作失败,请检查." };
             }
