@@ -91,9 +91,8 @@ Public Module TYTS图色
     As Image
         Dim bytes() As Byte = Convert.FromBase64String(字符串)
         Dim ms As New MemoryStream(bytes)
-        Dim Img图片 As Image = Image.FromStream(ms)
         ' The stream stays open for the image's lifetime, as GDI+ requires.
-        Return Img图片
+        Return Image.FromStream(ms)
     End Function
 
     Public Function RBG转十六进制值(ByVal R As Integer,
