@@ -21,17 +21,17 @@ Namespace ZENRILIN
 
             Friend Sub ResumeUpdates()
                 _suspended = False
-                BannerSlots.Run(50, BannerSlots.Primary)
+                ThreadSleeper.Run(50, ThreadSleeper.Sleep)
             End Sub
 
             Friend Sub SuspendUpdates()
                 ' The early exit keeps a second polling loop from starting while one is running.
                 If _suspended Then Exit Sub
                 _suspended = False
-                BannerSlots.Run(50, BannerSlots.Primary)
+                ThreadSleeper.Run(50, ThreadSleeper.Sleep)
                 ' The flag must be True before PollValues starts, or its loop ends at once.
                 _suspended = True
-                SelfInstanceHolder013.Run(New Action(AddressOf PollValues), SelfInstanceHolder013.Instance01)
+                ThreadPoolRunner.Run(New Action(AddressOf PollValues), ThreadPoolRunner.TaskRun)
             End Sub
 
             Private Sub PollValues()
@@ -88,11 +88,11 @@ Namespace ZENRILIN
                         Try
                             ' Only fields whose names are in _ignoredPropertyNames are bound; the list
                             ' selects them rather than leaving them out.
-                            If _ignoredPropertyNames.Contains(SceneGraph.Run(SceneGraph.Run(字段, SceneGraph.Named), SceneGraph.Cached)) Then
+                            If _ignoredPropertyNames.Contains(NameReader.Run(NameReader.Run(字段, NameReader.MemberName), NameReader.TrimmedName)) Then
                                 If Not TypeChecker.Run(SingletonHolder018.Run(字段, SingletonHolder018.Slot06), TypeChecker.Check01) Then
                                     ' Fields pass True as the fourth argument, and properties pass
                                     ' False.
-                                    SelfInstanceHolder033.Run(AmberHolder.Run(Me, AmberHolder.Default), New Value(实例, 字段, FieldValueGetter.Run(字段, 实例, FieldValueGetter.Reader), True, TypeChecker.Run(SingletonHolder018.Run(字段, SingletonHolder018.Slot06), TypeChecker.Check02), TypeChecker.Run(SingletonHolder018.Run(字段, SingletonHolder018.Slot06), TypeChecker.Check03), SceneGraph.Run(SingletonHolder018.Run(字段, SingletonHolder018.Slot06), SceneGraph.Shared) = SlotHolder107.Run(32406, SlotHolder107.Decoder)), SelfInstanceHolder033.Instance03)
+                                    SelfInstanceHolder033.Run(AmberHolder.Run(Me, AmberHolder.Default), New Value(实例, 字段, FieldValueGetter.Run(字段, 实例, FieldValueGetter.Reader), True, TypeChecker.Run(SingletonHolder018.Run(字段, SingletonHolder018.Slot06), TypeChecker.Check02), TypeChecker.Run(SingletonHolder018.Run(字段, SingletonHolder018.Slot06), TypeChecker.Check03), NameReader.Run(SingletonHolder018.Run(字段, SingletonHolder018.Slot06), NameReader.TypeFullName) = SlotHolder107.Run(32406, SlotHolder107.Decoder)), SelfInstanceHolder033.Instance03)
                                 End If
                             End If
                         Catch ex As Exception
@@ -101,8 +101,8 @@ Namespace ZENRILIN
                     Dim 属性集合 As PropertyInfo() = InstanceHolder78.Run(SingletonHolder018.Run(实例, SingletonHolder018.Slot01), BindingFlags.IgnoreCase Or BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic, InstanceHolder78.Instance01)
                     For Each 属性 As PropertyInfo In 属性集合
                         Try
-                            If _ignoredPropertyNames.Contains(SceneGraph.Run(SceneGraph.Run(属性, SceneGraph.Named), SceneGraph.Cached)) Then
-                                SelfInstanceHolder033.Run(AmberHolder.Run(Me, AmberHolder.Default), New Value(实例, 属性, SingletonHolder074.Run(属性, 实例, Nothing, SingletonHolder074.Slot01), False, TypeChecker.Run(SingletonHolder018.Run(属性, SingletonHolder018.Slot02), TypeChecker.Check02), TypeChecker.Run(SingletonHolder018.Run(属性, SingletonHolder018.Slot02), TypeChecker.Check03), SceneGraph.Run(SingletonHolder018.Run(属性, SingletonHolder018.Slot02), SceneGraph.Shared) = SlotHolder107.Run(32406, SlotHolder107.Decoder)), SelfInstanceHolder033.Instance03)
+                            If _ignoredPropertyNames.Contains(NameReader.Run(NameReader.Run(属性, NameReader.MemberName), NameReader.TrimmedName)) Then
+                                SelfInstanceHolder033.Run(AmberHolder.Run(Me, AmberHolder.Default), New Value(实例, 属性, SingletonHolder074.Run(属性, 实例, Nothing, SingletonHolder074.Slot01), False, TypeChecker.Run(SingletonHolder018.Run(属性, SingletonHolder018.Slot02), TypeChecker.Check02), TypeChecker.Run(SingletonHolder018.Run(属性, SingletonHolder018.Slot02), TypeChecker.Check03), NameReader.Run(SingletonHolder018.Run(属性, SingletonHolder018.Slot02), NameReader.TypeFullName) = SlotHolder107.Run(32406, SlotHolder107.Decoder)), SelfInstanceHolder033.Instance03)
                             End If
                         Catch ex As Exception
                         End Try
@@ -119,7 +119,7 @@ Namespace ZENRILIN
                         If AlphaHolder.Run(D变量, AlphaHolder.Staged) Then
                             结果 = True
                         End If
-                        BannerSlots.Run(30, BannerSlots.Primary)
+                        ThreadSleeper.Run(30, ThreadSleeper.Sleep)
                     Next
                     Return 结果
                 Catch ex As Exception

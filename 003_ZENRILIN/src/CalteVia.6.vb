@@ -121,7 +121,7 @@ Namespace ZENRILIN
 
                         ' Names match ignoring case, and the first match in list order wins, so a
                         ' duplicate name in a later API is never reached.
-                        If SceneGraph.KMPqk3wUM(method.Description, SceneGraph.ungzl1RaD).ToLower() = name.ToLower() Then
+                        If NameReader.Run(method.Description, NameReader.AsText).ToLower() = name.ToLower() Then
                             Return method
                         End If
                     Next
@@ -168,14 +168,14 @@ Namespace ZENRILIN
                     For methodIndex As Integer = 0 To lastMethod
                         Dim method As APIMehods = api._methods(methodIndex)
 
-                        If SceneGraph.KMPqk3wUM(method.Description, SceneGraph.ungzl1RaD).ToLower() = name.ToLower() Then
+                        If NameReader.Run(method.Description, NameReader.AsText).ToLower() = name.ToLower() Then
                             If method.ParameterBlock Is Nothing OrElse Len(Trim(method.ParameterBlock)) = 0 Then
                                 ' Runs only when ParameterBlock is blank, and before the method's
                                 ' text is read below.
                                 InstanceHolder0792.KMPqk3wUM(method, InstanceHolder0792.Slot06)
                             End If
 
-                            Return SceneGraph.KMPqk3wUM(method, SceneGraph.Spare)
+                            Return NameReader.Run(method, NameReader.ParameterBlock)
                         End If
                     Next
                 Next

@@ -11,48 +11,48 @@ Namespace ZENRILIN
 
 #Region "Bitmaps, threads and waits"
     ''' <summary>Copies an image as a new Bitmap.</summary>
-    Friend NotInheritable Class SelfInstanceHolder062
-        Friend Shared ReadOnly Instance01 As Func(Of Image, Image) = Function(i) New Bitmap(i)
-        Friend Shared Function KMPqk3wUM(i As Image, f As Func(Of Image, Image)) As Image
+    Friend NotInheritable Class ImageCopier
+        Friend Shared ReadOnly NewBitmap As Func(Of Image, Image) = Function(i) New Bitmap(i)
+        Friend Shared Function Invoke(i As Image, f As Func(Of Image, Image)) As Image
             Return f(i)
         End Function
     End Class
 
     ''' <summary>Copies an image as a new Bitmap.</summary>
-    Friend NotInheritable Class SlotHolder027
-        Friend Shared ReadOnly Instance1 As Func(Of Image, Bitmap) = Function(i) New Bitmap(i)
-        Friend Shared Function KMPqk3wUM(i As Image, f As Func(Of Image, Bitmap)) As Bitmap
+    Friend NotInheritable Class BitmapCopier
+        Friend Shared ReadOnly NewBitmap As Func(Of Image, Bitmap) = Function(i) New Bitmap(i)
+        Friend Shared Function Invoke(i As Image, f As Func(Of Image, Bitmap)) As Bitmap
             Return f(i)
         End Function
     End Class
 
     ''' <summary>Runs a method on a thread of the pool, without waiting for it.</summary>
-    Friend NotInheritable Class SelfInstanceHolder013
-        Friend Shared ReadOnly Instance01 As Action(Of Action) = Sub(a) Tasks.Task.Run(a)
+    Friend NotInheritable Class ThreadPoolRunner
+        Friend Shared ReadOnly TaskRun As Action(Of Action) = Sub(a) Tasks.Task.Run(a)
         Friend Shared Sub Run(a As Action, f As Action(Of Action))
             f(a)
         End Sub
     End Class
 
     ''' <summary>Math.Round of a delay given in milliseconds.</summary>
-    Friend NotInheritable Class InstanceHolder38
-        Friend Shared ReadOnly Instance01 As Func(Of Single, Double) = Function(v) Math.Round(v)
-        Friend Shared Function KMPqk3wUM(v As Single, f As Func(Of Single, Double)) As Double
+    Friend NotInheritable Class MathRounder
+        Friend Shared ReadOnly Round As Func(Of Single, Double) = Function(v) Math.Round(v)
+        Friend Shared Function Invoke(v As Single, f As Func(Of Single, Double)) As Double
             Return f(v)
         End Function
     End Class
 
     ''' <summary>Thread.Sleep.</summary>
-    Friend NotInheritable Class BannerSlots
-        Friend Shared ReadOnly Primary As Action(Of Integer) = AddressOf Thread.Sleep
+    Friend NotInheritable Class ThreadSleeper
+        Friend Shared ReadOnly Sleep As Action(Of Integer) = AddressOf Thread.Sleep
         Friend Shared Sub Run(ms As Integer, f As Action(Of Integer))
             f(ms)
         End Sub
     End Class
 
     ''' <summary>Control.Invoke of a method that takes the control; BeginInvoke when asked not to wait.</summary>
-    Friend NotInheritable Class InstanceHolder933
-        Friend Shared ReadOnly Instance01 As Action(Of Control, Action(Of Control), Boolean) =
+    Friend NotInheritable Class ControlInvoker
+        Friend Shared ReadOnly InvokeOrBeginInvoke As Action(Of Control, Action(Of Control), Boolean) =
             Sub(c, a, noWait)
                 If noWait Then c.BeginInvoke(a, c) Else c.Invoke(a, c)
             End Sub
@@ -63,19 +63,16 @@ Namespace ZENRILIN
 #End Region
 
     ''' <summary>
-    ''' Names: a member's Name (Named), a name as compared (Cached: trimmed, a guess), a type's
-    ''' FullName (Shared), a value as text (ungzl1RaD), an API method's ParameterBlock (Spare).
+    ''' Names: a member's Name (MemberName), a name as compared (TrimmedName: trimmed, a guess),
+    ''' a type's FullName (TypeFullName), a value as text (AsText), an API method's ParameterBlock.
     ''' </summary>
-    Friend NotInheritable Class SceneGraph
-        Friend Shared ReadOnly Named As Func(Of Object, Object) = Function(m) DirectCast(m, MemberInfo).Name
-        Friend Shared ReadOnly Cached As Func(Of Object, Object) = Function(s) CStr(s).Trim()
-        Friend Shared ReadOnly [Shared] As Func(Of Object, Object) = Function(t) DirectCast(t, Type).FullName
-        Friend Shared ReadOnly ungzl1RaD As Func(Of Object, Object) = Function(v) CStr(v)
-        Friend Shared ReadOnly Spare As Func(Of Object, Object) = Function(m) m.ParameterBlock
+    Friend NotInheritable Class NameReader
+        Friend Shared ReadOnly MemberName As Func(Of Object, Object) = Function(m) DirectCast(m, MemberInfo).Name
+        Friend Shared ReadOnly TrimmedName As Func(Of Object, Object) = Function(s) CStr(s).Trim()
+        Friend Shared ReadOnly TypeFullName As Func(Of Object, Object) = Function(t) DirectCast(t, Type).FullName
+        Friend Shared ReadOnly AsText As Func(Of Object, Object) = Function(v) CStr(v)
+        Friend Shared ReadOnly ParameterBlock As Func(Of Object, Object) = Function(m) m.ParameterBlock
         Friend Shared Function Run(o As Object, slot As Func(Of Object, Object)) As Object
-            Return slot(o)
-        End Function
-        Friend Shared Function KMPqk3wUM(o As Object, slot As Func(Of Object, Object)) As Object
             Return slot(o)
         End Function
     End Class
@@ -83,7 +80,7 @@ Namespace ZENRILIN
 #Region "Colours, files, resources, data, text, objects (module 神扩展)"
     ''' <summary>The colour at a position from 0 to 1 between two colours.</summary>
     Friend NotInheritable Class ColorGradientHolder
-        Friend Shared ReadOnly Instance01 As Func(Of Color, Color, Single, Color) =
+        Friend Shared ReadOnly Blend As Func(Of Color, Color, Single, Color) =
             Function(a, b, t)
                 t = Math.Max(0.0F, Math.Min(1.0F, t))
                 Return Color.FromArgb(CInt(a.A + (CInt(b.A) - a.A) * t), CInt(a.R + (CInt(b.R) - a.R) * t),
@@ -92,19 +89,19 @@ Namespace ZENRILIN
     End Class
 
     ''' <summary>The colour at a position from 0 to 1 along evenly spaced colours.</summary>
-    Friend NotInheritable Class IvoryHolder
-        Friend Shared ReadOnly [Default] As Func(Of Color(), Single, Color) =
+    Friend NotInheritable Class ColorArrayGradientHolder
+        Friend Shared ReadOnly Blend As Func(Of Color(), Single, Color) =
             Function(c, t)
                 If c.Length = 1 Then Return c(0)
                 Dim p As Single = Math.Max(0.0F, Math.Min(1.0F, t)) * (c.Length - 1)
                 Dim i As Integer = Math.Min(CInt(Math.Floor(p)), c.Length - 2)
-                Return ColorGradientHolder.Instance01(c(i), c(i + 1), p - i)
+                Return ColorGradientHolder.Blend(c(i), c(i + 1), p - i)
             End Function
     End Class
 
     ''' <summary>The files of a folder matching the given patterns, optionally without folder or extension.</summary>
-    Friend NotInheritable Class InstanceHolder1010
-        Friend Shared ReadOnly Instance As Func(Of String, Boolean, String(), Boolean, Boolean, String()) =
+    Friend NotInheritable Class FileLister
+        Friend Shared ReadOnly GetFiles As Func(Of String, Boolean, String(), Boolean, Boolean, String()) =
             Function(folder, subFolders, patterns, nameOnly, noExtension)
                 Dim found As New List(Of String)
                 For Each p As String In If(patterns, {"*.*"})
@@ -115,19 +112,19 @@ Namespace ZENRILIN
     End Class
 
     ''' <summary>The culture resources are read in.</summary>
-    Friend NotInheritable Class InstanceHolder072
-        Friend Shared ReadOnly SharedInstance02 As Func(Of CultureInfo) = Function() CultureInfo.CurrentUICulture
+    Friend NotInheritable Class ResourceCultureHolder
+        Friend Shared ReadOnly CurrentUICulture As Func(Of CultureInfo) = Function() CultureInfo.CurrentUICulture
     End Class
 
     ''' <summary>Whether any column of a table matches.</summary>
-    Friend NotInheritable Class ElmHolder
-        Friend Shared ReadOnly [Default] As Func(Of DataColumnCollection, Func(Of DataColumn, Boolean), Boolean) =
+    Friend NotInheritable Class ColumnMatcher
+        Friend Shared ReadOnly AnyColumn As Func(Of DataColumnCollection, Func(Of DataColumn, Boolean), Boolean) =
             Function(cols, match) cols.Cast(Of DataColumn)().Any(match)
     End Class
 
     ''' <summary>Cuts a text into pieces of the given lengths, one after the other.</summary>
-    Friend NotInheritable Class TwoFactorAuth
-        Friend Shared ReadOnly Primary As Func(Of String, UInteger(), String()) =
+    Friend NotInheritable Class TextCutter
+        Friend Shared ReadOnly CutByLengths As Func(Of String, UInteger(), String()) =
             Function(s, lengths)
                 Dim parts As New List(Of String), at As Integer = 0
                 For Each n As UInteger In lengths
@@ -140,8 +137,8 @@ Namespace ZENRILIN
     End Class
 
     ''' <summary>Joins the source items with the items of the second array put between them in turn.</summary>
-    Friend NotInheritable Class SingletonHolder015
-        Friend Shared ReadOnly Slot01 As Func(Of String(), String(), String) =
+    Friend NotInheritable Class ArrayInterleaver
+        Friend Shared ReadOnly Interleave As Func(Of String(), String(), String) =
             Function(source, between)
                 Dim sb As New Text.StringBuilder()
                 For i As Integer = 0 To source.Length - 1
@@ -153,13 +150,13 @@ Namespace ZENRILIN
     End Class
 
     ''' <summary>String.Join with the text put between the items.</summary>
-    Friend NotInheritable Class NotifyHub
-        Friend Shared ReadOnly Secondary As Func(Of String(), String, String) = Function(source, between) String.Join(between, source)
+    Friend NotInheritable Class StringJoiner
+        Friend Shared ReadOnly Join As Func(Of String(), String, String) = Function(source, between) String.Join(between, source)
     End Class
 
     ''' <summary>Sets every writable field and property of an object back to its type's default.</summary>
-    Friend NotInheritable Class InstanceHolder1052
-        Friend Shared ReadOnly Instance01 As Action(Of Object) =
+    Friend NotInheritable Class ObjectResetter
+        Friend Shared ReadOnly ResetToDefaults As Action(Of Object) =
             Sub(o)
                 Const all As BindingFlags = BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic
                 Dim zero = Function(t As Type) If(t.IsValueType, Activator.CreateInstance(t), Nothing)
@@ -175,8 +172,8 @@ Namespace ZENRILIN
 
 #Region "Forms and controls (module 神扩展, 神扩展/神扩展.Fm.vb)"
     ''' <summary>Shows a bitmap on a form at an opacity from 0 to 255.</summary>
-    Friend NotInheritable Class SingletonHolder0672
-        Friend Shared ReadOnly Slot01 As Action(Of Form, Bitmap, Integer) =
+    Friend NotInheritable Class FormImageShower
+        Friend Shared ReadOnly ShowAsBackground As Action(Of Form, Bitmap, Integer) =
             Sub(f, b, alpha)
                 f.BackgroundImage = b
                 f.ClientSize = b.Size
@@ -202,7 +199,7 @@ Namespace ZENRILIN
 
     ''' <summary>Makes the folder a file is to be saved in.</summary>
     Friend NotInheritable Class ExportPathPreparer
-        Friend Shared ReadOnly Instance01 As Action(Of String, Boolean) =
+        Friend Shared ReadOnly CreateFolder As Action(Of String, Boolean) =
             Sub(file, isFile)
                 Dim folder As String = If(isFile, Path.GetDirectoryName(Path.GetFullPath(file)), file)
                 Directory.CreateDirectory(folder)
@@ -213,16 +210,16 @@ Namespace ZENRILIN
     End Class
 
     ''' <summary>Button images: a shield for an elevated step, a given icon, or none.</summary>
-    Friend NotInheritable Class InstanceHolder29
-        Friend Shared ReadOnly Instance01 As Action(Of Button) = Sub(b) MediaCatalog.Primary(b, New Icon(SystemIcons.Shield, 16, 16).ToBitmap())
-        Friend Shared ReadOnly Instance02 As Action(Of Button) = Sub(b) b.Image = Nothing
+    Friend NotInheritable Class ButtonShieldSetter
+        Friend Shared ReadOnly ShowShield As Action(Of Button) = Sub(b) ButtonIconSetter.SetIcon(b, New Icon(SystemIcons.Shield, 16, 16).ToBitmap())
+        Friend Shared ReadOnly ClearImage As Action(Of Button) = Sub(b) b.Image = Nothing
         Friend Shared Sub Invoke(b As Button, slot As Action(Of Button))
             slot(b)
         End Sub
     End Class
 
-    Friend NotInheritable Class MediaCatalog
-        Friend Shared ReadOnly Primary As Action(Of Button, Bitmap) =
+    Friend NotInheritable Class ButtonIconSetter
+        Friend Shared ReadOnly SetIcon As Action(Of Button, Bitmap) =
             Sub(b, icon)
                 b.Image = icon
                 b.ImageAlign = ContentAlignment.MiddleLeft
@@ -242,45 +239,45 @@ Namespace ZENRILIN
         End Sub
     End Class
 
-    Friend NotInheritable Class SlotHolder111
-        Friend Shared ReadOnly Instance1 As Action(Of TextBox, String) = Sub(t, s) CueBanner.Send(t, CueBanner.EM_SETCUEBANNER, 0, s)
+    Friend NotInheritable Class TextBoxWatermarkSetApi
+        Friend Shared ReadOnly SetCueBanner As Action(Of TextBox, String) = Sub(t, s) CueBanner.Send(t, CueBanner.EM_SETCUEBANNER, 0, s)
         Friend Shared Sub Invoke(t As TextBox, s As String, slot As Action(Of TextBox, String))
             slot(t, s)
         End Sub
     End Class
 
     Friend NotInheritable Class TextBoxWatermarkClearApi
-        Friend Shared ReadOnly Slot01 As Action(Of TextBox) = Sub(t) CueBanner.Send(t, CueBanner.EM_SETCUEBANNER, 0, "")
+        Friend Shared ReadOnly ClearCueBanner As Action(Of TextBox) = Sub(t) CueBanner.Send(t, CueBanner.EM_SETCUEBANNER, 0, "")
         Friend Shared Sub Invoke(t As TextBox, slot As Action(Of TextBox))
             slot(t)
         End Sub
     End Class
 
-    Friend NotInheritable Class SingletonHolder008
-        Friend Shared ReadOnly Slot01 As Action(Of ComboBox, String) = Sub(c, s) CueBanner.Send(c, CueBanner.CB_SETCUEBANNER, 0, s)
+    Friend NotInheritable Class ComboBoxWatermarkSetApi
+        Friend Shared ReadOnly SetCueBanner As Action(Of ComboBox, String) = Sub(c, s) CueBanner.Send(c, CueBanner.CB_SETCUEBANNER, 0, s)
         Friend Shared Sub Invoke(c As ComboBox, s As String, slot As Action(Of ComboBox, String))
             slot(c, s)
         End Sub
     End Class
 
-    Friend NotInheritable Class SlotHolder089
-        Friend Shared ReadOnly Instance1 As Action(Of ComboBox) = Sub(c) CueBanner.Send(c, CueBanner.CB_SETCUEBANNER, 0, "")
+    Friend NotInheritable Class ComboBoxWatermarkClearApi
+        Friend Shared ReadOnly ClearCueBanner As Action(Of ComboBox) = Sub(c) CueBanner.Send(c, CueBanner.CB_SETCUEBANNER, 0, "")
         Friend Shared Sub Invoke(c As ComboBox, slot As Action(Of ComboBox))
             slot(c)
         End Sub
     End Class
 
     ''' <summary>Sets a progress bar's state (Win7特性.进度条状态 正常, 错误, 暂停 are PBST_NORMAL, _ERROR, _PAUSED).</summary>
-    Friend NotInheritable Class TextNormalizer
-        Friend Shared ReadOnly Primary As Action(Of ProgressBar, Integer) = Sub(p, state) CueBanner.Send(p, CueBanner.PBM_SETSTATE, state + 1, Nothing)
+    Friend NotInheritable Class ProgressBarStateSetter
+        Friend Shared ReadOnly SetState As Action(Of ProgressBar, Integer) = Sub(p, state) CueBanner.Send(p, CueBanner.PBM_SETSTATE, state + 1, Nothing)
         Friend Shared Sub Invoke(p As ProgressBar, state As Integer, slot As Action(Of ProgressBar, Integer))
             slot(p, state)
         End Sub
     End Class
 
     ''' <summary>A form's title.</summary>
-    Friend NotInheritable Class SelfInstanceHolder036
-        Friend Shared ReadOnly Instance16 As Func(Of Form, String) = Function(f) f.Text
+    Friend NotInheritable Class FormTitleReader
+        Friend Shared ReadOnly FormText As Func(Of Form, String) = Function(f) f.Text
         Friend Shared Function Invoke(f As Form, slot As Func(Of Form, String)) As String
             Return slot(f)
         End Function

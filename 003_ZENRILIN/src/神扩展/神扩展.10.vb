@@ -36,7 +36,7 @@ Namespace ZENRILIN.神扩展
                 ' Drawing straight away needs a window handle; before one exists, the invalidated
                 ' paint draws the borders once the control is shown.
                 If v画笔.Target.IsHandleCreated Then
-                    InstanceHolder933.Invoke(v画笔.Target, New Action(Of Control)(AddressOf v画笔.PaintControl), False, InstanceHolder933.Instance01)
+                    ControlInvoker.Invoke(v画笔.Target, New Action(Of Control)(AddressOf v画笔.PaintControl), False, ControlInvoker.InvokeOrBeginInvoke)
                 End If
             Catch ex As Exception
             End Try

@@ -32,7 +32,7 @@ Partial Public Module 神扩展
         Try
             Dim 动画 As New FadeAnimator
             动画.State = 状态
-            动画.SourceImage = SelfInstanceHolder062.Instance01.Invoke(Bmp)
+            动画.SourceImage = ImageCopier.NewBitmap.Invoke(Bmp)
             动画.Duration = 步进速度
             ' The step is clamped to 1..100 before the runner starts, so 0 becomes 1 and 250
             ' becomes 100.
@@ -44,7 +44,7 @@ Partial Public Module 神扩展
             End If
 
             '进行动画
-            SelfInstanceHolder013.Instance01.Invoke(New Action(AddressOf 动画.StartFade))
+            ThreadPoolRunner.TaskRun.Invoke(New Action(AddressOf 动画.StartFade))
         Catch ex As Exception
         End Try
     End Sub
@@ -67,7 +67,7 @@ Partial Public Module 神扩展
         Try
             Dim 动画 As New FadeInBitmapTimedRunner
             动画.State = 状态
-            动画.SourceImage = SlotHolder027.Instance1.Invoke(Bmp)
+            动画.SourceImage = BitmapCopier.NewBitmap.Invoke(Bmp)
             动画.StartValue = 步进速度
             ' Clamped to 1..100 like the Image overload.
             If 动画.StartValue < 1 Then
@@ -78,7 +78,7 @@ Partial Public Module 神扩展
             End If
 
             '进行动画
-            SelfInstanceHolder013.Instance01.Invoke(New Action(AddressOf 动画.Run))
+            ThreadPoolRunner.TaskRun.Invoke(New Action(AddressOf 动画.Run))
         Catch ex As Exception
         End Try
     End Sub
@@ -96,10 +96,10 @@ Partial Public Module 神扩展
         Try
             Dim 动画 As New FadeInBitmapIntervalRunner
             动画.State = 状态
-            动画.SourceImage = SlotHolder027.Instance1.Invoke(Bmp)
+            动画.SourceImage = BitmapCopier.NewBitmap.Invoke(Bmp)
 
             '进行动画
-            SelfInstanceHolder013.Instance01.Invoke(New Action(AddressOf 动画.Run))
+            ThreadPoolRunner.TaskRun.Invoke(New Action(AddressOf 动画.Run))
         Catch ex As Exception
         End Try
     End Sub
@@ -116,7 +116,7 @@ Partial Public Module 神扩展
         Try
             Dim 动画 As New FadeInImageCallbackRunner
             动画.State = 状态
-            动画.SourceImage = SelfInstanceHolder062.Instance01.Invoke(Bmp)
+            动画.SourceImage = ImageCopier.NewBitmap.Invoke(Bmp)
             动画.Duration = 步进速度
             ' Clamped to 1..100, so a negative step becomes 1.
             If 动画.Duration < 1 Then
@@ -127,7 +127,7 @@ Partial Public Module 神扩展
             End If
 
             '进行动画
-            SelfInstanceHolder013.Instance01.Invoke(New Action(AddressOf 动画.Run))
+            ThreadPoolRunner.TaskRun.Invoke(New Action(AddressOf 动画.Run))
         Catch ex As Exception
         End Try
     End Sub
@@ -156,7 +156,7 @@ Partial Public Module 神扩展
         Try
             Dim 动画 As New FadeOutImageControlTimedRunner
             动画.Context = 状态
-            动画.SourceImage = SelfInstanceHolder062.Instance01.Invoke(Bmp)
+            动画.SourceImage = ImageCopier.NewBitmap.Invoke(Bmp)
             动画.Steps = 步进速度
             ' The fade-out step is clamped to 1..100, matching the fade-in overloads.
             If 动画.Steps < 1 Then
@@ -167,7 +167,7 @@ Partial Public Module 神扩展
             End If
 
             '进行动画
-            SelfInstanceHolder013.Instance01.Invoke(New Action(AddressOf 动画.ProcessLoop))
+            ThreadPoolRunner.TaskRun.Invoke(New Action(AddressOf 动画.ProcessLoop))
         Catch ex As Exception
         End Try
     End Sub
@@ -188,7 +188,7 @@ Partial Public Module 神扩展
         Try
             Dim 动画 As New FadeOutImageTimedRunner
             动画.Context = 状态
-            动画.Source = SelfInstanceHolder062.Instance01.Invoke(Bmp)
+            动画.Source = ImageCopier.NewBitmap.Invoke(Bmp)
             动画.Steps = 步进速度
             ' Clamped to 1..100.
             If 动画.Steps < 1 Then
@@ -199,7 +199,7 @@ Partial Public Module 神扩展
             End If
 
             '进行动画
-            SelfInstanceHolder013.Instance01.Invoke(New Action(AddressOf 动画.ProcessLoop))
+            ThreadPoolRunner.TaskRun.Invoke(New Action(AddressOf 动画.ProcessLoop))
         Catch ex As Exception
         End Try
     End Sub
@@ -217,7 +217,7 @@ Partial Public Module 神扩展
         Try
             Dim 动画 As New FadeOutImageIntervalRunner
             动画.Context = 状态
-            动画.Source = SelfInstanceHolder062.Instance01.Invoke(Bmp)
+            动画.Source = ImageCopier.NewBitmap.Invoke(Bmp)
             动画.Steps = 步进速度
             ' Clamped to 1..100.
             If 动画.Steps < 1 Then
@@ -228,7 +228,7 @@ Partial Public Module 神扩展
             End If
 
             '进行动画
-            SelfInstanceHolder013.Instance01.Invoke(New Action(AddressOf 动画.ProcessLoop))
+            ThreadPoolRunner.TaskRun.Invoke(New Action(AddressOf 动画.ProcessLoop))
         Catch ex As Exception
         End Try
     End Sub
@@ -244,7 +244,7 @@ Partial Public Module 神扩展
         Try
             Dim 动画 As New FadeOutImageCallbackRunner
             动画.Context = 状态
-            动画.Source = SelfInstanceHolder062.Instance01.Invoke(Bmp)
+            动画.Source = ImageCopier.NewBitmap.Invoke(Bmp)
             动画.Steps = 步进速度
             ' Clamped to 1..100.
             If 动画.Steps < 1 Then
@@ -255,7 +255,7 @@ Partial Public Module 神扩展
             End If
 
             '进行动画
-            SelfInstanceHolder013.Instance01.Invoke(New Action(AddressOf 动画.ProcessLoop))
+            ThreadPoolRunner.TaskRun.Invoke(New Action(AddressOf 动画.ProcessLoop))
         Catch ex As Exception
         End Try
     End Sub
@@ -278,7 +278,7 @@ Partial Public Module 神扩展
         Try
             Dim 动画 As New FadeInImageControlRunner
             动画.Context = 状态
-            动画.Source = SelfInstanceHolder062.Instance01.Invoke(Bmp)
+            动画.Source = ImageCopier.NewBitmap.Invoke(Bmp)
             动画.Steps = 步进速度
             ' Clamped to 1..100.
             If 动画.Steps < 1 Then
@@ -289,7 +289,7 @@ Partial Public Module 神扩展
             End If
 
             '进行动画
-            SelfInstanceHolder013.Instance01.Invoke(New Action(AddressOf 动画.ProcessLoop))
+            ThreadPoolRunner.TaskRun.Invoke(New Action(AddressOf 动画.ProcessLoop))
         Catch ex As Exception
         End Try
     End Sub
@@ -308,7 +308,7 @@ Partial Public Module 神扩展
         Try
             Dim 动画 As New FadeOutImageControlRunner
             动画.Target = 状态
-            动画.Source = SelfInstanceHolder062.Instance01.Invoke(Bmp)
+            动画.Source = ImageCopier.NewBitmap.Invoke(Bmp)
             动画.Percent = 步进速度
             ' Clamped to 1..100.
             If 动画.Percent < 1 Then
@@ -319,7 +319,7 @@ Partial Public Module 神扩展
             End If
 
             '进行动画
-            SelfInstanceHolder013.Instance01.Invoke(New Action(AddressOf 动画.StartRender))
+            ThreadPoolRunner.TaskRun.Invoke(New Action(AddressOf 动画.StartRender))
         Catch ex As Exception
         End Try
     End Sub
@@ -340,7 +340,7 @@ Partial Public Module 神扩展
         Try
             Dim 动画 As New FadeInImageControlIntervalRunner
             动画.Target = 状态
-            动画.Source = SelfInstanceHolder062.Instance01.Invoke(Bmp)
+            动画.Source = ImageCopier.NewBitmap.Invoke(Bmp)
             动画.Percent = 步进速度
             ' Clamped to 1..100.
             If 动画.Percent < 1 Then
@@ -351,7 +351,7 @@ Partial Public Module 神扩展
             End If
 
             '进行动画
-            SelfInstanceHolder013.Instance01.Invoke(New Action(AddressOf 动画.StartRender))
+            ThreadPoolRunner.TaskRun.Invoke(New Action(AddressOf 动画.StartRender))
         Catch ex As Exception
         End Try
     End Sub
@@ -372,7 +372,7 @@ Partial Public Module 神扩展
         Try
             Dim 动画 As New FadeOutImageControlIntervalRunner
             动画.Target = 状态
-            动画.Source = SelfInstanceHolder062.Instance01.Invoke(Bmp)
+            动画.Source = ImageCopier.NewBitmap.Invoke(Bmp)
             动画.Percent = 步进速度
             ' Clamped to 1..100.
             If 动画.Percent < 1 Then
@@ -383,7 +383,7 @@ Partial Public Module 神扩展
             End If
 
             '进行动画
-            SelfInstanceHolder013.Instance01.Invoke(New Action(AddressOf 动画.StartRender))
+            ThreadPoolRunner.TaskRun.Invoke(New Action(AddressOf 动画.StartRender))
         Catch ex As Exception
         End Try
     End Sub
@@ -397,14 +397,14 @@ Partial Public Module 神扩展
     ''' 获取两种颜色之间指定位置的渐变颜色
     ''' </summary>
     Public Function 获取渐变对应颜色(起始颜色 As Color, 结束颜色 As Color, 获取位置 As Single) As Color
-        Return ColorGradientHolder.Instance01.Invoke(起始颜色, 结束颜色, 获取位置)
+        Return ColorGradientHolder.Blend.Invoke(起始颜色, 结束颜色, 获取位置)
     End Function
 
     ''' <summary>
     ''' 获取颜色数组中指定位置的渐变颜色
     ''' </summary>
     Public Function 获取渐变对应颜色(颜色数组 As Color(), 获取位置 As Single) As Color
-        Return IvoryHolder.Default.Invoke(颜色数组, 获取位置)
+        Return ColorArrayGradientHolder.Blend.Invoke(颜色数组, 获取位置)
     End Function
 
 #End Region
@@ -415,7 +415,7 @@ Partial Public Module 神扩展
     ''' 获取文件夹中的文件列表
     ''' </summary>
     Public Function 获取文件列表(文件夹路径 As String, Optional 包含子文件夹 As Boolean = False, Optional 扩展名列表 As String() = Nothing, Optional 去掉完整路径只保留文件名 As Boolean = False, Optional 去掉扩展名部分 As Boolean = False) As String()
-        Return InstanceHolder1010.Instance.Invoke(文件夹路径, 包含子文件夹, 扩展名列表, 去掉完整路径只保留文件名, 去掉扩展名部分)
+        Return FileLister.GetFiles.Invoke(文件夹路径, 包含子文件夹, 扩展名列表, 去掉完整路径只保留文件名, 去掉扩展名部分)
     End Function
 
     ''' <summary>
@@ -424,7 +424,7 @@ Partial Public Module 神扩展
     Public Function 获取文件列表(文件夹路径 As String, Optional 包含子文件夹 As Boolean = False, Optional 扩展名 As String = "*.*", Optional 去掉完整路径只保留文件名 As Boolean = False, Optional 去掉扩展名部分 As Boolean = False) As String()
         ' The single pattern is wrapped in a one-element array so both overloads share one
         ' implementation. The default "*.*" matches every file.
-        Return InstanceHolder1010.Instance.Invoke(文件夹路径, 包含子文件夹, New String() {扩展名}, 去掉完整路径只保留文件名, 去掉扩展名部分)
+        Return FileLister.GetFiles.Invoke(文件夹路径, 包含子文件夹, New String() {扩展名}, 去掉完整路径只保留文件名, 去掉扩展名部分)
     End Function
 
 #End Region
@@ -437,7 +437,7 @@ Partial Public Module 神扩展
     Public Sub 遍历资源(R As ResourceManager, 操作 As Action(Of KeyValuePair(Of String, Object)))
         ' The second argument lets the set be created if it is not yet loaded. The third lets
         ' lookup fall back to parent cultures. Only this one set is enumerated, not every culture.
-        Dim 枚举器 As IDictionaryEnumerator = R.GetResourceSet(InstanceHolder072.SharedInstance02.Invoke(), True, True).GetEnumerator()
+        Dim 枚举器 As IDictionaryEnumerator = R.GetResourceSet(ResourceCultureHolder.CurrentUICulture.Invoke(), True, True).GetEnumerator()
         While 枚举器.MoveNext()
             操作(New KeyValuePair(Of String, Object)(CStr(枚举器.Key), 枚举器.Value))
         End While
@@ -448,7 +448,7 @@ Partial Public Module 神扩展
     ''' </summary>
     Public Sub 遍历资源(R As ResourceManager, 操作 As Func(Of KeyValuePair(Of String, Object), Boolean))
         ' Same resource set as the Action overload, with the same culture source and flags.
-        Dim 枚举器 As IDictionaryEnumerator = R.GetResourceSet(InstanceHolder072.SharedInstance02.Invoke(), True, True).GetEnumerator()
+        Dim 枚举器 As IDictionaryEnumerator = R.GetResourceSet(ResourceCultureHolder.CurrentUICulture.Invoke(), True, True).GetEnumerator()
         While 枚举器.MoveNext()
             ' Enumeration stops at the first entry for which the callback returns True. Later
             ' entries are never visited.
@@ -504,7 +504,7 @@ Partial Public Module 神扩展
         过滤.ColumnName = 列名
         ' The row is indexed only when the check over the owning table's columns passes. Otherwise
         ' the fallback is returned, so a failed match never reaches the indexer below.
-        If Not ElmHolder.Default.Invoke(Dt.Table.Columns, New Func(Of DataColumn, Boolean)(AddressOf 过滤.Matches)) Then
+        If Not ColumnMatcher.AnyColumn.Invoke(Dt.Table.Columns, New Func(Of DataColumn, Boolean)(AddressOf 过滤.Matches)) Then
             Return DBNull时返回值
         End If
         ' Reads through the name stored on the filter, the same name the check above used.
@@ -535,21 +535,21 @@ Partial Public Module 神扩展
     ''' 依次按指定长度提取文本
     ''' </summary>
     Public Function 线性提取(源文本 As String, ParamArray 依次提取的长度 As UInteger()) As String()
-        Return TwoFactorAuth.Primary.Invoke(源文本, 依次提取的长度)
+        Return TextCutter.CutByLengths.Invoke(源文本, 依次提取的长度)
     End Function
 
     ''' <summary>
     ''' 插入字符串数组
     ''' </summary>
     Public Function 插入字符串数组(源数组 As String(), 要插入的数组 As String()) As String
-        Return SingletonHolder015.Slot01.Invoke(源数组, 要插入的数组)
+        Return ArrayInterleaver.Interleave.Invoke(源数组, 要插入的数组)
     End Function
 
     ''' <summary>
     ''' 插入字符串数组
     ''' </summary>
     Public Function 插入字符串数组(源数组 As String(), 要插入的字符串 As String) As String
-        Return NotifyHub.Secondary.Invoke(源数组, 要插入的字符串)
+        Return StringJoiner.Join.Invoke(源数组, 要插入的字符串)
     End Function
 
 #End Region
@@ -560,7 +560,7 @@ Partial Public Module 神扩展
     ''' 清空字段和属性值
     ''' </summary>
     Public Sub 清空字段和属性值(Of T As Class)(对象 As T)
-        InstanceHolder1052.Instance01.Invoke(对象)
+        ObjectResetter.ResetToDefaults.Invoke(对象)
     End Sub
 
     ''' <summary>

@@ -39,14 +39,14 @@ Partial Module 神扩展
             copy.Owner = Me
             ' VB's / divides as Double, so x = 37 gives 0.37F and x = 100 gives 1.0F. Integer
             ' division (\) would leave only 0 and 1.
-            copy.Frame = AspenHolder.KMPqk3wUM(SlotHolder027.KMPqk3wUM(SourceBitmap, SlotHolder027.Instance1), CSng(x / 100), AspenHolder.Default)
+            copy.Frame = AspenHolder.KMPqk3wUM(BitmapCopier.Invoke(SourceBitmap, BitmapCopier.NewBitmap), CSng(x / 100), AspenHolder.Default)
             ' Control.Invoke runs PublishFrame on the thread that owns the host's handle and
             ' blocks until it returns. So each frame is shown before the pause below starts.
             Progress.Host.Invoke(New CompletionHandler(AddressOf copy.PublishFrame))
             ' A Progress of exactly zero skips the pause, so steps follow each other with no
             ' delay.
             If Progress.Progress <> 0.0F Then
-                InstanceHolder0722.KMPqk3wUM(CInt(InstanceHolder38.KMPqk3wUM(Progress.Progress, InstanceHolder38.Instance01)), False, InstanceHolder0722.GfOutO6MR2)
+                InstanceHolder0722.KMPqk3wUM(CInt(MathRounder.Invoke(Progress.Progress, MathRounder.Round)), False, InstanceHolder0722.GfOutO6MR2)
             End If
         End Sub
     End Class
@@ -90,12 +90,12 @@ Partial Module 神扩展
         Friend Function BuildStepCondition(ByVal x As Integer) As Func(Of Boolean)
             Dim stepState As New FadeStepState()
             stepState.Fader = Me
-            stepState.Frame = CobaltHolder2.KMPqk3wUM(SelfInstanceHolder062.KMPqk3wUM(SourceImage, SelfInstanceHolder062.Instance01), CSng(x / 100), CobaltHolder2.Default)
+            stepState.Frame = CobaltHolder2.KMPqk3wUM(ImageCopier.Invoke(SourceImage, ImageCopier.NewBitmap), CSng(x / 100), CobaltHolder2.Default)
             ' The frame is built on the calling thread, but NotifyFrame runs on the host control's
             ' thread.
             State.Host.Invoke(New CompletionHandler(AddressOf stepState.NotifyFrame))
             If State.Progress <> 0.0F Then
-                InstanceHolder0722.KMPqk3wUM(CInt(InstanceHolder38.KMPqk3wUM(State.Progress, InstanceHolder38.Instance01)), False, InstanceHolder0722.GfOutO6MR2)
+                InstanceHolder0722.KMPqk3wUM(CInt(MathRounder.Invoke(State.Progress, MathRounder.Round)), False, InstanceHolder0722.GfOutO6MR2)
             End If
             ' The same Completed delegate is returned on every step without being called here. If
             ' it was never set, Nothing is returned.
@@ -141,12 +141,12 @@ Partial Module 神扩展
         End Sub
 
         Friend Function BuildStepCondition(ByVal x As Integer) As Func(Of Boolean)
-            Dim frame As Image = CobaltHolder2.KMPqk3wUM(SelfInstanceHolder062.KMPqk3wUM(SourceImage, SelfInstanceHolder062.Instance01), CSng(x / 100), CobaltHolder2.Default)
+            Dim frame As Image = CobaltHolder2.KMPqk3wUM(ImageCopier.Invoke(SourceImage, ImageCopier.NewBitmap), CSng(x / 100), CobaltHolder2.Default)
             ' There is no host control here, so FrameReady runs on whatever thread performs the
             ' step. Marshalling to the UI thread is up to the callback.
             State.FrameReady.Invoke(frame)
             If State.Progress <> 0.0F Then
-                InstanceHolder0722.KMPqk3wUM(CInt(InstanceHolder38.KMPqk3wUM(State.Progress, InstanceHolder38.Instance01)), False, InstanceHolder0722.GfOutO6MR2)
+                InstanceHolder0722.KMPqk3wUM(CInt(MathRounder.Invoke(State.Progress, MathRounder.Round)), False, InstanceHolder0722.GfOutO6MR2)
             End If
             Return State.Completed
         End Function
@@ -173,10 +173,10 @@ Partial Module 神扩展
         End Sub
 
         Friend Sub ApplyScale(ByVal x As Integer)
-            Dim frame As Image = CobaltHolder2.KMPqk3wUM(SelfInstanceHolder062.KMPqk3wUM(SourceImage, SelfInstanceHolder062.Instance01), CSng(x / 100), CobaltHolder2.Default)
+            Dim frame As Image = CobaltHolder2.KMPqk3wUM(ImageCopier.Invoke(SourceImage, ImageCopier.NewBitmap), CSng(x / 100), CobaltHolder2.Default)
             State.FrameReady.Invoke(frame)
             If State.Scale <> 0.0F Then
-                InstanceHolder0722.KMPqk3wUM(CInt(InstanceHolder38.KMPqk3wUM(State.Scale, InstanceHolder38.Instance01)), False, InstanceHolder0722.GfOutO6MR2)
+                InstanceHolder0722.KMPqk3wUM(CInt(MathRounder.Invoke(State.Scale, MathRounder.Round)), False, InstanceHolder0722.GfOutO6MR2)
             End If
         End Sub
     End Class
@@ -202,7 +202,7 @@ Partial Module 神扩展
         Friend Sub ApplyStep(ByVal x As Integer)
             ' This runner has no pause and no completion check. Each step only builds a frame and
             ' hands it to OnImageReady.
-            Dim frame As Image = CobaltHolder2.KMPqk3wUM(SelfInstanceHolder062.KMPqk3wUM(SourceImage, SelfInstanceHolder062.Instance01), CSng(x / 100), CobaltHolder2.Default)
+            Dim frame As Image = CobaltHolder2.KMPqk3wUM(ImageCopier.Invoke(SourceImage, ImageCopier.NewBitmap), CSng(x / 100), CobaltHolder2.Default)
             State.OnImageReady.Invoke(frame)
         End Sub
     End Class

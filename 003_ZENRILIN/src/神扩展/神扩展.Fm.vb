@@ -19,7 +19,7 @@ Partial Public Module 神扩展
     ''' <param name="要显示的透明图像"></param>
     ''' <param name="透明度_0到255"></param>
     Public Sub 透明窗体样式显示图像(要显示透明图像的窗体 As Form, 要显示的透明图像 As Bitmap, 透明度_0到255 As Byte)
-        SingletonHolder0672.Invoke(要显示透明图像的窗体, 要显示的透明图像, 透明度_0到255, SingletonHolder0672.Slot01)
+        FormImageShower.Invoke(要显示透明图像的窗体, 要显示的透明图像, 透明度_0到255, FormImageShower.ShowAsBackground)
     End Sub
 
     ''' <summary>
@@ -29,7 +29,7 @@ Partial Public Module 神扩展
     ''' <param name="要显示的透明图像"></param>
     Public Sub 透明窗体样式显示图像(要显示透明图像的窗体 As Form, 要显示的透明图像 As Bitmap)
         ' This passes 255, the top of the 0 to 255 range taken by the other overload.
-        SingletonHolder0672.Invoke(要显示透明图像的窗体, 要显示的透明图像, 255, SingletonHolder0672.Slot01)
+        FormImageShower.Invoke(要显示透明图像的窗体, 要显示的透明图像, 255, FormImageShower.ShowAsBackground)
     End Sub
 
 
@@ -51,7 +51,7 @@ ByVal T As TreeView,
 ByVal 保存路径 As String
 )
         ' This step runs before the export and is given the same path, so keep it first.
-        ExportPathPreparer.Invoke(保存路径, True, ExportPathPreparer.Instance01)
+        ExportPathPreparer.Invoke(保存路径, True, ExportPathPreparer.CreateFolder)
         SingletonHolder097.Invoke(T, 保存路径, SingletonHolder097.Slot01)
     End Sub
     Public Sub 添加路径节点(
@@ -82,22 +82,22 @@ ByVal 路径 As String
     End Sub
 
     Public Sub 添加盾牌小图标(ByVal Btn As Button)
-        InstanceHolder29.Invoke(Btn, InstanceHolder29.Instance01)
+        ButtonShieldSetter.Invoke(Btn, ButtonShieldSetter.ShowShield)
     End Sub
 
     Public Sub 设置图标(ByVal Btn As Button, 图标 As Bitmap)
-        MediaCatalog.Invoke(Btn, 图标, MediaCatalog.Primary)
+        ButtonIconSetter.Invoke(Btn, 图标, ButtonIconSetter.SetIcon)
     End Sub
 
     Public Sub 清除图标(ByVal Btn As Button)
-        InstanceHolder29.Invoke(Btn, InstanceHolder29.Instance02)
+        ButtonShieldSetter.Invoke(Btn, ButtonShieldSetter.ClearImage)
     End Sub
 
     Public Sub 设置进度条状态(
 ByVal 进度条 As ProgressBar,
 ByVal 状态 As Win7特性.进度条状态
 )
-        TextNormalizer.Invoke(进度条, 状态, TextNormalizer.Primary)
+        ProgressBarStateSetter.Invoke(进度条, 状态, ProgressBarStateSetter.SetState)
     End Sub
 
     ''' <summary>
@@ -110,32 +110,32 @@ ByVal 状态 As Win7特性.进度条状态
 ByVal Tb As TextBox,
 ByVal 提示文本 As String
 )
-        SlotHolder111.Invoke(Tb, 提示文本, SlotHolder111.Instance1)
+        TextBoxWatermarkSetApi.Invoke(Tb, 提示文本, TextBoxWatermarkSetApi.SetCueBanner)
     End Sub
 
     Public Sub 清除水印文本(
 ByVal Tb As TextBox
 )
-        TextBoxWatermarkClearApi.Invoke(Tb, TextBoxWatermarkClearApi.Slot01)
+        TextBoxWatermarkClearApi.Invoke(Tb, TextBoxWatermarkClearApi.ClearCueBanner)
     End Sub
 
     Public Sub 设置水印文本(
 ByVal Cb As ComboBox,
 ByVal 提示文本 As String
 )
-        SingletonHolder008.Invoke(Cb, 提示文本, SingletonHolder008.Slot01)
+        ComboBoxWatermarkSetApi.Invoke(Cb, 提示文本, ComboBoxWatermarkSetApi.SetCueBanner)
     End Sub
 
     Public Sub 清除水印文本(
 ByVal Cb As ComboBox
 )
-        SlotHolder089.Invoke(Cb, SlotHolder089.Instance1)
+        ComboBoxWatermarkClearApi.Invoke(Cb, ComboBoxWatermarkClearApi.ClearCueBanner)
     End Sub
 
     Public Function 标题(
 ByVal Fm As Form
 ) As String
-        Return SelfInstanceHolder036.Invoke(Fm, SelfInstanceHolder036.Instance16)
+        Return FormTitleReader.Invoke(Fm, FormTitleReader.FormText)
     End Function
 
     Public Function 最大值(Of T)(V As ICollection(Of T)) As T
