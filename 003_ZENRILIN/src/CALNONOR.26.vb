@@ -51,7 +51,7 @@ Namespace ZENRILIN
                         End If
                     Catch ex As Exception
                     End Try
-                    InstanceHolder0722.Run(50, False, InstanceHolder0722.Waiter)
+                    DelayRunner.Run(50, False, DelayRunner.Delay)
                 Loop
             End Sub
 

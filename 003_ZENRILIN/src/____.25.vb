@@ -26,7 +26,7 @@ Partial Class CT图形图像
                     ' dropped. Only in-place changes to stroke take effect.
                     work = stroke
                     ' CInt rounds halves to even: e = 5 gives 2, e = 7 gives 4.
-                    VistaHolder.KMPqk3wUM(work, CInt(e / 2), VistaHolder.Reserve)
+                    BitmapBlurrer.Invoke(work, CInt(e / 2), BitmapBlurrer.Blur)
 
                     Dim strength As Double
                     Try
@@ -35,7 +35,7 @@ Partial Class CT图形图像
                     End Try
 
                     work = stroke
-                    ApiGateway.KMPqk3wUM(work, strength, ApiGateway.Secondary)
+                    InPlaceFader.Invoke(work, strength, InPlaceFader.WithOpacity)
 
                     Dim result As Bitmap = New Bitmap(b.Width, b.Height)
                     Using resultGraphics As Graphics = Graphics.FromImage(result)

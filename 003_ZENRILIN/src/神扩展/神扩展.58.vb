@@ -29,7 +29,7 @@ Partial Module 神扩展
             End If
             ' The range is passed as 100 then 0, the reverse of the fade-in runners, which pass 0
             ' then 100.
-            SlotHolder071.KMPqk3wUM(100, 0, StartValue, 0, FrameCallback, SlotHolder071.Instance1)
+            SteppedLoopRunner.Invoke(100, 0, StartValue, 0, FrameCallback, SteppedLoopRunner.RunLoop)
         End Sub
 
         Friend Sub OnStep(ByVal x As Integer)
@@ -39,14 +39,14 @@ Partial Module 神扩展
             copy.Owner = Me
             ' VB's / divides as Double, so x = 37 gives 0.37F and x = 100 gives 1.0F. Integer
             ' division (\) would leave only 0 and 1.
-            copy.Frame = AspenHolder.KMPqk3wUM(BitmapCopier.Invoke(SourceBitmap, BitmapCopier.NewBitmap), CSng(x / 100), AspenHolder.Default)
+            copy.Frame = BitmapFader.Invoke(BitmapCopier.Invoke(SourceBitmap, BitmapCopier.NewBitmap), CSng(x / 100), BitmapFader.WithOpacity)
             ' Control.Invoke runs PublishFrame on the thread that owns the host's handle and
             ' blocks until it returns. So each frame is shown before the pause below starts.
             Progress.Host.Invoke(New CompletionHandler(AddressOf copy.PublishFrame))
             ' A Progress of exactly zero skips the pause, so steps follow each other with no
             ' delay.
             If Progress.Progress <> 0.0F Then
-                InstanceHolder0722.KMPqk3wUM(CInt(MathRounder.Invoke(Progress.Progress, MathRounder.Round)), False, InstanceHolder0722.GfOutO6MR2)
+                DelayRunner.Run(CInt(MathRounder.Invoke(Progress.Progress, MathRounder.Round)), False, DelayRunner.Delay)
             End If
         End Sub
     End Class
@@ -77,7 +77,7 @@ Partial Module 神扩展
             If OnStep Is Nothing Then
                 OnStep = New Action(Of Integer)(AddressOf ApplyStep)
             End If
-            SlotHolder071.KMPqk3wUM(0, 100, Duration, 0, OnStep, SlotHolder071.Instance1)
+            SteppedLoopRunner.Invoke(0, 100, Duration, 0, OnStep, SteppedLoopRunner.RunLoop)
         End Sub
 
         Friend Sub ApplyStep(ByVal a0 As Integer)
@@ -90,12 +90,12 @@ Partial Module 神扩展
         Friend Function BuildStepCondition(ByVal x As Integer) As Func(Of Boolean)
             Dim stepState As New FadeStepState()
             stepState.Fader = Me
-            stepState.Frame = CobaltHolder2.KMPqk3wUM(ImageCopier.Invoke(SourceImage, ImageCopier.NewBitmap), CSng(x / 100), CobaltHolder2.Default)
+            stepState.Frame = ImageFader.Invoke(ImageCopier.Invoke(SourceImage, ImageCopier.NewBitmap), CSng(x / 100), ImageFader.WithOpacity)
             ' The frame is built on the calling thread, but NotifyFrame runs on the host control's
             ' thread.
             State.Host.Invoke(New CompletionHandler(AddressOf stepState.NotifyFrame))
             If State.Progress <> 0.0F Then
-                InstanceHolder0722.KMPqk3wUM(CInt(MathRounder.Invoke(State.Progress, MathRounder.Round)), False, InstanceHolder0722.GfOutO6MR2)
+                DelayRunner.Run(CInt(MathRounder.Invoke(State.Progress, MathRounder.Round)), False, DelayRunner.Delay)
             End If
             ' The same Completed delegate is returned on every step without being called here. If
             ' it was never set, Nothing is returned.
@@ -130,7 +130,7 @@ Partial Module 神扩展
             If OnStep Is Nothing Then
                 OnStep = New Action(Of Integer)(AddressOf ApplyStep)
             End If
-            SlotHolder071.KMPqk3wUM(0, 100, StartValue, 0, OnStep, SlotHolder071.Instance1)
+            SteppedLoopRunner.Invoke(0, 100, StartValue, 0, OnStep, SteppedLoopRunner.RunLoop)
         End Sub
 
         Friend Sub ApplyStep(ByVal a0 As Integer)
@@ -141,12 +141,12 @@ Partial Module 神扩展
         End Sub
 
         Friend Function BuildStepCondition(ByVal x As Integer) As Func(Of Boolean)
-            Dim frame As Image = CobaltHolder2.KMPqk3wUM(ImageCopier.Invoke(SourceImage, ImageCopier.NewBitmap), CSng(x / 100), CobaltHolder2.Default)
+            Dim frame As Image = ImageFader.Invoke(ImageCopier.Invoke(SourceImage, ImageCopier.NewBitmap), CSng(x / 100), ImageFader.WithOpacity)
             ' There is no host control here, so FrameReady runs on whatever thread performs the
             ' step. Marshalling to the UI thread is up to the callback.
             State.FrameReady.Invoke(frame)
             If State.Progress <> 0.0F Then
-                InstanceHolder0722.KMPqk3wUM(CInt(MathRounder.Invoke(State.Progress, MathRounder.Round)), False, InstanceHolder0722.GfOutO6MR2)
+                DelayRunner.Run(CInt(MathRounder.Invoke(State.Progress, MathRounder.Round)), False, DelayRunner.Delay)
             End If
             Return State.Completed
         End Function
@@ -169,14 +169,14 @@ Partial Module 神扩展
                 OnStep = New Action(Of Integer)(AddressOf ApplyScale)
             End If
             ' No duration is passed here. Only the pause driven by State.Scale spaces the steps.
-            FadeRunner.KMPqk3wUM(0, 100, OnStep, FadeRunner.nntUbTSliV)
+            LoopRunner.Invoke(0, 100, OnStep, LoopRunner.RunLoop)
         End Sub
 
         Friend Sub ApplyScale(ByVal x As Integer)
-            Dim frame As Image = CobaltHolder2.KMPqk3wUM(ImageCopier.Invoke(SourceImage, ImageCopier.NewBitmap), CSng(x / 100), CobaltHolder2.Default)
+            Dim frame As Image = ImageFader.Invoke(ImageCopier.Invoke(SourceImage, ImageCopier.NewBitmap), CSng(x / 100), ImageFader.WithOpacity)
             State.FrameReady.Invoke(frame)
             If State.Scale <> 0.0F Then
-                InstanceHolder0722.KMPqk3wUM(CInt(MathRounder.Invoke(State.Scale, MathRounder.Round)), False, InstanceHolder0722.GfOutO6MR2)
+                DelayRunner.Run(CInt(MathRounder.Invoke(State.Scale, MathRounder.Round)), False, DelayRunner.Delay)
             End If
         End Sub
     End Class
@@ -196,13 +196,13 @@ Partial Module 神扩展
             If OnStep Is Nothing Then
                 OnStep = New Action(Of Integer)(AddressOf ApplyStep)
             End If
-            SlotHolder071.KMPqk3wUM(0, 100, Duration, 0, OnStep, SlotHolder071.Instance1)
+            SteppedLoopRunner.Invoke(0, 100, Duration, 0, OnStep, SteppedLoopRunner.RunLoop)
         End Sub
 
         Friend Sub ApplyStep(ByVal x As Integer)
             ' This runner has no pause and no completion check. Each step only builds a frame and
             ' hands it to OnImageReady.
-            Dim frame As Image = CobaltHolder2.KMPqk3wUM(ImageCopier.Invoke(SourceImage, ImageCopier.NewBitmap), CSng(x / 100), CobaltHolder2.Default)
+            Dim frame As Image = ImageFader.Invoke(ImageCopier.Invoke(SourceImage, ImageCopier.NewBitmap), CSng(x / 100), ImageFader.WithOpacity)
             State.OnImageReady.Invoke(frame)
         End Sub
     End Class

@@ -37,13 +37,13 @@ Partial Public Module 神扩展
 ByVal T As TreeView,
 ByVal 节点路径 As String
 ) As TreeNode
-        Return SlotHolder078.Invoke(T, 节点路径, SlotHolder078.Instance1)
+        Return TreePathNodeHolder.Invoke(T, 节点路径, TreePathNodeHolder.AddPath)
     End Function
 
     Public Function 导出节点(
 ByVal T As TreeView
 ) As String()
-        Return TreeExporter.Invoke(T, TreeExporter.Slot01)
+        Return TreeExporter.Invoke(T, TreeExporter.ExportPaths)
     End Function
 
     Public Sub 导出节点(
@@ -52,33 +52,33 @@ ByVal 保存路径 As String
 )
         ' This step runs before the export and is given the same path, so keep it first.
         ExportPathPreparer.Invoke(保存路径, True, ExportPathPreparer.CreateFolder)
-        SingletonHolder097.Invoke(T, 保存路径, SingletonHolder097.Slot01)
+        TreePathCommands.Invoke(T, 保存路径, TreePathCommands.SaveToFile)
     End Sub
     Public Sub 添加路径节点(
 ByVal T As TreeView,
 ByVal 节点路径数组() As String
 )
-        InstanceHolder58.Invoke(T, 节点路径数组, InstanceHolder58.Slot01)
+        TreePathsAdder.Invoke(T, 节点路径数组, TreePathsAdder.AddPaths)
     End Sub
     Public Sub 添加路径节点(
 ByVal T As TreeView,
 ByVal 节点路径数组 As ObjectModel.ReadOnlyCollection(Of String)
 )
-        ChestnutHolder.Invoke(T, 节点路径数组, ChestnutHolder.Default)
+        TreePathsAdder.Invoke(T, 节点路径数组, TreePathsAdder.AddPaths)
     End Sub
 
     Public Function 通过路径查找节点(
 ByVal Tv As TreeView,
 ByVal 路径 As String
 ) As TreeNode
-        Return SlotHolder078.Invoke(Tv, 路径, SlotHolder078.Instance2)
+        Return TreePathNodeHolder.Invoke(Tv, 路径, TreePathNodeHolder.FindPath)
     End Function
 
     Public Sub 清除指定路径节点的子节点(
 ByVal Tv As TreeView,
 ByVal 路径 As String
 )
-        SingletonHolder097.Invoke(Tv, 路径, SingletonHolder097.Slot02)
+        TreePathCommands.Invoke(Tv, 路径, TreePathCommands.ClearChildren)
     End Sub
 
     Public Sub 添加盾牌小图标(ByVal Btn As Button)
@@ -350,11 +350,11 @@ ByVal Fm As Form
     ''' how the input reaches Decimal.
     ''' </summary>
     Public Function 人民币大写金额字符串(数字金额 As Short) As String
-        Return PermissionSet.Invoke(CDec(数字金额), PermissionSet.Secondary)
+        Return RmbAmountConverter.Invoke(CDec(数字金额), RmbAmountConverter.ToUppercaseRmb)
     End Function
 
     Public Function 人民币大写金额字符串(数字金额 As Integer) As String
-        Return PermissionSet.Invoke(CDec(数字金额), PermissionSet.Secondary)
+        Return RmbAmountConverter.Invoke(CDec(数字金额), RmbAmountConverter.ToUppercaseRmb)
     End Function
 
     ''' <summary>
@@ -362,23 +362,23 @@ ByVal Fm As Form
     ''' conversion.
     ''' </summary>
     Public Function 人民币大写金额字符串(数字金额 As Long) As String
-        Return PermissionSet.Invoke(CDec(数字金额), PermissionSet.Secondary)
+        Return RmbAmountConverter.Invoke(CDec(数字金额), RmbAmountConverter.ToUppercaseRmb)
     End Function
 
     Public Function 人民币大写金额字符串(数字金额 As UShort) As String
-        Return PermissionSet.Invoke(CDec(数字金额), PermissionSet.Secondary)
+        Return RmbAmountConverter.Invoke(CDec(数字金额), RmbAmountConverter.ToUppercaseRmb)
     End Function
 
     Public Function 人民币大写金额字符串(数字金额 As UInteger) As String
-        Return PermissionSet.Invoke(CDec(数字金额), PermissionSet.Secondary)
+        Return RmbAmountConverter.Invoke(CDec(数字金额), RmbAmountConverter.ToUppercaseRmb)
     End Function
 
     Public Function 人民币大写金额字符串(数字金额 As ULong) As String
-        Return PermissionSet.Invoke(CDec(数字金额), PermissionSet.Secondary)
+        Return RmbAmountConverter.Invoke(CDec(数字金额), RmbAmountConverter.ToUppercaseRmb)
     End Function
 
     Public Function 人民币大写金额字符串(数字金额 As Decimal) As String
-        Return PermissionSet.Invoke(数字金额, PermissionSet.Secondary)
+        Return RmbAmountConverter.Invoke(数字金额, RmbAmountConverter.ToUppercaseRmb)
     End Function
 
     ''' <summary>
@@ -386,7 +386,7 @@ ByVal Fm As Form
     ''' values outside the Decimal range throw OverflowException before any text is built.
     ''' </summary>
     Public Function 人民币大写金额字符串(数字金额 As Single) As String
-        Return PermissionSet.Invoke(CDec(数字金额), PermissionSet.Secondary)
+        Return RmbAmountConverter.Invoke(CDec(数字金额), RmbAmountConverter.ToUppercaseRmb)
     End Function
 
     ''' <summary>
@@ -394,7 +394,7 @@ ByVal Fm As Form
     ''' values outside the Decimal range throw OverflowException.
     ''' </summary>
     Public Function 人民币大写金额字符串(数字金额 As Double) As String
-        Return PermissionSet.Invoke(CDec(数字金额), PermissionSet.Secondary)
+        Return RmbAmountConverter.Invoke(CDec(数字金额), RmbAmountConverter.ToUppercaseRmb)
     End Function
 
 End Module
