@@ -11,7 +11,7 @@ Partial Public Class CalteVia
 
 		Try
 
-			For Each 一对流程 In SingletonHolder060.KMPqk3wUM(InstanceHolder0762.KMPqk3wUM(Me, InstanceHolder0762.Instance), SingletonHolder060.Slot01)
+			For Each 一对流程 In AutoPropertyItemsReader.Invoke(AutoPropertyApiReader.Invoke(Me, AutoPropertyApiReader.AutoPropertyApi), AutoPropertyItemsReader.Items)
 
 				Dim 流程 As Object = 一对流程.值2
 
@@ -80,13 +80,13 @@ Partial Public Class CalteVia
 
 								Catch ex As Exception
 
-									InstanceHolder120.KMPqk3wUM(ex.Message, "", IntConstOps.KMPqk3wUM(572, IntConstOps.CIGTaprou), Nothing, InstanceHolder120.SharedInstance01)
+									ErrorReporter.Invoke(ex.Message, "", IntConstOps.KMPqk3wUM(572, IntConstOps.CIGTaprou), Nothing, ErrorReporter.DebugOutput)
 
 								End Try
 
 							End With
 
-							ContactBook.KMPqk3wUM(Me, ContactBook.Primary).Add(自动WebAPI特性)
+							AutoWebApisReader.Invoke(Me, AutoWebApisReader.AutoWebApis).Add(自动WebAPI特性)
 
 						End If
 
@@ -111,37 +111,37 @@ Partial Public Class CalteVia
 
 			Try
 
-				Dim 请求文本 As String = IntOps.KMPqk3wUM(InstanceHolder0262.KMPqk3wUM(请求数据, InstanceHolder0262.Slot01), IntOps.Temporary)
+				Dim 请求文本 As String = RequestTexts.Invoke(RequestBytesFilter.Invoke(请求数据, RequestBytesFilter.PassThrough), RequestTexts.BytesAsText)
 				Dim 宿主对象名称 As String
 				Dim 方法名称 As String = Nothing
 
 				' Without the separator, the whole text is the host name and 方法名称 stays Nothing.
-				If KilnHolder2.KMPqk3wUM(请求文本, IntConstOps.KMPqk3wUM(1128, IntConstOps.CIGTaprou), True, KilnHolder2.Pending) Then
-					宿主对象名称 = PathJoinOps.KMPqk3wUM(请求文本, IntConstOps.KMPqk3wUM(1128, IntConstOps.CIGTaprou), PathJoinOps.Tertiary)
-					方法名称 = PathJoinOps.KMPqk3wUM(请求文本, IntConstOps.KMPqk3wUM(1128, IntConstOps.CIGTaprou), PathJoinOps.Secondary)
+				If SeparatorFinder.Invoke(请求文本, IntConstOps.KMPqk3wUM(1128, IntConstOps.CIGTaprou), True, SeparatorFinder.Contains) Then
+					宿主对象名称 = SeparatorSplitter.Invoke(请求文本, IntConstOps.KMPqk3wUM(1128, IntConstOps.CIGTaprou), SeparatorSplitter.Before)
+					方法名称 = SeparatorSplitter.Invoke(请求文本, IntConstOps.KMPqk3wUM(1128, IntConstOps.CIGTaprou), SeparatorSplitter.After)
 				Else
 					宿主对象名称 = 请求文本
 				End If
 
-				Dim 对象实例 As Object = SpamFilter.KMPqk3wUM(Me, 宿主对象名称, 方法名称, SpamFilter.Primary)
+				Dim 对象实例 As Object = AutoPropertyValueReader.Invoke(Me, 宿主对象名称, 方法名称, AutoPropertyValueReader.ReadValue)
 
 				' A Nothing result sends no reply.
 				If 对象实例 IsNot Nothing Then
 
 					If TypeOf 对象实例 Is String Then
-						nQwIrrToMvoKositMan.KMPqk3wUM(SpruceHolder2.KMPqk3wUM(Me, SpruceHolder2.[Default]), BravoHolder.KMPqk3wUM(IntOps.KMPqk3wUM(对象实例, IntOps.Alternate), BravoHolder.Cached), 客户端标识, 通道编号, nQwIrrToMvoKositMan.Slot01)
+						UdpReplySender.Invoke(UdpReader.Invoke(Me, UdpReader.GetUdp), TextEncoder.Invoke(RequestTexts.Invoke(对象实例, RequestTexts.ValueAsText), TextEncoder.GetBytes), 客户端标识, 通道编号, UdpReplySender.Send)
 					Else
 						' Any value other than a String must be a Byte(). Otherwise the cast
 						' throws and the error is logged below.
-						nQwIrrToMvoKositMan.KMPqk3wUM(SpruceHolder2.KMPqk3wUM(Me, SpruceHolder2.[Default]), CType(对象实例, Byte()), 客户端标识, 通道编号, nQwIrrToMvoKositMan.Slot01)
+						UdpReplySender.Invoke(UdpReader.Invoke(Me, UdpReader.GetUdp), CType(对象实例, Byte()), 客户端标识, 通道编号, UdpReplySender.Send)
 					End If
 
 				End If
 
 			Catch ex As Exception
 
-				InstanceHolder120.KMPqk3wUM(ex.Message, "", IntConstOps.KMPqk3wUM(572, IntConstOps.CIGTaprou), Nothing, InstanceHolder120.SharedInstance01)
-				InstanceHolder120.KMPqk3wUM(IntOps.KMPqk3wUM(ex, IntOps.Pending), "", IntConstOps.KMPqk3wUM(572, IntConstOps.CIGTaprou), Nothing, InstanceHolder120.SharedInstance01)
+				ErrorReporter.Invoke(ex.Message, "", IntConstOps.KMPqk3wUM(572, IntConstOps.CIGTaprou), Nothing, ErrorReporter.DebugOutput)
+				ErrorReporter.Invoke(RequestTexts.Invoke(ex, RequestTexts.ExceptionText), "", IntConstOps.KMPqk3wUM(572, IntConstOps.CIGTaprou), Nothing, ErrorReporter.DebugOutput)
 
 			End Try
 

@@ -86,7 +86,7 @@ Namespace ZENRILIN
                     headerLines.Add(String.Format(IntConstOps.KMPqk3wUM(2362, IntConstOps.CIGTaprou), param.Name, If(index <> parameters.Length - 1, IntConstOps.KMPqk3wUM(2764, IntConstOps.CIGTaprou), "")))
                     bodyLines.Add(String.Format(IntConstOps.KMPqk3wUM(26642, IntConstOps.CIGTaprou), param.Name, param.ParameterType.ToString().Replace(IntConstOps.KMPqk3wUM(510, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(516, IntConstOps.CIGTaprou)).Replace(IntConstOps.KMPqk3wUM(8474, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(26434, IntConstOps.CIGTaprou)), If(index <> parameters.Length - 1, IntConstOps.KMPqk3wUM(2764, IntConstOps.CIGTaprou), "")))
                     argNames.Add(param.Name)
-                    Dim description As String = CursorTheme.KMPqk3wUM(Me, param, CursorTheme.Primary)
+                    Dim description As String = ParameterDescriptionReader.Invoke(Me, param, ParameterDescriptionReader.Description)
                     paramLines.Add(IntConstOps.KMPqk3wUM(26674, IntConstOps.CIGTaprou) & param.Name & IntConstOps.KMPqk3wUM(2534, IntConstOps.CIGTaprou) & IntConstOps.KMPqk3wUM(26682, IntConstOps.CIGTaprou) & param.ParameterType.Name & IntConstOps.KMPqk3wUM(2534, IntConstOps.CIGTaprou) & If(description IsNot Nothing AndAlso Len(description.Trim()) <> 0, IntConstOps.KMPqk3wUM(26692, IntConstOps.CIGTaprou) & description, ""))
                     ' Reflection reports "no default" as DBNull.Value, whose ToString() is empty.
                     ' The length test skips that case as well as a default of Nothing.

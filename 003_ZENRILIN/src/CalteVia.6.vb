@@ -9,7 +9,7 @@ Namespace ZENRILIN
         ''' </summary>
         Private Function ParseRequest(ByVal context As HttpListenerContext) As 查询
             Try
-                Dim url As String = ElmHolder2.KMPqk3wUM(Me, context, ElmHolder2.Default)
+                Dim url As String = RequestPathReader.Invoke(Me, context, RequestPathReader.ReadRequestPath)
 
                 If Len(Trim(url)) = 0 Then
                     Return New 查询
@@ -172,7 +172,7 @@ Namespace ZENRILIN
                             If method.ParameterBlock Is Nothing OrElse Len(Trim(method.ParameterBlock)) = 0 Then
                                 ' Runs only when ParameterBlock is blank, and before the method's
                                 ' text is read below.
-                                InstanceHolder0792.KMPqk3wUM(method, InstanceHolder0792.Slot06)
+                                MethodDocBuilder.Invoke(method, MethodDocBuilder.BuildMethodDoc)
                             End If
 
                             Return NameReader.Run(method, NameReader.ParameterBlock)
