@@ -8,17 +8,17 @@ Friend Partial Class CALNONOR
 
 #Region "标签文本"
     Private Sub RefreshLinkText()
-        If Not ControlStateChecker.KMPqk3wUM(Me, ControlStateChecker.Fallback) Then
+        If Not ControlStateChecker.Invoke(Me, ControlStateChecker.IsHandleCreated) Then
             Return
         End If
-        If ControlFocusChecker.KMPqk3wUM(Me, ControlFocusChecker.Slot02) Then
+        If ControlFocusChecker.Invoke(Me, ControlFocusChecker.Focused) Then
             Return
         End If
-        Dim newText As String = TextProvider.KMPqk3wUM(Me, TextProvider.RseschB9Ef)
+        Dim newText As String = TextProvider.Invoke(Me, TextProvider.ControlText)
         ' The layout call only runs when the text actually differs from the stored value.
         If newText <> DirectCast(_accessibleText, String) Then
             _accessibleText = newText
-            ControlLocationSetter.KMPqk3wUM(Me, New Point(-1, -1), ControlLocationSetter.Instance06)
+            LinkClickHandler.Invoke(Me, New Point(-1, -1), LinkClickHandler.HandleLinkClick)
         End If
     End Sub
 #End Region
@@ -36,10 +36,10 @@ Friend Partial Class CALNONOR
             _isLayoutPending = value
             ' Turning AutoSize off clears both size values.
             If Not _isLayoutPending Then
-                ControlSizeSetter.KMPqk3wUM(Me, New Size(0, 0), ControlSizeSetter.Backup)
-                ControlSizeSetter.KMPqk3wUM(Me, New Size(0, 0), ControlSizeSetter.Shadow)
+                ControlSizeSetter.Invoke(Me, New Size(0, 0), ControlSizeSetter.SetMaximumSize)
+                ControlSizeSetter.Invoke(Me, New Size(0, 0), ControlSizeSetter.SetMinimumSize)
             End If
-            ControlInvalidator.KMPqk3wUM(Me, ControlInvalidator.Main)
+            ControlInvalidator.Invoke(Me, ControlInvalidator.Invalidate)
         End Set
     End Property
 #End Region
@@ -52,14 +52,14 @@ Friend Partial Class CALNONOR
         End Get
         Set(value As TextRenderingHint)
             _textRenderingHint = value
-            ControlLocationSetter.KMPqk3wUM(Me, New Point(-1, -1), ControlLocationSetter.Instance06)
+            LinkClickHandler.Invoke(Me, New Point(-1, -1), LinkClickHandler.HandleLinkClick)
         End Set
     End Property
 #End Region
 
 #Region "可用状态改变"
     Protected Overrides Sub OnEnabledChanged(e As EventArgs)
-        ControlLocationSetter.KMPqk3wUM(Me, New Point(-1, -1), ControlLocationSetter.Instance06)
+        LinkClickHandler.Invoke(Me, New Point(-1, -1), LinkClickHandler.HandleLinkClick)
         MyBase.OnEnabledChanged(e)
     End Sub
 #End Region
@@ -71,28 +71,28 @@ Friend Partial Class CALNONOR
             If _isLayoutPending Then
                 ' Both size values are cleared to 0,0 before the pending size is set, then set
                 ' from the resulting size afterwards; keep this order.
-                ControlSizeSetter.KMPqk3wUM(Me, New Size(0, 0), ControlSizeSetter.Backup)
-                ControlSizeSetter.KMPqk3wUM(Me, New Size(0, 0), ControlSizeSetter.Shadow)
-                If _accessibleText IsNot Nothing AndAlso ObjectEqualityHelper.KMPqk3wUM(_accessibleText, ObjectEqualityHelper.Slot01) <> 0 Then
+                ControlSizeSetter.Invoke(Me, New Size(0, 0), ControlSizeSetter.SetMaximumSize)
+                ControlSizeSetter.Invoke(Me, New Size(0, 0), ControlSizeSetter.SetMinimumSize)
+                If _accessibleText IsNot Nothing AndAlso TextLengthReader.Invoke(_accessibleText, TextLengthReader.TextLength) <> 0 Then
                     ' The measured text is combined with a fixed 4x2 size, the two _textOffset
                     ' components and a height from the control, in that order; Integer.MaxValue is
                     ' passed with the width as the other bound.
-                    Dim textSize As Size = SizeCalculator.KMPqk3wUM(SizeCalculator.KMPqk3wUM(SizeCalculator.KMPqk3wUM(TextMeasurer.KMPqk3wUM(TextProvider.KMPqk3wUM(LinkInfoProvider.KMPqk3wUM(Me, LinkInfoProvider.Primary), TextProvider.Slot06), ControlWidthProvider.KMPqk3wUM(Me, ControlWidthProvider.Slot01), Integer.MaxValue, TextMeasurer.Default), New Size(4, 2), SizeCalculator.XokBeum3Lo), New Size(SizeMath.KMPqk3wUM(_textOffset, SizeMath.SharedInstance01), SizeMath.KMPqk3wUM(_textOffset, SizeMath.SharedInstance02)), SizeCalculator.XokBeum3Lo), New Size(0, ControlHeightProvider.KMPqk3wUM(Me, ControlHeightProvider.cSmdiuAxGr)), SizeCalculator.XokBeum3Lo)
-                    ControlSizeSetter.KMPqk3wUM(Me, textSize, ControlSizeSetter.Pending)
+                    Dim textSize As Size = SizeCalculator.Invoke(SizeCalculator.Invoke(SizeCalculator.Invoke(TextMeasurer.Invoke(TextProvider.Invoke(RendererGetter.Invoke(Me, RendererGetter.GetRenderer), TextProvider.DisplayText), ControlFontReader.Invoke(Me, ControlFontReader.GetFont), Integer.MaxValue, TextMeasurer.MeasureTextSize), New Size(4, 2), SizeCalculator.Add), New Size(PointCoordinateReader.Invoke(_textOffset, PointCoordinateReader.X), PointCoordinateReader.Invoke(_textOffset, PointCoordinateReader.Y)), SizeCalculator.Add), New Size(0, InnerPaddingHeightReader.Invoke(Me, InnerPaddingHeightReader.TopPlusBottom)), SizeCalculator.Add)
+                    ControlSizeSetter.Invoke(Me, textSize, ControlSizeSetter.SetSize)
                 Else
                     ' Text that is missing or fails the check above falls back to a fixed 20x19
                     ' size.
-                    ControlSizeSetter.KMPqk3wUM(Me, New Size(20, 19), ControlSizeSetter.Pending)
+                    ControlSizeSetter.Invoke(Me, New Size(20, 19), ControlSizeSetter.SetSize)
                 End If
-                ControlSizeSetter.KMPqk3wUM(Me, ControlSizeProvider.KMPqk3wUM(Me, ControlSizeProvider.Primary), ControlSizeSetter.Backup)
-                ControlSizeSetter.KMPqk3wUM(Me, ControlSizeProvider.KMPqk3wUM(Me, ControlSizeProvider.Primary), ControlSizeSetter.Shadow)
+                ControlSizeSetter.Invoke(Me, ControlSizeProvider.Invoke(Me, ControlSizeProvider.GetSize), ControlSizeSetter.SetMaximumSize)
+                ControlSizeSetter.Invoke(Me, ControlSizeProvider.Invoke(Me, ControlSizeProvider.GetSize), ControlSizeSetter.SetMinimumSize)
             End If
             If _autoSize Then
-                ControlSizeSetter.KMPqk3wUM(Me, New Size(0, 0), ControlSizeSetter.Backup)
-                ControlSizeSetter.KMPqk3wUM(Me, New Size(0, 0), ControlSizeSetter.Shadow)
+                ControlSizeSetter.Invoke(Me, New Size(0, 0), ControlSizeSetter.SetMaximumSize)
+                ControlSizeSetter.Invoke(Me, New Size(0, 0), ControlSizeSetter.SetMinimumSize)
                 ' A _bottomY of 0 counts as 1. Example: _bottomY 0, height 10, _baseOffset2 2
                 ' gives 13.
-                ControlPaddingSetter.KMPqk3wUM(Me, If(_bottomY = 0, 1, _bottomY) + ControlHeightProvider.KMPqk3wUM(Me, ControlHeightProvider.fA9d7rE0wO) + _baseOffset2, ControlPaddingSetter.Instance01)
+                ControlHeightSetter.Invoke(Me, If(_bottomY = 0, 1, _bottomY) + InnerPaddingHeightReader.Invoke(Me, InnerPaddingHeightReader.TopPlusBottom) + _baseOffset2, ControlHeightSetter.SetHeight)
             End If
         Catch ex As Exception
         End Try
@@ -104,19 +104,19 @@ Friend Partial Class CALNONOR
     Private Sub HandleLinkClick(point As Point) '移开鼠标 需要 全局 本地坐标 用鼠标参数
         Dim linkState As Boolean
         Dim expectedState As Boolean = True
-        If Not ControlStateChecker.KMPqk3wUM(Me, ControlStateChecker.Fallback) Then
+        If Not ControlStateChecker.Invoke(Me, ControlStateChecker.IsHandleCreated) Then
             Return
         End If
         ' The position is stored before either the refresh or the invalidate call runs, so both
         ' paths see it.
-        LinkInfoProvider.KMPqk3wUM(Me, LinkInfoProvider.Primary).链接传入坐标 = point
+        RendererGetter.Invoke(Me, RendererGetter.GetRenderer).链接传入坐标 = point
         linkState = _isAutoSize
         If linkState Then
             If linkState = expectedState Then
-                ControlRefresher.KMPqk3wUM(Me, ControlRefresher.b3OdsfeBqw)
+                ControlRefresher.Invoke(Me, ControlRefresher.Refresh)
             End If
         Else
-            ControlInvalidator.KMPqk3wUM(Me, ControlInvalidator.Cached)
+            ControlInvalidator.Invoke(Me, ControlInvalidator.Invalidate)
         End If
     End Sub
 #End Region

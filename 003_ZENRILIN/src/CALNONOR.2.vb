@@ -28,7 +28,7 @@ Namespace ZENRILIN
         <Browsable(False)>
         Public ReadOnly Property Bindings() As 变量绑定类
             Get
-                Return InstanceHolder57.KMPqk3wUM(Me, InstanceHolder57.Instance02)
+                Return BindingObjectGetter.Invoke(Me, BindingObjectGetter.GetBinding)
             End Get
         End Property
 
@@ -58,7 +58,7 @@ Namespace ZENRILIN
             _isDirty = value
             ' Selecting passes a value built from this control; clearing the selection passes
             ' Nothing instead. The field is set before the call.
-            TaskScheduler.KMPqk3wUM(Me, If(_isDirty, SelfInstanceHolder019.KMPqk3wUM(Me, SelfInstanceHolder019.Instance01), Nothing), TaskScheduler.Secondary)
+            SelectionStateSetter.Invoke(Me, If(_isDirty, SelectionStateReader.Invoke(Me, SelectionStateReader.GetState), Nothing), SelectionStateSetter.SetState)
         End Sub
 
     End Class

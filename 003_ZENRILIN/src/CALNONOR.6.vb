@@ -12,32 +12,32 @@ Partial Friend Class CALNONOR
 #End Region
 
     Public Sub New()
-        TooltipHost.KMPqk3wUM(Me, New 变量绑定类(Me), TooltipHost.Primary)
+        BindingObjectSetter.Invoke(Me, New 变量绑定类(Me), BindingObjectSetter.SetBinding)
         _isDirty = False
         _decimalPlaces = 2
         _bottomY = 0
         _cachedImage = Nothing
         _textOpacity = 1.0F
-        _borderColor = SelfInstanceHolder024.KMPqk3wUM(0, 51, 153, SelfInstanceHolder024.Instance01)
-        InstanceHolder36.KMPqk3wUM(Me, "", InstanceHolder36.Instance16)
-        SingletonHolder0392.KMPqk3wUM(Me, False, SingletonHolder0392.Slot05)
+        _borderColor = ColorMaker.Invoke(0, 51, 153, ColorMaker.FromArgb)
+        StringSetter.Invoke(Me, "", StringSetter.SetLinkText)
+        FlagSetter.Invoke(Me, False, FlagSetter.SetIsDrawing)
         _links = New List(Of CT图形图像.彩色文字图像.链接)()
         _isHovering = False
-        InstanceHolder433.KMPqk3wUM(Me, New CT图形图像.彩色文字图像(), InstanceHolder433.Instance01)
+        RendererSetter.Invoke(Me, New CT图形图像.彩色文字图像(), RendererSetter.SetRenderer)
         _baseOffset = 2
         _hasCustomColor = False
-        _linkColor = cOgh8RnrJ6ByamAMC3M.KMPqk3wUM(cOgh8RnrJ6ByamAMC3M.Primary)
-        _hoverColor2 = cOgh8RnrJ6ByamAMC3M.KMPqk3wUM(cOgh8RnrJ6ByamAMC3M.Primary)
-        _hoverColor = SelfInstanceHolder024.KMPqk3wUM(0, 102, 204, SelfInstanceHolder024.Instance01)
-        _underlineColor = SelfInstanceHolder024.KMPqk3wUM(0, 102, 204, SelfInstanceHolder024.Instance01)
-        _activeColor = SelfInstanceHolder024.KMPqk3wUM(51, 153, 255, SelfInstanceHolder024.Instance01)
+        _linkColor = LinkColorProvider.Invoke(LinkColorProvider.Blue)
+        _hoverColor2 = LinkColorProvider.Invoke(LinkColorProvider.Blue)
+        _hoverColor = ColorMaker.Invoke(0, 102, 204, ColorMaker.FromArgb)
+        _underlineColor = ColorMaker.Invoke(0, 102, 204, ColorMaker.FromArgb)
+        _activeColor = ColorMaker.Invoke(51, 153, 255, ColorMaker.FromArgb)
         _textRenderingHint = TextRenderingHint.ClearTypeGridFit
         _isAutoSize = False
         _isUnderlined = True
         _isActivated = True
         _image = Nothing
         _textOffset = New Point(0, 5)
-        _underlineStyle = SlotHolder053.KMPqk3wUM(NoiseFilter.KMPqk3wUM(Me, NoiseFilter.Primary), SlotHolder053.Instance1)
+        _underlineStyle = UnderlineStyleReader.Invoke(ControlFontReader.Invoke(Me, ControlFontReader.GetFont), UnderlineStyleReader.FromFont)
         _activeLink = Nothing
         _cachedBounds = Nothing
         _cachedText = Nothing
@@ -57,10 +57,10 @@ Partial Friend Class CALNONOR
         _baseOffset2 = 0
         _autoWrap = False
         _isBorderVisible = False
-        InstanceHolder463.KMPqk3wUM(Me, New 图形图像.切割边距(), InstanceHolder463.Instance03)
-        SpindleHolder.KMPqk3wUM(Me, New 内部边距(), SpindleHolder.Default)
+        CropMarginSetter.Invoke(Me, New 图形图像.切割边距(), CropMarginSetter.SetMargin)
+        InnerPaddingSetter.Invoke(Me, New 内部边距(), InnerPaddingSetter.SetInnerPadding)
         _lineHeightScale = 1.0F
-        BreadcrumbTrail.KMPqk3wUM(Me, New 变量集合(), BreadcrumbTrail.Primary)
+        VariablesSetter.Invoke(Me, New 变量集合(), VariablesSetter.SetVariables)
         _linkEdits = New List(Of CT图形图像.彩色文字图像.链接编辑)()
         _cachedText2 = Nothing
         _cachedFont = Nothing
@@ -71,12 +71,12 @@ Partial Friend Class CALNONOR
         _updateMode = 更新方式.手动
         _isLayoutPending = False
         _accessibleText = ""
-        SchemaLoader.KMPqk3wUM(Me, SchemaLoader.Extra)
+        StartupCalls.Invoke(Me, StartupCalls.InitializeComponent)
         ' RaiseDelayedHover is given its own thread, so whatever it touches on the control must
         ' not assume it runs on the UI thread.
         Dim worker As New Thread(New ThreadStart(AddressOf RaiseDelayedHover))
-        SingletonHolder0392.KMPqk3wUM(worker, True, SingletonHolder0392.Slot06)
-        SchemaLoader.KMPqk3wUM(worker, SchemaLoader.Spare)
+        FlagSetter.Invoke(worker, True, FlagSetter.SetIsBackground)
+        StartupCalls.Invoke(worker, StartupCalls.StartThread)
     End Sub
 
 #Region "文字排版"
@@ -85,25 +85,25 @@ Partial Friend Class CALNONOR
         ' The flag is cleared before parsing, so code that checks _isInitialized does not treat
         ' the text as ready while pieces are still being added.
         _isInitialized = False
-        Dim parts As String() = FernGlade.KMPqk3wUM(DirectCast(_editTarget, String), SlotHolder107.KMPqk3wUM(12054, SlotHolder107.CIGTaprou), SlotHolder107.KMPqk3wUM(12062, SlotHolder107.CIGTaprou), "", False, FernGlade.Primary)
+        Dim parts As String() = MarkedPieceFinder.Invoke(DirectCast(_editTarget, String), SlotHolder107.KMPqk3wUM(12054, SlotHolder107.CIGTaprou), SlotHolder107.KMPqk3wUM(12062, SlotHolder107.CIGTaprou), "", False, MarkedPieceFinder.Between)
         ' If the first delimiter pair yields no pieces, there is nothing to add from it. The link
         ' pass still runs.
         If parts Is Nothing Then parts = New String() {}
         For Each item As String In parts
-            InstanceHolder36.KMPqk3wUM(InstanceHolder0911.KMPqk3wUM(Me, InstanceHolder0911.Instance01), item, InstanceHolder36.Instance15)
+            StringSetter.Invoke(VariablesGetter.Invoke(Me, VariablesGetter.GetVariables), item, StringSetter.AddVariable)
         Next
         ' This second pass uses the same delimiter pair as FormatLinkText. Its pieces go into the
         ' same collection as those from the first pass.
-        parts = FernGlade.KMPqk3wUM(DirectCast(_editTarget, String), SlotHolder107.KMPqk3wUM(12070, SlotHolder107.CIGTaprou), SlotHolder107.KMPqk3wUM(12078, SlotHolder107.CIGTaprou), "", False, FernGlade.Primary)
+        parts = MarkedPieceFinder.Invoke(DirectCast(_editTarget, String), SlotHolder107.KMPqk3wUM(12070, SlotHolder107.CIGTaprou), SlotHolder107.KMPqk3wUM(12078, SlotHolder107.CIGTaprou), "", False, MarkedPieceFinder.Between)
         If parts Is Nothing Then parts = New String() {}
         For Each linkItem As String In parts
-            InstanceHolder36.KMPqk3wUM(InstanceHolder0911.KMPqk3wUM(Me, InstanceHolder0911.Instance01), linkItem, InstanceHolder36.Instance15)
+            StringSetter.Invoke(VariablesGetter.Invoke(Me, VariablesGetter.GetVariables), linkItem, StringSetter.AddVariable)
         Next
         _isInitialized = True
     End Sub
 
     Private Sub FormatLinkText()
-        Dim parts As String() = FernGlade.KMPqk3wUM(DirectCast(_editTarget, String), SlotHolder107.KMPqk3wUM(12070, SlotHolder107.CIGTaprou), SlotHolder107.KMPqk3wUM(12078, SlotHolder107.CIGTaprou), "", False, FernGlade.Primary)
+        Dim parts As String() = MarkedPieceFinder.Invoke(DirectCast(_editTarget, String), SlotHolder107.KMPqk3wUM(12070, SlotHolder107.CIGTaprou), SlotHolder107.KMPqk3wUM(12078, SlotHolder107.CIGTaprou), "", False, MarkedPieceFinder.Between)
         If parts Is Nothing Then Return
         If parts.Length = 0 Then Return
         ' The work is done on a local copy that is assigned once at the end, so _editTarget stays
@@ -112,7 +112,7 @@ Partial Friend Class CALNONOR
         For Each item As String In parts
             ' Each piece is replaced on the running result, so later replacements see the text
             ' already changed by earlier ones.
-            result = SingletonHolder078.KMPqk3wUM(result, InstanceHolder128.KMPqk3wUM(SlotHolder107.KMPqk3wUM(12086, SlotHolder107.CIGTaprou), item, InstanceHolder128.SharedInstance01), InstanceHolder443.KMPqk3wUM(SlotHolder107.KMPqk3wUM(12104, SlotHolder107.CIGTaprou), item, item, InstanceHolder443.Instance01), True, SingletonHolder078.Slot01)
+            result = TextReplacer.Invoke(result, StringConcatenator.Invoke(SlotHolder107.KMPqk3wUM(12086, SlotHolder107.CIGTaprou), item, StringConcatenator.Concat), StringFormatter.Invoke(SlotHolder107.KMPqk3wUM(12104, SlotHolder107.CIGTaprou), item, item, StringFormatter.Format), True, TextReplacer.Replace)
         Next
         _editTarget = result
     End Sub
@@ -120,7 +120,7 @@ Partial Friend Class CALNONOR
     Private Function HasLinkTarget(linkText As String) As Boolean
         ' A link text counts as having a target whenever the lookup returns any object. Nothing is
         ' the only answer that means no target.
-        Return SingletonHolder0062.KMPqk3wUM(InstanceHolder0911.KMPqk3wUM(Me, InstanceHolder0911.Instance01), linkText, SingletonHolder0062.Slot01) IsNot Nothing
+        Return VariableFinder.Invoke(VariablesGetter.Invoke(Me, VariablesGetter.GetVariables), linkText, VariableFinder.ByName) IsNot Nothing
     End Function
 
 #End Region

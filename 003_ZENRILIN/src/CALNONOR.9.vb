@@ -14,7 +14,7 @@ Partial Friend Class CALNONOR
             If Me.Bindings.Count = 0 AndAlso Me.变量集.Count = 0 Then Return DirectCast(_editTarget, String)
 
             Dim 文本 As String = DirectCast(_editTarget, String)
-            Dim 列表 As String() = FernGlade.KMPqk3wUM(文本, IntConstOps.KMPqk3wUM(12168, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(12190, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(1684, IntConstOps.CIGTaprou), False, FernGlade.Primary)
+            Dim 列表 As String() = MarkedPieceFinder.Invoke(文本, IntConstOps.KMPqk3wUM(12168, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(12190, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(1684, IntConstOps.CIGTaprou), False, MarkedPieceFinder.Between)
 
             If 列表 IsNot Nothing AndAlso 列表.Length <> 0 Then
                 For Each p As String In 列表
