@@ -11,9 +11,9 @@ Namespace ZENRILIN
             Friend Function FindLastValue(条件 As Func(Of Value, Boolean)) As Value
                 ' Walks from the highest index down, so the last matching binding wins; Nothing
                 ' comes back when none matches or the list is empty.
-                For i As Integer = InstanceHolder94.Run(AmberHolder.Run(Me, AmberHolder.Default), InstanceHolder94.Instance17) - 1 To 0 Step -1
-                    If 条件(DirectCast(SelfInstanceHolder117.Run(AmberHolder.Run(Me, AmberHolder.Default), i, SelfInstanceHolder117.Instance02), Value)) Then
-                        Return DirectCast(SelfInstanceHolder117.Run(AmberHolder.Run(Me, AmberHolder.Default), i, SelfInstanceHolder117.Instance02), Value)
+                For i As Integer = ListCounter.Run(BindingListReader.Run(Me, BindingListReader.GetList), ListCounter.Count) - 1 To 0 Step -1
+                    If 条件(DirectCast(ListItemReader.Run(BindingListReader.Run(Me, BindingListReader.GetList), i, ListItemReader.GetItem), Value)) Then
+                        Return DirectCast(ListItemReader.Run(BindingListReader.Run(Me, BindingListReader.GetList), i, ListItemReader.GetItem), Value)
                     End If
                 Next
                 Return Nothing
@@ -39,9 +39,9 @@ Namespace ZENRILIN
                 ' loop at its next check.
                 Do While _suspended
                     Try
-                        If AlphaHolder.Run(Me, AlphaHolder.Tertiary) Then
+                        If BindingStateChecker.Run(Me, BindingStateChecker.HasValues) Then
                             If _stateHolder IsNot Nothing Then
-                                If AlphaHolder.Run(_stateHolder, AlphaHolder.Legacy) Then
+                                If BindingStateChecker.Run(_stateHolder, BindingStateChecker.IsHandleCreated) Then
                                     ' The change event is passed through Control.Invoke on
                                     ' _stateHolder instead of being raised from this background
                                     ' loop.
@@ -58,9 +58,9 @@ Namespace ZENRILIN
             Friend Sub 手动()
                 Try
                     ' With no bindings, nothing is checked and ValueChanged is not raised.
-                    If InstanceHolder94.Run(AmberHolder.Run(Me, AmberHolder.Default), InstanceHolder94.Instance17) <> 0 Then
-                        For Each D变量 As Value In AmberHolder.Run(Me, AmberHolder.Default)
-                            AlphaHolder.Run(D变量, AlphaHolder.Staged)
+                    If ListCounter.Run(BindingListReader.Run(Me, BindingListReader.GetList), ListCounter.Count) <> 0 Then
+                        For Each D变量 As Value In BindingListReader.Run(Me, BindingListReader.GetList)
+                            BindingStateChecker.Run(D变量, BindingStateChecker.SyncFromMember)
                         Next
                         ' Raised once after every binding has been checked, whatever each check
                         ' returned.
@@ -72,7 +72,7 @@ Namespace ZENRILIN
 
             Friend Sub Register(单个变量 As Value)
                 ' Only a check that returns True makes the change event go out.
-                If AlphaHolder.Run(单个变量, AlphaHolder.Staged) Then
+                If BindingStateChecker.Run(单个变量, BindingStateChecker.SyncFromMember) Then
                     DirectCast(_stateHolder, Control).Invoke(New CrossAppDomainDelegate(AddressOf RaiseValueChanged))
                 End If
             End Sub
@@ -83,26 +83,26 @@ Namespace ZENRILIN
 
             Friend Sub BindProperties(实例 As Object)
                 Try
-                    Dim 字段集合 As FieldInfo() = SessionContext.Run(SingletonHolder018.Run(实例, SingletonHolder018.Slot01), BindingFlags.IgnoreCase Or BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic, SessionContext.Primary)
+                    Dim 字段集合 As FieldInfo() = FieldLister.Run(TypeReader.Run(实例, TypeReader.ObjectType), BindingFlags.IgnoreCase Or BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic, FieldLister.GetFields)
                     For Each 字段 As FieldInfo In 字段集合
                         Try
                             ' Only fields whose names are in _ignoredPropertyNames are bound; the list
                             ' selects them rather than leaving them out.
                             If _ignoredPropertyNames.Contains(NameReader.Run(NameReader.Run(字段, NameReader.MemberName), NameReader.TrimmedName)) Then
-                                If Not TypeChecker.Run(SingletonHolder018.Run(字段, SingletonHolder018.Slot06), TypeChecker.Check01) Then
+                                If Not TypeChecker.Run(TypeReader.Run(字段, TypeReader.FieldType), TypeChecker.Check01) Then
                                     ' Fields pass True as the fourth argument, and properties pass
                                     ' False.
-                                    SelfInstanceHolder033.Run(AmberHolder.Run(Me, AmberHolder.Default), New Value(实例, 字段, FieldValueGetter.Run(字段, 实例, FieldValueGetter.Reader), True, TypeChecker.Run(SingletonHolder018.Run(字段, SingletonHolder018.Slot06), TypeChecker.Check02), TypeChecker.Run(SingletonHolder018.Run(字段, SingletonHolder018.Slot06), TypeChecker.Check03), NameReader.Run(SingletonHolder018.Run(字段, SingletonHolder018.Slot06), NameReader.TypeFullName) = SlotHolder107.Run(32406, SlotHolder107.Decoder)), SelfInstanceHolder033.Instance03)
+                                    ListAdder.Run(BindingListReader.Run(Me, BindingListReader.GetList), New Value(实例, 字段, FieldValueGetter.Run(字段, 实例, FieldValueGetter.GetValue), True, TypeChecker.Run(TypeReader.Run(字段, TypeReader.FieldType), TypeChecker.Check02), TypeChecker.Run(TypeReader.Run(字段, TypeReader.FieldType), TypeChecker.Check03), NameReader.Run(TypeReader.Run(字段, TypeReader.FieldType), NameReader.TypeFullName) = SlotHolder107.Run(32406, SlotHolder107.Decoder)), ListAdder.Add)
                                 End If
                             End If
                         Catch ex As Exception
                         End Try
                     Next
-                    Dim 属性集合 As PropertyInfo() = InstanceHolder78.Run(SingletonHolder018.Run(实例, SingletonHolder018.Slot01), BindingFlags.IgnoreCase Or BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic, InstanceHolder78.Instance01)
+                    Dim 属性集合 As PropertyInfo() = PropertyLister.Run(TypeReader.Run(实例, TypeReader.ObjectType), BindingFlags.IgnoreCase Or BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic, PropertyLister.GetProperties)
                     For Each 属性 As PropertyInfo In 属性集合
                         Try
                             If _ignoredPropertyNames.Contains(NameReader.Run(NameReader.Run(属性, NameReader.MemberName), NameReader.TrimmedName)) Then
-                                SelfInstanceHolder033.Run(AmberHolder.Run(Me, AmberHolder.Default), New Value(实例, 属性, SingletonHolder074.Run(属性, 实例, Nothing, SingletonHolder074.Slot01), False, TypeChecker.Run(SingletonHolder018.Run(属性, SingletonHolder018.Slot02), TypeChecker.Check02), TypeChecker.Run(SingletonHolder018.Run(属性, SingletonHolder018.Slot02), TypeChecker.Check03), NameReader.Run(SingletonHolder018.Run(属性, SingletonHolder018.Slot02), NameReader.TypeFullName) = SlotHolder107.Run(32406, SlotHolder107.Decoder)), SelfInstanceHolder033.Instance03)
+                                ListAdder.Run(BindingListReader.Run(Me, BindingListReader.GetList), New Value(实例, 属性, PropertyValueGetter.Run(属性, 实例, Nothing, PropertyValueGetter.GetValue), False, TypeChecker.Run(TypeReader.Run(属性, TypeReader.PropertyType), TypeChecker.Check02), TypeChecker.Run(TypeReader.Run(属性, TypeReader.PropertyType), TypeChecker.Check03), NameReader.Run(TypeReader.Run(属性, TypeReader.PropertyType), NameReader.TypeFullName) = SlotHolder107.Run(32406, SlotHolder107.Decoder)), ListAdder.Add)
                             End If
                         Catch ex As Exception
                         End Try
@@ -115,8 +115,8 @@ Namespace ZENRILIN
                 Try
                     Dim 结果 As Boolean = False
                     ' Every binding is checked even after a True result, so each check still runs.
-                    For Each D变量 As Value In AmberHolder.Run(Me, AmberHolder.Default)
-                        If AlphaHolder.Run(D变量, AlphaHolder.Staged) Then
+                    For Each D变量 As Value In BindingListReader.Run(Me, BindingListReader.GetList)
+                        If BindingStateChecker.Run(D变量, BindingStateChecker.SyncFromMember) Then
                             结果 = True
                         End If
                         ThreadSleeper.Run(30, ThreadSleeper.Sleep)
@@ -129,7 +129,7 @@ Namespace ZENRILIN
             End Function
 
             Public Sub Apply()
-                FormValidator.Run(AmberHolder.Run(Me, AmberHolder.Default), FormValidator.Local)
+                ListClearer.Run(BindingListReader.Run(Me, BindingListReader.GetList), ListClearer.Clear)
                 _items.Clear()
             End Sub
         End Class

@@ -316,46 +316,46 @@ Namespace ZENRILIN
 
 #Region "The binding list (CALNONOR.26.vb)"
             ''' <summary>The CollectionBase list that holds the bindings.</summary>
-            Private NotInheritable Class AmberHolder
-                Friend Shared ReadOnly [Default] As Func(Of 变量绑定类, IList) = Function(b) b.List
+            Private NotInheritable Class BindingListReader
+                Friend Shared ReadOnly GetList As Func(Of 变量绑定类, IList) = Function(b) b.List
                 Friend Shared Function Run(b As 变量绑定类, slot As Func(Of 变量绑定类, IList)) As IList
                     Return slot(b)
                 End Function
             End Class
 
-            Private NotInheritable Class InstanceHolder94
-                Friend Shared ReadOnly Instance17 As Func(Of IList, Integer) = Function(l) l.Count
+            Private NotInheritable Class ListCounter
+                Friend Shared ReadOnly Count As Func(Of IList, Integer) = Function(l) l.Count
                 Friend Shared Function Run(l As IList, slot As Func(Of IList, Integer)) As Integer
                     Return slot(l)
                 End Function
             End Class
 
-            Private NotInheritable Class SelfInstanceHolder117
-                Friend Shared ReadOnly Instance02 As Func(Of IList, Integer, Object) = Function(l, i) l(i)
+            Private NotInheritable Class ListItemReader
+                Friend Shared ReadOnly GetItem As Func(Of IList, Integer, Object) = Function(l, i) l(i)
                 Friend Shared Function Run(l As IList, i As Integer, slot As Func(Of IList, Integer, Object)) As Object
                     Return slot(l, i)
                 End Function
             End Class
 
-            Private NotInheritable Class SelfInstanceHolder033
-                Friend Shared ReadOnly Instance03 As Action(Of IList, Value) = Sub(l, v) l.Add(v)
+            Private NotInheritable Class ListAdder
+                Friend Shared ReadOnly Add As Action(Of IList, Value) = Sub(l, v) l.Add(v)
                 Friend Shared Sub Run(l As IList, v As Value, slot As Action(Of IList, Value))
                     slot(l, v)
                 End Sub
             End Class
 
-            Private NotInheritable Class FormValidator
-                Friend Shared ReadOnly Local As Action(Of IList) = Sub(l) l.Clear()
+            Private NotInheritable Class ListClearer
+                Friend Shared ReadOnly Clear As Action(Of IList) = Sub(l) l.Clear()
                 Friend Shared Sub Run(l As IList, slot As Action(Of IList))
                     slot(l)
                 End Sub
             End Class
 
             ''' <summary>HasValues of the bindings, IsHandleCreated of the host control, SyncFromMember of a binding.</summary>
-            Private NotInheritable Class AlphaHolder
-                Friend Shared ReadOnly Tertiary As Func(Of Object, Boolean) = Function(b) DirectCast(b, 变量绑定类).HasValues()
-                Friend Shared ReadOnly Legacy As Func(Of Object, Boolean) = Function(c) DirectCast(c, Control).IsHandleCreated
-                Friend Shared ReadOnly Staged As Func(Of Object, Boolean) = Function(v) DirectCast(v, Value).SyncFromMember()
+            Private NotInheritable Class BindingStateChecker
+                Friend Shared ReadOnly HasValues As Func(Of Object, Boolean) = Function(b) DirectCast(b, 变量绑定类).HasValues()
+                Friend Shared ReadOnly IsHandleCreated As Func(Of Object, Boolean) = Function(c) DirectCast(c, Control).IsHandleCreated
+                Friend Shared ReadOnly SyncFromMember As Func(Of Object, Boolean) = Function(v) DirectCast(v, Value).SyncFromMember()
                 Friend Shared Function Run(o As Object, slot As Func(Of Object, Boolean)) As Boolean
                     Return slot(o)
                 End Function
@@ -364,38 +364,38 @@ Namespace ZENRILIN
 
 #Region "Reflection over the bound object (CALNONOR.26.vb)"
             ''' <summary>GetType of an object, FieldType of a field, PropertyType of a property.</summary>
-            Private NotInheritable Class SingletonHolder018
-                Friend Shared ReadOnly Slot01 As Func(Of Object, Type) = Function(o) o.GetType()
-                Friend Shared ReadOnly Slot06 As Func(Of Object, Type) = Function(f) DirectCast(f, FieldInfo).FieldType
-                Friend Shared ReadOnly Slot02 As Func(Of Object, Type) = Function(p) DirectCast(p, PropertyInfo).PropertyType
+            Private NotInheritable Class TypeReader
+                Friend Shared ReadOnly ObjectType As Func(Of Object, Type) = Function(o) o.GetType()
+                Friend Shared ReadOnly FieldType As Func(Of Object, Type) = Function(f) DirectCast(f, FieldInfo).FieldType
+                Friend Shared ReadOnly PropertyType As Func(Of Object, Type) = Function(p) DirectCast(p, PropertyInfo).PropertyType
                 Friend Shared Function Run(o As Object, slot As Func(Of Object, Type)) As Type
                     Return slot(o)
                 End Function
             End Class
 
-            Private NotInheritable Class SessionContext
-                Friend Shared ReadOnly Primary As Func(Of Type, BindingFlags, FieldInfo()) = Function(t, f) t.GetFields(f)
+            Private NotInheritable Class FieldLister
+                Friend Shared ReadOnly GetFields As Func(Of Type, BindingFlags, FieldInfo()) = Function(t, f) t.GetFields(f)
                 Friend Shared Function Run(t As Type, f As BindingFlags, slot As Func(Of Type, BindingFlags, FieldInfo())) As FieldInfo()
                     Return slot(t, f)
                 End Function
             End Class
 
-            Private NotInheritable Class InstanceHolder78
-                Friend Shared ReadOnly Instance01 As Func(Of Type, BindingFlags, PropertyInfo()) = Function(t, f) t.GetProperties(f)
+            Private NotInheritable Class PropertyLister
+                Friend Shared ReadOnly GetProperties As Func(Of Type, BindingFlags, PropertyInfo()) = Function(t, f) t.GetProperties(f)
                 Friend Shared Function Run(t As Type, f As BindingFlags, slot As Func(Of Type, BindingFlags, PropertyInfo())) As PropertyInfo()
                     Return slot(t, f)
                 End Function
             End Class
 
             Private NotInheritable Class FieldValueGetter
-                Friend Shared ReadOnly Reader As Func(Of FieldInfo, Object, Object) = Function(f, o) f.GetValue(o)
+                Friend Shared ReadOnly GetValue As Func(Of FieldInfo, Object, Object) = Function(f, o) f.GetValue(o)
                 Friend Shared Function Run(f As FieldInfo, o As Object, slot As Func(Of FieldInfo, Object, Object)) As Object
                     Return slot(f, o)
                 End Function
             End Class
 
-            Private NotInheritable Class SingletonHolder074
-                Friend Shared ReadOnly Slot01 As Func(Of PropertyInfo, Object, Object(), Object) = Function(p, o, index) p.GetValue(o, index)
+            Private NotInheritable Class PropertyValueGetter
+                Friend Shared ReadOnly GetValue As Func(Of PropertyInfo, Object, Object(), Object) = Function(p, o, index) p.GetValue(o, index)
                 Friend Shared Function Run(p As PropertyInfo, o As Object, index As Object(), slot As Func(Of PropertyInfo, Object, Object(), Object)) As Object
                     Return slot(p, o, index)
                 End Function
