@@ -163,7 +163,7 @@ Partial Class CALNONOR
 
     Private Sub HandleLoad(b As Object, e As EventArgs) Handles Me.Load
         InitializeControls()
-        Me.Text = Replace(Text, IntConstOps.KMPqk3wUM(2534, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(572, IntConstOps.CIGTaprou))
+        Me.Text = Replace(Text, IntConstOps.DecodeString(2534, IntConstOps.Table), IntConstOps.DecodeString(572, IntConstOps.Table))
     End Sub
 
 End Class

@@ -85,7 +85,7 @@ Partial Friend Class CALNONOR
         ' The flag is cleared before parsing, so code that checks _isInitialized does not treat
         ' the text as ready while pieces are still being added.
         _isInitialized = False
-        Dim parts As String() = MarkedPieceFinder.Invoke(DirectCast(_editTarget, String), SlotHolder107.KMPqk3wUM(12054, SlotHolder107.CIGTaprou), SlotHolder107.KMPqk3wUM(12062, SlotHolder107.CIGTaprou), "", False, MarkedPieceFinder.Between)
+        Dim parts As String() = MarkedPieceFinder.Invoke(DirectCast(_editTarget, String), SlotHolder107.Invoke(12054, SlotHolder107.Table), SlotHolder107.Invoke(12062, SlotHolder107.Table), "", False, MarkedPieceFinder.Between)
         ' If the first delimiter pair yields no pieces, there is nothing to add from it. The link
         ' pass still runs.
         If parts Is Nothing Then parts = New String() {}
@@ -94,7 +94,7 @@ Partial Friend Class CALNONOR
         Next
         ' This second pass uses the same delimiter pair as FormatLinkText. Its pieces go into the
         ' same collection as those from the first pass.
-        parts = MarkedPieceFinder.Invoke(DirectCast(_editTarget, String), SlotHolder107.KMPqk3wUM(12070, SlotHolder107.CIGTaprou), SlotHolder107.KMPqk3wUM(12078, SlotHolder107.CIGTaprou), "", False, MarkedPieceFinder.Between)
+        parts = MarkedPieceFinder.Invoke(DirectCast(_editTarget, String), SlotHolder107.Invoke(12070, SlotHolder107.Table), SlotHolder107.Invoke(12078, SlotHolder107.Table), "", False, MarkedPieceFinder.Between)
         If parts Is Nothing Then parts = New String() {}
         For Each linkItem As String In parts
             StringSetter.Invoke(VariablesGetter.Invoke(Me, VariablesGetter.GetVariables), linkItem, StringSetter.AddVariable)
@@ -103,7 +103,7 @@ Partial Friend Class CALNONOR
     End Sub
 
     Private Sub FormatLinkText()
-        Dim parts As String() = MarkedPieceFinder.Invoke(DirectCast(_editTarget, String), SlotHolder107.KMPqk3wUM(12070, SlotHolder107.CIGTaprou), SlotHolder107.KMPqk3wUM(12078, SlotHolder107.CIGTaprou), "", False, MarkedPieceFinder.Between)
+        Dim parts As String() = MarkedPieceFinder.Invoke(DirectCast(_editTarget, String), SlotHolder107.Invoke(12070, SlotHolder107.Table), SlotHolder107.Invoke(12078, SlotHolder107.Table), "", False, MarkedPieceFinder.Between)
         If parts Is Nothing Then Return
         If parts.Length = 0 Then Return
         ' The work is done on a local copy that is assigned once at the end, so _editTarget stays
@@ -112,7 +112,7 @@ Partial Friend Class CALNONOR
         For Each item As String In parts
             ' Each piece is replaced on the running result, so later replacements see the text
             ' already changed by earlier ones.
-            result = TextReplacer.Invoke(result, StringConcatenator.Invoke(SlotHolder107.KMPqk3wUM(12086, SlotHolder107.CIGTaprou), item, StringConcatenator.Concat), StringFormatter.Invoke(SlotHolder107.KMPqk3wUM(12104, SlotHolder107.CIGTaprou), item, item, StringFormatter.Format), True, TextReplacer.Replace)
+            result = TextReplacer.Invoke(result, StringConcatenator.Invoke(SlotHolder107.Invoke(12086, SlotHolder107.Table), item, StringConcatenator.Concat), StringFormatter.Invoke(SlotHolder107.Invoke(12104, SlotHolder107.Table), item, item, StringFormatter.Format), True, TextReplacer.Replace)
         Next
         _editTarget = result
     End Sub

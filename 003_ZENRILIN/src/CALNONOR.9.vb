@@ -14,20 +14,20 @@ Partial Friend Class CALNONOR
             If Me.Bindings.Count = 0 AndAlso Me.变量集.Count = 0 Then Return DirectCast(_editTarget, String)
 
             Dim 文本 As String = DirectCast(_editTarget, String)
-            Dim 列表 As String() = MarkedPieceFinder.Invoke(文本, IntConstOps.KMPqk3wUM(12168, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(12190, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(1684, IntConstOps.CIGTaprou), False, MarkedPieceFinder.Between)
+            Dim 列表 As String() = MarkedPieceFinder.Invoke(文本, IntConstOps.DecodeString(12168, IntConstOps.Table), IntConstOps.DecodeString(12190, IntConstOps.Table), IntConstOps.DecodeString(1684, IntConstOps.Table), False, MarkedPieceFinder.Between)
 
             If 列表 IsNot Nothing AndAlso 列表.Length <> 0 Then
                 For Each p As String In 列表
-                    If p Like IntConstOps.KMPqk3wUM(12196, IntConstOps.CIGTaprou) Then
+                    If p Like IntConstOps.DecodeString(12196, IntConstOps.Table) Then
                         ' Each fragment is split at the separator into two numbers, read as a
                         ' ratio of the control width.
-                        Dim ss As String = p.Replace(IntConstOps.KMPqk3wUM(1684, IntConstOps.CIGTaprou), "").Substring(0, p.IndexOf(IntConstOps.KMPqk3wUM(378, IntConstOps.CIGTaprou)))
-                        Dim n3 As String = p.Replace(IntConstOps.KMPqk3wUM(1684, IntConstOps.CIGTaprou), "").Substring(p.IndexOf(IntConstOps.KMPqk3wUM(378, IntConstOps.CIGTaprou)) + 1)
+                        Dim ss As String = p.Replace(IntConstOps.DecodeString(1684, IntConstOps.Table), "").Substring(0, p.IndexOf(IntConstOps.DecodeString(378, IntConstOps.Table)))
+                        Dim n3 As String = p.Replace(IntConstOps.DecodeString(1684, IntConstOps.Table), "").Substring(p.IndexOf(IntConstOps.DecodeString(378, IntConstOps.Table)) + 1)
                         ' Both parts must be numeric, or the fragment stays unchanged. The width
                         ' is scaled as Width * ss / n3: a width of 200 with 1 and 4 gives 50. A
                         ' zero n3 yields an infinite or NaN double, not an exception.
                         If IsNumeric(ss) AndAlso IsNumeric(n3) Then
-                            文本 = Replace(文本, IntConstOps.KMPqk3wUM(12206, IntConstOps.CIGTaprou) & p, IntConstOps.KMPqk3wUM(12236, IntConstOps.CIGTaprou) & CStr(Me.Width * (CDbl(ss) / CDbl(n3))), 1, -1, CompareMethod.Text)
+                            文本 = Replace(文本, IntConstOps.DecodeString(12206, IntConstOps.Table) & p, IntConstOps.DecodeString(12236, IntConstOps.Table) & CStr(Me.Width * (CDbl(ss) / CDbl(n3))), 1, -1, CompareMethod.Text)
                         End If
                     End If
                 Next
@@ -50,59 +50,59 @@ Partial Friend Class CALNONOR
                     ' Empty or missing data takes the empty-value text before any formatting
                     ' branch, so formatting never sees empty data.
                     If scope.Variable.UserData Is Nothing OrElse Len(scope.Variable.UserData) = 0 Then
-                        文本 = Replace(文本, IntConstOps.KMPqk3wUM(12266, IntConstOps.CIGTaprou) & scope.Variable.名称, Me.GetLinkText(), 1, -1, CompareMethod.Text)
-                        文本 = Replace(文本, IntConstOps.KMPqk3wUM(12086, IntConstOps.CIGTaprou) & scope.Variable.名称, Me.GetLinkText(), 1, -1, CompareMethod.Text)
+                        文本 = Replace(文本, IntConstOps.DecodeString(12266, IntConstOps.Table) & scope.Variable.名称, Me.GetLinkText(), 1, -1, CompareMethod.Text)
+                        文本 = Replace(文本, IntConstOps.DecodeString(12086, IntConstOps.Table) & scope.Variable.名称, Me.GetLinkText(), 1, -1, CompareMethod.Text)
                     ElseIf 绑定值 IsNot Nothing AndAlso 绑定值._hasError Then
                         ' r stays the raw value when no date format is found or the conversion
                         ' throws.
                         Dim r As String = scope.Variable.值
                         Try
-                            Dim s As 日期格式() = CType(CallByName(绑定值.Member, IntConstOps.KMPqk3wUM(12284, IntConstOps.CIGTaprou), CallType.Get, GetType(日期格式), False), 日期格式())
+                            Dim s As 日期格式() = CType(CallByName(绑定值.Member, IntConstOps.DecodeString(12284, IntConstOps.Table), CallType.Get, GetType(日期格式), False), 日期格式())
                             If s IsNot Nothing AndAlso s.Length <> 0 Then
                                 Dim t As Date = CDate(绑定值._currentValue)
                                 r = t.ToString(DirectCast(s(0).FormatText, String))
                             End If
                         Catch ex As Exception
                         End Try
-                        文本 = Replace(文本, IntConstOps.KMPqk3wUM(12266, IntConstOps.CIGTaprou) & scope.Variable.名称, r, 1, -1, CompareMethod.Text)
-                        文本 = Replace(文本, IntConstOps.KMPqk3wUM(12086, IntConstOps.CIGTaprou) & scope.Variable.名称, r, 1, -1, CompareMethod.Text)
+                        文本 = Replace(文本, IntConstOps.DecodeString(12266, IntConstOps.Table) & scope.Variable.名称, r, 1, -1, CompareMethod.Text)
+                        文本 = Replace(文本, IntConstOps.DecodeString(12086, IntConstOps.Table) & scope.Variable.名称, r, 1, -1, CompareMethod.Text)
                     ElseIf 绑定值 IsNot Nothing AndAlso 绑定值._isReadOnly Then
-                        文本 = Replace(文本, IntConstOps.KMPqk3wUM(12266, IntConstOps.CIGTaprou) & scope.Variable.名称, Trim(scope.Variable.值), 1, -1, CompareMethod.Text)
-                        文本 = Replace(文本, IntConstOps.KMPqk3wUM(12086, IntConstOps.CIGTaprou) & scope.Variable.名称, Trim(scope.Variable.值), 1, -1, CompareMethod.Text)
+                        文本 = Replace(文本, IntConstOps.DecodeString(12266, IntConstOps.Table) & scope.Variable.名称, Trim(scope.Variable.值), 1, -1, CompareMethod.Text)
+                        文本 = Replace(文本, IntConstOps.DecodeString(12086, IntConstOps.Table) & scope.Variable.名称, Trim(scope.Variable.值), 1, -1, CompareMethod.Text)
                     ElseIf 绑定值 IsNot Nothing AndAlso 绑定值._isDirty Then
-                        文本 = Replace(文本, IntConstOps.KMPqk3wUM(12266, IntConstOps.CIGTaprou) & scope.Variable.名称, CStr(Math.Round(CDbl(scope.Variable.值), _decimalPlaces)), 1, -1, CompareMethod.Text)
-                        文本 = Replace(文本, IntConstOps.KMPqk3wUM(12086, IntConstOps.CIGTaprou) & scope.Variable.名称, CStr(Math.Round(CDbl(scope.Variable.值), _decimalPlaces)), 1, -1, CompareMethod.Text)
+                        文本 = Replace(文本, IntConstOps.DecodeString(12266, IntConstOps.Table) & scope.Variable.名称, CStr(Math.Round(CDbl(scope.Variable.值), _decimalPlaces)), 1, -1, CompareMethod.Text)
+                        文本 = Replace(文本, IntConstOps.DecodeString(12086, IntConstOps.Table) & scope.Variable.名称, CStr(Math.Round(CDbl(scope.Variable.值), _decimalPlaces)), 1, -1, CompareMethod.Text)
                     Else
-                        文本 = Replace(文本, IntConstOps.KMPqk3wUM(12266, IntConstOps.CIGTaprou) & scope.Variable.名称, scope.Variable.值, 1, -1, CompareMethod.Text)
-                        文本 = Replace(文本, IntConstOps.KMPqk3wUM(12086, IntConstOps.CIGTaprou) & scope.Variable.名称, scope.Variable.值, 1, -1, CompareMethod.Text)
+                        文本 = Replace(文本, IntConstOps.DecodeString(12266, IntConstOps.Table) & scope.Variable.名称, scope.Variable.值, 1, -1, CompareMethod.Text)
+                        文本 = Replace(文本, IntConstOps.DecodeString(12086, IntConstOps.Table) & scope.Variable.名称, scope.Variable.值, 1, -1, CompareMethod.Text)
                     End If
                 Next
             Catch ex As Exception
             End Try
 
-            文本 = Replace(文本, IntConstOps.KMPqk3wUM(12054, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(12326, IntConstOps.CIGTaprou) & ChrW(0), 1, -1, CompareMethod.Text)
-            文本 = Replace(文本, IntConstOps.KMPqk3wUM(12062, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(12338, IntConstOps.CIGTaprou) & ChrW(1), 1, -1, CompareMethod.Text)
-            文本 = Replace(文本, IntConstOps.KMPqk3wUM(12070, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(12350, IntConstOps.CIGTaprou) & ChrW(0), 1, -1, CompareMethod.Text)
-            文本 = Replace(文本, IntConstOps.KMPqk3wUM(12078, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(12362, IntConstOps.CIGTaprou) & ChrW(1), 1, -1, CompareMethod.Text)
+            文本 = Replace(文本, IntConstOps.DecodeString(12054, IntConstOps.Table), IntConstOps.DecodeString(12326, IntConstOps.Table) & ChrW(0), 1, -1, CompareMethod.Text)
+            文本 = Replace(文本, IntConstOps.DecodeString(12062, IntConstOps.Table), IntConstOps.DecodeString(12338, IntConstOps.Table) & ChrW(1), 1, -1, CompareMethod.Text)
+            文本 = Replace(文本, IntConstOps.DecodeString(12070, IntConstOps.Table), IntConstOps.DecodeString(12350, IntConstOps.Table) & ChrW(0), 1, -1, CompareMethod.Text)
+            文本 = Replace(文本, IntConstOps.DecodeString(12078, IntConstOps.Table), IntConstOps.DecodeString(12362, IntConstOps.Table) & ChrW(1), 1, -1, CompareMethod.Text)
 
             If _autoWrap Then
                 ' One Replace pass leaves part of a longer run, so each loop repeats until no
                 ' doubled pair is left.
-                Do While 文本.Contains(String.Format(IntConstOps.KMPqk3wUM(2362, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(2534, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(2534, IntConstOps.CIGTaprou)))
-                    文本 = 文本.Replace(String.Format(IntConstOps.KMPqk3wUM(2362, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(2534, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(2534, IntConstOps.CIGTaprou)), IntConstOps.KMPqk3wUM(2534, IntConstOps.CIGTaprou))
+                Do While 文本.Contains(String.Format(IntConstOps.DecodeString(2362, IntConstOps.Table), IntConstOps.DecodeString(2534, IntConstOps.Table), IntConstOps.DecodeString(2534, IntConstOps.Table)))
+                    文本 = 文本.Replace(String.Format(IntConstOps.DecodeString(2362, IntConstOps.Table), IntConstOps.DecodeString(2534, IntConstOps.Table), IntConstOps.DecodeString(2534, IntConstOps.Table)), IntConstOps.DecodeString(2534, IntConstOps.Table))
                 Loop
                 ' This pair and the next collapse to the same single replacement as the first
                 ' loop.
-                Do While 文本.Contains(String.Format(IntConstOps.KMPqk3wUM(2362, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(572, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(572, IntConstOps.CIGTaprou)))
-                    文本 = 文本.Replace(String.Format(IntConstOps.KMPqk3wUM(2362, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(572, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(572, IntConstOps.CIGTaprou)), IntConstOps.KMPqk3wUM(2534, IntConstOps.CIGTaprou))
+                Do While 文本.Contains(String.Format(IntConstOps.DecodeString(2362, IntConstOps.Table), IntConstOps.DecodeString(572, IntConstOps.Table), IntConstOps.DecodeString(572, IntConstOps.Table)))
+                    文本 = 文本.Replace(String.Format(IntConstOps.DecodeString(2362, IntConstOps.Table), IntConstOps.DecodeString(572, IntConstOps.Table), IntConstOps.DecodeString(572, IntConstOps.Table)), IntConstOps.DecodeString(2534, IntConstOps.Table))
                 Loop
-                Do While 文本.Contains(String.Format(IntConstOps.KMPqk3wUM(2362, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(522, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(522, IntConstOps.CIGTaprou)))
-                    文本 = 文本.Replace(String.Format(IntConstOps.KMPqk3wUM(2362, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(522, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(522, IntConstOps.CIGTaprou)), IntConstOps.KMPqk3wUM(2534, IntConstOps.CIGTaprou))
+                Do While 文本.Contains(String.Format(IntConstOps.DecodeString(2362, IntConstOps.Table), IntConstOps.DecodeString(522, IntConstOps.Table), IntConstOps.DecodeString(522, IntConstOps.Table)))
+                    文本 = 文本.Replace(String.Format(IntConstOps.DecodeString(2362, IntConstOps.Table), IntConstOps.DecodeString(522, IntConstOps.Table), IntConstOps.DecodeString(522, IntConstOps.Table)), IntConstOps.DecodeString(2534, IntConstOps.Table))
                 Loop
             End If
 
             ' Only the success path adds this prefix.
-            Return IntConstOps.KMPqk3wUM(12156, IntConstOps.CIGTaprou) & 文本
+            Return IntConstOps.DecodeString(12156, IntConstOps.Table) & 文本
         Catch ex As Exception
             ' On any error the user sees the message and the raw template is shown.
             MsgBox(ex.Message)

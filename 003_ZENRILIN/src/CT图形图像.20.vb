@@ -6,14 +6,14 @@ Namespace ZENRILIN
                 Try
                     ' Any exception below leaves the fields set so far and returns the partly
                     ' filled link, so malformed markup never throws to the caller.
-                    Dim vblink As String = S.Trim.Replace(IntConstOps.KMPqk3wUM(1684, IntConstOps.CIGTaprou), "").Replace(IntConstOps.KMPqk3wUM(2534, IntConstOps.CIGTaprou), "").Replace(IntConstOps.KMPqk3wUM(522, IntConstOps.CIGTaprou), "").Replace(IntConstOps.KMPqk3wUM(1684, IntConstOps.CIGTaprou), "")
-                    While vblink.Contains(IntConstOps.KMPqk3wUM(1684, IntConstOps.CIGTaprou))
+                    Dim vblink As String = S.Trim.Replace(IntConstOps.DecodeString(1684, IntConstOps.Table), "").Replace(IntConstOps.DecodeString(2534, IntConstOps.Table), "").Replace(IntConstOps.DecodeString(522, IntConstOps.Table), "").Replace(IntConstOps.DecodeString(1684, IntConstOps.Table), "")
+                    While vblink.Contains(IntConstOps.DecodeString(1684, IntConstOps.Table))
                         If System.Threading.Thread.CurrentThread.ThreadState = System.Threading.ThreadState.AbortRequested Then Exit While
-                        vblink = vblink.Replace(IntConstOps.KMPqk3wUM(5968, IntConstOps.CIGTaprou), "")
+                        vblink = vblink.Replace(IntConstOps.DecodeString(5968, IntConstOps.Table), "")
                     End While
-                    If vblink.ToLower.StartsWith(IntConstOps.KMPqk3wUM(30572, IntConstOps.CIGTaprou)) Then
+                    If vblink.ToLower.StartsWith(IntConstOps.DecodeString(30572, IntConstOps.Table)) Then
                         With _it
-                            If vblink.Contains(IntConstOps.KMPqk3wUM(2764, IntConstOps.CIGTaprou)) Then
+                            If vblink.Contains(IntConstOps.DecodeString(2764, IntConstOps.Table)) Then
                                 Dim x() As String = vblink.Split(","c)
                                 ' Drops a fixed five-character prefix. Input shorter than that
                                 ' throws and falls through to the catch.
@@ -21,16 +21,16 @@ Namespace ZENRILIN
                                 Dim vbtarget As String = x(1).ToLower.Trim
                                 ' A second field that begins with the colour or tooltip key is not
                                 ' taken as the target.
-                                If Not vbtarget.StartsWith(IntConstOps.KMPqk3wUM(30416, IntConstOps.CIGTaprou)) AndAlso Not vbtarget.StartsWith(IntConstOps.KMPqk3wUM(30676, IntConstOps.CIGTaprou)) Then
+                                If Not vbtarget.StartsWith(IntConstOps.DecodeString(30416, IntConstOps.Table)) AndAlso Not vbtarget.StartsWith(IntConstOps.DecodeString(30676, IntConstOps.Table)) Then
                                     .Target = vbtarget
                                 End If
                                 .LinkColor = GetLinkColor(S)
                                 .Caption = GetLinktip(x)
                                 For Each val As String In x
-                                    If val.ToLower.StartsWith(IntConstOps.KMPqk3wUM(30688, IntConstOps.CIGTaprou)) Then
+                                    If val.ToLower.StartsWith(IntConstOps.DecodeString(30688, IntConstOps.Table)) Then
                                         ' Enabled becomes true only when the value after the
                                         ' eight-character key equals this one word.
-                                        .Enabled = val.Substring(8).Trim.ToLower = IntConstOps.KMPqk3wUM(6810, IntConstOps.CIGTaprou)
+                                        .Enabled = val.Substring(8).Trim.ToLower = IntConstOps.DecodeString(6810, IntConstOps.Table)
                                     End If
                                 Next
                             Else
@@ -45,18 +45,18 @@ Namespace ZENRILIN
 
             Private Function _GetLinkEditor(S As String) As 链接编辑
                 Return New 链接编辑 With {
-                    .Name = S.Substring(S.IndexOf(IntConstOps.KMPqk3wUM(1034, IntConstOps.CIGTaprou)) + 1).Trim
+                    .Name = S.Substring(S.IndexOf(IntConstOps.DecodeString(1034, IntConstOps.Table)) + 1).Trim
                 }
             End Function
 
             Private Function GetLinkEnabled(SP() As String) As Boolean
                 Try
                     For Each vb As String In SP
-                        If vb.ToLower.Trim.StartsWith(IntConstOps.KMPqk3wUM(30688, IntConstOps.CIGTaprou)) Then
+                        If vb.ToLower.Trim.StartsWith(IntConstOps.DecodeString(30688, IntConstOps.Table)) Then
                             Dim VB文 As String = vb.Substring(8).Trim.ToLower
                             ' Enabled unless the value is one of two words. A missing key or a
                             ' parse error also gives True.
-                            Return VB文 <> IntConstOps.KMPqk3wUM(2934, IntConstOps.CIGTaprou) AndAlso VB文 <> IntConstOps.KMPqk3wUM(2920, IntConstOps.CIGTaprou)
+                            Return VB文 <> IntConstOps.DecodeString(2934, IntConstOps.Table) AndAlso VB文 <> IntConstOps.DecodeString(2920, IntConstOps.Table)
                         End If
                     Next
                     Return True
@@ -71,12 +71,12 @@ Namespace ZENRILIN
                 Dim myr, myg, myb As Integer
                 Try
                     vbrgb = S.ToLower.Trim
-                    If vbrgb.Contains(IntConstOps.KMPqk3wUM(30416, IntConstOps.CIGTaprou)) Then
-                        vbrgb = vbrgb.Substring(vbrgb.IndexOf(IntConstOps.KMPqk3wUM(30416, IntConstOps.CIGTaprou)) + 6)
-                        If vbrgb.Contains(IntConstOps.KMPqk3wUM(30676, IntConstOps.CIGTaprou)) Then
+                    If vbrgb.Contains(IntConstOps.DecodeString(30416, IntConstOps.Table)) Then
+                        vbrgb = vbrgb.Substring(vbrgb.IndexOf(IntConstOps.DecodeString(30416, IntConstOps.Table)) + 6)
+                        If vbrgb.Contains(IntConstOps.DecodeString(30676, IntConstOps.Table)) Then
                             ' Cuts the text at the tooltip key so that the tooltip does not run
                             ' into the last RGB value.
-                            vbrgb = vbrgb.Substring(0, vbrgb.IndexOf(IntConstOps.KMPqk3wUM(30676, IntConstOps.CIGTaprou)))
+                            vbrgb = vbrgb.Substring(0, vbrgb.IndexOf(IntConstOps.DecodeString(30676, IntConstOps.Table)))
                         End If
                         vbsp = vbrgb.Split(","c)
                         If vbsp.Length = 3 Then
@@ -111,7 +111,7 @@ Namespace ZENRILIN
             Private Function GetLinktip(SP() As String) As String
                 Try
                     For Each vb As String In SP
-                        If vb.ToLower.Trim.StartsWith(IntConstOps.KMPqk3wUM(30676, IntConstOps.CIGTaprou)) Then
+                        If vb.ToLower.Trim.StartsWith(IntConstOps.DecodeString(30676, IntConstOps.Table)) Then
                             ' The tooltip is returned in lower case.
                             Return vb.Substring(4).Trim.ToLower
                         End If

@@ -86,16 +86,16 @@ Partial Public Class CalteVia
             Dim decdStr As String = APIString
             ' The rewrite runs only when InStr finds no marker (returns 0); the text comparison
             ' ignores case, so input that already holds the marker passes through unchanged.
-            If InStr(APIString, IntConstOps.KMPqk3wUM(1600, IntConstOps.CIGTaprou), CompareMethod.Text) = 0 Then
+            If InStr(APIString, IntConstOps.DecodeString(1600, IntConstOps.Table), CompareMethod.Text) = 0 Then
                 decdStr = Replace(APIString,
                                   Web.HttpUtility.UrlDecode("%26"),
                                   Web.HttpUtility.UrlDecode("%25%32%36"),
                                   , , CompareMethod.Text)
                 ' Repeats until no marker remains, because a single Replace pass may leave or
                 ' create further occurrences.
-                While decdStr.Contains(IntConstOps.KMPqk3wUM(1600, IntConstOps.CIGTaprou))
+                While decdStr.Contains(IntConstOps.DecodeString(1600, IntConstOps.Table))
                     decdStr = Replace(decdStr,
-                                      IntConstOps.KMPqk3wUM(1600, IntConstOps.CIGTaprou),
+                                      IntConstOps.DecodeString(1600, IntConstOps.Table),
                                       Web.HttpUtility.UrlDecode("%25%32%36"),
                                       , , CompareMethod.Text)
                 End While
@@ -122,13 +122,13 @@ Partial Public Class CalteVia
             End If
             ' The lookup key joins a prefix, the counter's ToString() and the class name, then
             ' gets the same marker rewrite as request parameters.
-            Dim statics As String = Replace(IntConstOps.KMPqk3wUM(1652, IntConstOps.CIGTaprou) & Me.核心计数器.ToString() & APIClassName,
+            Dim statics As String = Replace(IntConstOps.DecodeString(1652, IntConstOps.Table) & Me.核心计数器.ToString() & APIClassName,
                                             Web.HttpUtility.UrlDecode("%26"),
                                             Web.HttpUtility.UrlDecode("%25%32%36"),
                                             , , CompareMethod.Text)
-            While statics.Contains(IntConstOps.KMPqk3wUM(1600, IntConstOps.CIGTaprou))
+            While statics.Contains(IntConstOps.DecodeString(1600, IntConstOps.Table))
                 statics = Replace(statics,
-                                  IntConstOps.KMPqk3wUM(1600, IntConstOps.CIGTaprou),
+                                  IntConstOps.DecodeString(1600, IntConstOps.Table),
                                   Web.HttpUtility.UrlDecode("%25%32%36"),
                                   , , CompareMethod.Text)
             End While

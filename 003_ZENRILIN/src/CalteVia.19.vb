@@ -34,7 +34,7 @@ Partial Public Class CalteVia
 								.宿主对象名称 = 一对流程.值
 								' Category is a prefix, then the host name, then the property
 								' name. Nothing here checks for duplicates.
-								.Category = IntConstOps.KMPqk3wUM(3534, IntConstOps.CIGTaprou) & .宿主对象名称 & 方法信息.Name
+								.Category = IntConstOps.DecodeString(3534, IntConstOps.Table) & .宿主对象名称 & 方法信息.Name
 
 								' If reading these extra attributes throws, the error is logged
 								' and the endpoint is still added with whatever was set before the
@@ -80,7 +80,7 @@ Partial Public Class CalteVia
 
 								Catch ex As Exception
 
-									ErrorReporter.Invoke(ex.Message, "", IntConstOps.KMPqk3wUM(572, IntConstOps.CIGTaprou), Nothing, ErrorReporter.DebugOutput)
+									ErrorReporter.Invoke(ex.Message, "", IntConstOps.DecodeString(572, IntConstOps.Table), Nothing, ErrorReporter.DebugOutput)
 
 								End Try
 
@@ -116,9 +116,9 @@ Partial Public Class CalteVia
 				Dim 方法名称 As String = Nothing
 
 				' Without the separator, the whole text is the host name and 方法名称 stays Nothing.
-				If SeparatorFinder.Invoke(请求文本, IntConstOps.KMPqk3wUM(1128, IntConstOps.CIGTaprou), True, SeparatorFinder.Contains) Then
-					宿主对象名称 = SeparatorSplitter.Invoke(请求文本, IntConstOps.KMPqk3wUM(1128, IntConstOps.CIGTaprou), SeparatorSplitter.Before)
-					方法名称 = SeparatorSplitter.Invoke(请求文本, IntConstOps.KMPqk3wUM(1128, IntConstOps.CIGTaprou), SeparatorSplitter.After)
+				If SeparatorFinder.Invoke(请求文本, IntConstOps.DecodeString(1128, IntConstOps.Table), True, SeparatorFinder.Contains) Then
+					宿主对象名称 = SeparatorSplitter.Invoke(请求文本, IntConstOps.DecodeString(1128, IntConstOps.Table), SeparatorSplitter.Before)
+					方法名称 = SeparatorSplitter.Invoke(请求文本, IntConstOps.DecodeString(1128, IntConstOps.Table), SeparatorSplitter.After)
 				Else
 					宿主对象名称 = 请求文本
 				End If
@@ -140,8 +140,8 @@ Partial Public Class CalteVia
 
 			Catch ex As Exception
 
-				ErrorReporter.Invoke(ex.Message, "", IntConstOps.KMPqk3wUM(572, IntConstOps.CIGTaprou), Nothing, ErrorReporter.DebugOutput)
-				ErrorReporter.Invoke(RequestTexts.Invoke(ex, RequestTexts.ExceptionText), "", IntConstOps.KMPqk3wUM(572, IntConstOps.CIGTaprou), Nothing, ErrorReporter.DebugOutput)
+				ErrorReporter.Invoke(ex.Message, "", IntConstOps.DecodeString(572, IntConstOps.Table), Nothing, ErrorReporter.DebugOutput)
+				ErrorReporter.Invoke(RequestTexts.Invoke(ex, RequestTexts.ExceptionText), "", IntConstOps.DecodeString(572, IntConstOps.Table), Nothing, ErrorReporter.DebugOutput)
 
 			End Try
 

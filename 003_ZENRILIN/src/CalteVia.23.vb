@@ -17,32 +17,32 @@ Namespace ZENRILIN
                 Dim headerLines As New List(Of String)
                 Dim bodyLines As New List(Of String)
                 Dim refNames As New List(Of String)
-                headerLines.Add(IntConstOps.KMPqk3wUM(2534, IntConstOps.CIGTaprou))
+                headerLines.Add(IntConstOps.DecodeString(2534, IntConstOps.Table))
 
                 ' TargetMethod is typed Object, so these members bind late and fail only at run
                 ' time. Every type name gets the same Replace chain so that all generated names
                 ' match.
-                Dim returnTypeName As String = TargetMethod.ReturnType.ToString().Replace(IntConstOps.KMPqk3wUM(510, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(516, IntConstOps.CIGTaprou)).Replace(IntConstOps.KMPqk3wUM(8474, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(26434, IntConstOps.CIGTaprou))
+                Dim returnTypeName As String = TargetMethod.ReturnType.ToString().Replace(IntConstOps.DecodeString(510, IntConstOps.Table), IntConstOps.DecodeString(516, IntConstOps.Table)).Replace(IntConstOps.DecodeString(8474, IntConstOps.Table), IntConstOps.DecodeString(26434, IntConstOps.Table))
                 ' This exit happens before any field is assigned.
-                If returnTypeName.EndsWith(IntConstOps.KMPqk3wUM(9130, IntConstOps.CIGTaprou)) Then Exit Sub
+                If returnTypeName.EndsWith(IntConstOps.DecodeString(9130, IntConstOps.Table)) Then Exit Sub
 
                 Dim returnTypeText As String = ""
-                returnTypeText = TargetMethod.ReturnParameter.ParameterType.ToString().Replace(IntConstOps.KMPqk3wUM(510, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(516, IntConstOps.CIGTaprou)).Replace(IntConstOps.KMPqk3wUM(8474, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(26434, IntConstOps.CIGTaprou))
-                Dim shortTypeName As String = TargetMethod.ReturnParameter.ParameterType.ToString().Replace(IntConstOps.KMPqk3wUM(510, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(516, IntConstOps.CIGTaprou)).Replace(IntConstOps.KMPqk3wUM(8474, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(26434, IntConstOps.CIGTaprou))
-                If shortTypeName.Contains(IntConstOps.KMPqk3wUM(516, IntConstOps.CIGTaprou)) Then
+                returnTypeText = TargetMethod.ReturnParameter.ParameterType.ToString().Replace(IntConstOps.DecodeString(510, IntConstOps.Table), IntConstOps.DecodeString(516, IntConstOps.Table)).Replace(IntConstOps.DecodeString(8474, IntConstOps.Table), IntConstOps.DecodeString(26434, IntConstOps.Table))
+                Dim shortTypeName As String = TargetMethod.ReturnParameter.ParameterType.ToString().Replace(IntConstOps.DecodeString(510, IntConstOps.Table), IntConstOps.DecodeString(516, IntConstOps.Table)).Replace(IntConstOps.DecodeString(8474, IntConstOps.Table), IntConstOps.DecodeString(26434, IntConstOps.Table))
+                If shortTypeName.Contains(IntConstOps.DecodeString(516, IntConstOps.Table)) Then
                     ' Keeps the text after the first occurrence of the separator, skipping one
                     ' character past its start.
-                    shortTypeName = shortTypeName.Substring(shortTypeName.IndexOf(IntConstOps.KMPqk3wUM(516, IntConstOps.CIGTaprou)) + 1)
+                    shortTypeName = shortTypeName.Substring(shortTypeName.IndexOf(IntConstOps.DecodeString(516, IntConstOps.Table)) + 1)
                 End If
                 Path = shortTypeName
                 ' ContentType is read only when the short return type name matches this value.
-                If DirectCast(Path, String) = IntConstOps.KMPqk3wUM(26442, IntConstOps.CIGTaprou) Then
-                    Path = String.Format(IntConstOps.KMPqk3wUM(26454, IntConstOps.CIGTaprou), CType(ContentType, CalteVia.返回内容类型).ContentKind.ToString())
+                If DirectCast(Path, String) = IntConstOps.DecodeString(26442, IntConstOps.Table) Then
+                    Path = String.Format(IntConstOps.DecodeString(26454, IntConstOps.Table), CType(ContentType, CalteVia.返回内容类型).ContentKind.ToString())
                 End If
 
-                bodyLines.Add(String.Format(IntConstOps.KMPqk3wUM(26582, IntConstOps.CIGTaprou), TargetMethod.Name))
+                bodyLines.Add(String.Format(IntConstOps.DecodeString(26582, IntConstOps.Table), TargetMethod.Name))
                 headerLines.Add(TargetMethod.Name)
-                headerLines.Add(IntConstOps.KMPqk3wUM(16686, IntConstOps.CIGTaprou))
+                headerLines.Add(IntConstOps.DecodeString(16686, IntConstOps.Table))
 
                 Dim paramInfos As ParameterInfo() = TargetMethod.GetParameters()
                 If paramInfos IsNot Nothing AndAlso paramInfos.Length <> 0 Then
@@ -77,57 +77,57 @@ Namespace ZENRILIN
                     Dim param As ParameterInfo = parameters(index)
                     ' Matches on the short type Name only, so a type with this name in any
                     ' namespace sets the flag.
-                    If param.ParameterType.Name = IntConstOps.KMPqk3wUM(2780, IntConstOps.CIGTaprou) Then
+                    If param.ParameterType.Name = IntConstOps.DecodeString(2780, IntConstOps.Table) Then
                         hasSpecialParam = True
                     End If
                     refNames.Add(param.Name)
                     ' The separator is left off after the last parameter, so the joined list has
                     ' no trailing separator.
-                    headerLines.Add(String.Format(IntConstOps.KMPqk3wUM(2362, IntConstOps.CIGTaprou), param.Name, If(index <> parameters.Length - 1, IntConstOps.KMPqk3wUM(2764, IntConstOps.CIGTaprou), "")))
-                    bodyLines.Add(String.Format(IntConstOps.KMPqk3wUM(26642, IntConstOps.CIGTaprou), param.Name, param.ParameterType.ToString().Replace(IntConstOps.KMPqk3wUM(510, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(516, IntConstOps.CIGTaprou)).Replace(IntConstOps.KMPqk3wUM(8474, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(26434, IntConstOps.CIGTaprou)), If(index <> parameters.Length - 1, IntConstOps.KMPqk3wUM(2764, IntConstOps.CIGTaprou), "")))
+                    headerLines.Add(String.Format(IntConstOps.DecodeString(2362, IntConstOps.Table), param.Name, If(index <> parameters.Length - 1, IntConstOps.DecodeString(2764, IntConstOps.Table), "")))
+                    bodyLines.Add(String.Format(IntConstOps.DecodeString(26642, IntConstOps.Table), param.Name, param.ParameterType.ToString().Replace(IntConstOps.DecodeString(510, IntConstOps.Table), IntConstOps.DecodeString(516, IntConstOps.Table)).Replace(IntConstOps.DecodeString(8474, IntConstOps.Table), IntConstOps.DecodeString(26434, IntConstOps.Table)), If(index <> parameters.Length - 1, IntConstOps.DecodeString(2764, IntConstOps.Table), "")))
                     argNames.Add(param.Name)
                     Dim description As String = ParameterDescriptionReader.Invoke(Me, param, ParameterDescriptionReader.Description)
-                    paramLines.Add(IntConstOps.KMPqk3wUM(26674, IntConstOps.CIGTaprou) & param.Name & IntConstOps.KMPqk3wUM(2534, IntConstOps.CIGTaprou) & IntConstOps.KMPqk3wUM(26682, IntConstOps.CIGTaprou) & param.ParameterType.Name & IntConstOps.KMPqk3wUM(2534, IntConstOps.CIGTaprou) & If(description IsNot Nothing AndAlso Len(description.Trim()) <> 0, IntConstOps.KMPqk3wUM(26692, IntConstOps.CIGTaprou) & description, ""))
+                    paramLines.Add(IntConstOps.DecodeString(26674, IntConstOps.Table) & param.Name & IntConstOps.DecodeString(2534, IntConstOps.Table) & IntConstOps.DecodeString(26682, IntConstOps.Table) & param.ParameterType.Name & IntConstOps.DecodeString(2534, IntConstOps.Table) & If(description IsNot Nothing AndAlso Len(description.Trim()) <> 0, IntConstOps.DecodeString(26692, IntConstOps.Table) & description, ""))
                     ' Reflection reports "no default" as DBNull.Value, whose ToString() is empty.
                     ' The length test skips that case as well as a default of Nothing.
                     If param.DefaultValue IsNot Nothing AndAlso Len(param.DefaultValue?.ToString()) <> 0 Then
-                        paramLines.Add(String.Format(IntConstOps.KMPqk3wUM(26702, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(2534, IntConstOps.CIGTaprou), param.DefaultValue?.ToString()))
+                        paramLines.Add(String.Format(IntConstOps.DecodeString(26702, IntConstOps.Table), IntConstOps.DecodeString(2534, IntConstOps.Table), param.DefaultValue?.ToString()))
                     End If
-                    paramLines.Add(IntConstOps.KMPqk3wUM(2534, IntConstOps.CIGTaprou))
-                    paramLines.Add(IntConstOps.KMPqk3wUM(2534, IntConstOps.CIGTaprou))
+                    paramLines.Add(IntConstOps.DecodeString(2534, IntConstOps.Table))
+                    paramLines.Add(IntConstOps.DecodeString(2534, IntConstOps.Table))
                 Next
 
-                headerLines.Add(IntConstOps.KMPqk3wUM(17570, IntConstOps.CIGTaprou))
-                headerLines.Add(IntConstOps.KMPqk3wUM(2534, IntConstOps.CIGTaprou))
-                bodyLines.Add(String.Format(IntConstOps.KMPqk3wUM(26724, IntConstOps.CIGTaprou), returnTypeName))
+                headerLines.Add(IntConstOps.DecodeString(17570, IntConstOps.Table))
+                headerLines.Add(IntConstOps.DecodeString(2534, IntConstOps.Table))
+                bodyLines.Add(String.Format(IntConstOps.DecodeString(26724, IntConstOps.Table), returnTypeName))
 
                 ' argNames and refNames hold the same names. When they are empty, the templates
                 ' without argument lists are chosen.
                 If argNames.Count <> 0 Then
-                    Dim argList As String = Join(argNames.ToArray(), IntConstOps.KMPqk3wUM(2764, IntConstOps.CIGTaprou))
-                    argList = IntConstOps.KMPqk3wUM(6978, IntConstOps.CIGTaprou) & argList & IntConstOps.KMPqk3wUM(6992, IntConstOps.CIGTaprou)
-                    Dim refList As String = Join(refNames.ToArray(), IntConstOps.KMPqk3wUM(27078, IntConstOps.CIGTaprou))
-                    refList = IntConstOps.KMPqk3wUM(27088, IntConstOps.CIGTaprou) & refList & IntConstOps.KMPqk3wUM(8292, IntConstOps.CIGTaprou)
+                    Dim argList As String = Join(argNames.ToArray(), IntConstOps.DecodeString(2764, IntConstOps.Table))
+                    argList = IntConstOps.DecodeString(6978, IntConstOps.Table) & argList & IntConstOps.DecodeString(6992, IntConstOps.Table)
+                    Dim refList As String = Join(refNames.ToArray(), IntConstOps.DecodeString(27078, IntConstOps.Table))
+                    refList = IntConstOps.DecodeString(27088, IntConstOps.Table) & refList & IntConstOps.DecodeString(8292, IntConstOps.Table)
                     If hasSpecialParam Then
                         ' The template takes six arguments, and the same value fills positions 0
                         ' and 5. DefaultValue is passed as it is, so Nothing formats as empty.
-                        bodyLines.Add(String.Format(IntConstOps.KMPqk3wUM(27294, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(572, IntConstOps.CIGTaprou), returnTypeText, DefaultValue, refList, argList, IntConstOps.KMPqk3wUM(572, IntConstOps.CIGTaprou)))
+                        bodyLines.Add(String.Format(IntConstOps.DecodeString(27294, IntConstOps.Table), IntConstOps.DecodeString(572, IntConstOps.Table), returnTypeText, DefaultValue, refList, argList, IntConstOps.DecodeString(572, IntConstOps.Table)))
                     Else
-                        bodyLines.Add(String.Format(IntConstOps.KMPqk3wUM(27096, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(572, IntConstOps.CIGTaprou), returnTypeText, DefaultValue, refList, argList, IntConstOps.KMPqk3wUM(572, IntConstOps.CIGTaprou)))
+                        bodyLines.Add(String.Format(IntConstOps.DecodeString(27096, IntConstOps.Table), IntConstOps.DecodeString(572, IntConstOps.Table), returnTypeText, DefaultValue, refList, argList, IntConstOps.DecodeString(572, IntConstOps.Table)))
                     End If
                 Else
                     If hasSpecialParam Then
-                        bodyLines.Add(String.Format(IntConstOps.KMPqk3wUM(26910, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(572, IntConstOps.CIGTaprou), returnTypeText, DefaultValue, IntConstOps.KMPqk3wUM(572, IntConstOps.CIGTaprou)))
+                        bodyLines.Add(String.Format(IntConstOps.DecodeString(26910, IntConstOps.Table), IntConstOps.DecodeString(572, IntConstOps.Table), returnTypeText, DefaultValue, IntConstOps.DecodeString(572, IntConstOps.Table)))
                     Else
-                        bodyLines.Add(String.Format(IntConstOps.KMPqk3wUM(26744, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(572, IntConstOps.CIGTaprou), returnTypeText, DefaultValue, IntConstOps.KMPqk3wUM(572, IntConstOps.CIGTaprou)))
+                        bodyLines.Add(String.Format(IntConstOps.DecodeString(26744, IntConstOps.Table), IntConstOps.DecodeString(572, IntConstOps.Table), returnTypeText, DefaultValue, IntConstOps.DecodeString(572, IntConstOps.Table)))
                     End If
                 End If
 
-                bodyLines.Add(String.Format(IntConstOps.KMPqk3wUM(27494, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(572, IntConstOps.CIGTaprou)))
+                bodyLines.Add(String.Format(IntConstOps.DecodeString(27494, IntConstOps.Table), IntConstOps.DecodeString(572, IntConstOps.Table)))
                 ' The lines are joined with no separator, so any line breaks must already be
                 ' inside the items.
                 HeaderBlock = Join(headerLines.ToArray(), "")
-                BodyBlock = String.Format(IntConstOps.KMPqk3wUM(2362, IntConstOps.CIGTaprou), Join(bodyLines.ToArray(), ""), IntConstOps.KMPqk3wUM(572, IntConstOps.CIGTaprou))
+                BodyBlock = String.Format(IntConstOps.DecodeString(2362, IntConstOps.Table), Join(bodyLines.ToArray(), ""), IntConstOps.DecodeString(572, IntConstOps.Table))
                 ParameterBlock = Join(paramLines.ToArray(), "")
             End Sub
         End Class

@@ -20,10 +20,10 @@ Namespace ZENRILIN
 
                 Dim parameters As New List(Of 查询.参数)
 
-                If url.Contains(SlotHolder107.KMPqk3wUM(1128, SlotHolder107.CIGTaprou)) Then
+                If url.Contains(SlotHolder107.Invoke(1128, SlotHolder107.Table)) Then
                     ' The method name is the text before the first separator; everything after it
                     ' is the query.
-                    request.API方法名称 = url.Substring(0, url.IndexOf(SlotHolder107.KMPqk3wUM(1128, SlotHolder107.CIGTaprou)))?.Trim()
+                    request.API方法名称 = url.Substring(0, url.IndexOf(SlotHolder107.Invoke(1128, SlotHolder107.Table)))?.Trim()
                 Else
                     request.API方法名称 = Trim(url)
                 End If
@@ -32,13 +32,13 @@ Namespace ZENRILIN
                 ' registered method matches.
                 request._apiMethodInfo = FindMethod(request.API方法名称)
 
-                If url.Contains(SlotHolder107.KMPqk3wUM(1128, SlotHolder107.CIGTaprou)) Then
+                If url.Contains(SlotHolder107.Invoke(1128, SlotHolder107.Table)) Then
 
-                    url = url.Substring(url.IndexOf(SlotHolder107.KMPqk3wUM(1128, SlotHolder107.CIGTaprou)) + 1)
+                    url = url.Substring(url.IndexOf(SlotHolder107.Invoke(1128, SlotHolder107.Table)) + 1)
 
                     ' The query is split on "&" only when this marker is present; otherwise the
                     ' whole query is one pair.
-                    If url.Contains(SlotHolder107.KMPqk3wUM(1028, SlotHolder107.CIGTaprou)) Then
+                    If url.Contains(SlotHolder107.Invoke(1028, SlotHolder107.Table)) Then
 
                         ' For example, "x&&y" gives three pieces; the empty middle one is skipped
                         ' below.
@@ -50,12 +50,12 @@ Namespace ZENRILIN
                             Dim pair As String = pairs(index)
 
                             If Len(Trim(pair)) <> 0 Then
-                                If pair.Contains(SlotHolder107.KMPqk3wUM(1034, SlotHolder107.CIGTaprou)) Then
+                                If pair.Contains(SlotHolder107.Invoke(1034, SlotHolder107.Table)) Then
 
                                     ' The key is trimmed but the value is not, and the value runs
                                     ' from the first key separator to the end, so later separators
                                     ' stay in the value.
-                                    parameters.Add(New 查询.参数(Trim(pair.Substring(0, pair.IndexOf(SlotHolder107.KMPqk3wUM(1034, SlotHolder107.CIGTaprou)))), pair.Substring(pair.IndexOf(SlotHolder107.KMPqk3wUM(1034, SlotHolder107.CIGTaprou)) + 1)))
+                                    parameters.Add(New 查询.参数(Trim(pair.Substring(0, pair.IndexOf(SlotHolder107.Invoke(1034, SlotHolder107.Table)))), pair.Substring(pair.IndexOf(SlotHolder107.Invoke(1034, SlotHolder107.Table)) + 1)))
 
                                 ElseIf Len(Trim(pair)) <> 0 Then
 
@@ -71,9 +71,9 @@ Namespace ZENRILIN
 
                         Dim singlePair As String = url
 
-                        If singlePair.Contains(SlotHolder107.KMPqk3wUM(1034, SlotHolder107.CIGTaprou)) Then
+                        If singlePair.Contains(SlotHolder107.Invoke(1034, SlotHolder107.Table)) Then
 
-                            parameters.Add(New 查询.参数(Trim(singlePair.Substring(0, singlePair.IndexOf(SlotHolder107.KMPqk3wUM(1034, SlotHolder107.CIGTaprou)))), singlePair.Substring(singlePair.IndexOf(SlotHolder107.KMPqk3wUM(1034, SlotHolder107.CIGTaprou)) + 1)))
+                            parameters.Add(New 查询.参数(Trim(singlePair.Substring(0, singlePair.IndexOf(SlotHolder107.Invoke(1034, SlotHolder107.Table)))), singlePair.Substring(singlePair.IndexOf(SlotHolder107.Invoke(1034, SlotHolder107.Table)) + 1)))
 
                         ElseIf Len(Trim(singlePair)) <> 0 Then
 
@@ -147,15 +147,15 @@ Namespace ZENRILIN
                     Return Nothing
                 End If
 
-                If Not route.StartsWith(SlotHolder107.KMPqk3wUM(1134, SlotHolder107.CIGTaprou)) Then
+                If Not route.StartsWith(SlotHolder107.Invoke(1134, SlotHolder107.Table)) Then
                     Return Nothing
                 End If
 
                 ' Only the first character is dropped here.
                 Dim name As String = route.Substring(1)
 
-                If name.Contains(SlotHolder107.KMPqk3wUM(1128, SlotHolder107.CIGTaprou)) Then
-                    name = name.Substring(0, name.IndexOf(SlotHolder107.KMPqk3wUM(1128, SlotHolder107.CIGTaprou)))
+                If name.Contains(SlotHolder107.Invoke(1128, SlotHolder107.Table)) Then
+                    name = name.Substring(0, name.IndexOf(SlotHolder107.Invoke(1128, SlotHolder107.Table)))
                 End If
 
                 Dim lastApi As Integer = _webApis.Count - 1

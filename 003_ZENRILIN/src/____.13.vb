@@ -74,7 +74,7 @@ Namespace ZENRILIN
                     drawX = _OffSet.X
                     drawY = _OffSet.Y
                     If DS表格行居中对齐 Then
-                        rowHeight = MeasureColoredText(IntConstOps.KMPqk3wUM(11386, IntConstOps.CIGTaprou), 字体, Integer.MaxValue, 2).Height
+                        rowHeight = MeasureColoredText(IntConstOps.DecodeString(11386, IntConstOps.Table), 字体, Integer.MaxValue, 2).Height
                         ' Rows are centred in _drawRegion by the height of one sample row. For example,
                         ' a row of 20 in a height of 100 with top 10 gives drawY = 50.
                         drawY = CInt((_drawRegion.Height - rowHeight) / 2 + _drawRegion.Top)
@@ -208,7 +208,7 @@ Namespace ZENRILIN
                                     ' give 105. If that is not left of width - 1, the tab starts a
                                     ' new line instead, using the height of the last measured
                                     ' character.
-                                    tabValue = state.Block.Key.Substring(state.Block.Key.IndexOf(IntConstOps.KMPqk3wUM(1034, IntConstOps.CIGTaprou)) + 1)
+                                    tabValue = state.Block.Key.Substring(state.Block.Key.IndexOf(IntConstOps.DecodeString(1034, IntConstOps.Table)) + 1)
                                     If IsNumeric(Trim(tabValue)) Then
                                         tabX = CInt(Trim(tabValue))
                                         tabX += _OffSet.X
@@ -239,7 +239,7 @@ Namespace ZENRILIN
                                     ' row height. The rule runs from after that width to the right
                                     ' edge, at half height minus 1. The current text height is
                                     ' recorded as the start of a new line.
-                                    charBounds = G.MeasureCharacterRanges(IntConstOps.KMPqk3wUM(30072, IntConstOps.CIGTaprou), 字体, New RectangleF(0, 0, Integer.MaxValue, Integer.MaxValue), SF)(0).GetBounds(G)
+                                    charBounds = G.MeasureCharacterRanges(IntConstOps.DecodeString(30072, IntConstOps.Table), 字体, New RectangleF(0, 0, Integer.MaxValue, Integer.MaxValue), SF)(0).GetBounds(G)
                                     charSizeF = charBounds.Size
                                     charSize = charSizeF.ToSize()
                                     lineColor = GetLineAColor(state.Block.Key)
@@ -273,7 +273,7 @@ Namespace ZENRILIN
                                             If Not ChValueList.Contains(valueEditor) Then
                                                 ChValueList.Add(valueEditor)
                                             End If
-                                            state.Block.Value = IntConstOps.KMPqk3wUM(2362, IntConstOps.CIGTaprou) & valueEditor.Value & state.Block.Value
+                                            state.Block.Value = IntConstOps.DecodeString(2362, IntConstOps.Table) & valueEditor.Value & state.Block.Value
                                         Catch ex As Exception
                                         End Try
                                         valueEditorPending = False
@@ -285,14 +285,14 @@ Namespace ZENRILIN
                                         imgInfo = New 图像信息
                                         With imgInfo
                                             imgTag = state.Block.Key
-                                            If LCase(imgTag).Contains(IntConstOps.KMPqk3wUM(30078, IntConstOps.CIGTaprou)) Then
-                                                imgRest = imgTag.Substring(imgTag.IndexOf(IntConstOps.KMPqk3wUM(1034, IntConstOps.CIGTaprou)) + 1)
-                                                .Caption = Trim(imgRest.Substring(0, imgRest.IndexOf(IntConstOps.KMPqk3wUM(2764, IntConstOps.CIGTaprou))))
-                                                .Path = imgTag.Substring(imgTag.IndexOf(IntConstOps.KMPqk3wUM(30078, IntConstOps.CIGTaprou)) + 5)
-                                            ElseIf imgTag.Contains(IntConstOps.KMPqk3wUM(2764, IntConstOps.CIGTaprou)) Then
-                                                .Caption = Trim(imgTag.Substring(0, imgTag.IndexOf(IntConstOps.KMPqk3wUM(2764, IntConstOps.CIGTaprou))))
+                                            If LCase(imgTag).Contains(IntConstOps.DecodeString(30078, IntConstOps.Table)) Then
+                                                imgRest = imgTag.Substring(imgTag.IndexOf(IntConstOps.DecodeString(1034, IntConstOps.Table)) + 1)
+                                                .Caption = Trim(imgRest.Substring(0, imgRest.IndexOf(IntConstOps.DecodeString(2764, IntConstOps.Table))))
+                                                .Path = imgTag.Substring(imgTag.IndexOf(IntConstOps.DecodeString(30078, IntConstOps.Table)) + 5)
+                                            ElseIf imgTag.Contains(IntConstOps.DecodeString(2764, IntConstOps.Table)) Then
+                                                .Caption = Trim(imgTag.Substring(0, imgTag.IndexOf(IntConstOps.DecodeString(2764, IntConstOps.Table))))
                                             Else
-                                                .Caption = Trim(imgTag.Substring(imgTag.IndexOf(IntConstOps.KMPqk3wUM(1034, IntConstOps.CIGTaprou)) + 1))
+                                                .Caption = Trim(imgTag.Substring(imgTag.IndexOf(IntConstOps.DecodeString(1034, IntConstOps.Table)) + 1))
                                             End If
                                         End With
                                         drawX += 字符间距
@@ -315,7 +315,7 @@ Namespace ZENRILIN
                                                 img = CType(sizedImg.Clone(), Bitmap)
                                                 sizedImg.Dispose()
                                             End If
-                                            charBounds = G.MeasureCharacterRanges(IntConstOps.KMPqk3wUM(30072, IntConstOps.CIGTaprou), 字体, New RectangleF(0, 0, Integer.MaxValue, Integer.MaxValue), SF)(0).GetBounds(G)
+                                            charBounds = G.MeasureCharacterRanges(IntConstOps.DecodeString(30072, IntConstOps.Table), 字体, New RectangleF(0, 0, Integer.MaxValue, Integer.MaxValue), SF)(0).GetBounds(G)
                                             charSizeF = charBounds.Size
                                             charSize = charSizeF.ToSize()
                                             drawX += img.Width + 字符间距 + 2
@@ -363,14 +363,14 @@ Namespace ZENRILIN
                                         fileImgInfo = New 图像信息
                                         With fileImgInfo
                                             fileImgTag = state.Block.Key
-                                            If LCase(fileImgTag).Contains(IntConstOps.KMPqk3wUM(30078, IntConstOps.CIGTaprou)) Then
-                                                fileImgRest = fileImgTag.Substring(fileImgTag.IndexOf(IntConstOps.KMPqk3wUM(1034, IntConstOps.CIGTaprou)) + 1)
-                                                .Caption = Trim(fileImgRest.Substring(0, fileImgRest.IndexOf(IntConstOps.KMPqk3wUM(2764, IntConstOps.CIGTaprou))))
-                                                .Path = fileImgTag.Substring(fileImgTag.IndexOf(IntConstOps.KMPqk3wUM(30078, IntConstOps.CIGTaprou)) + 5)
-                                            ElseIf fileImgTag.Contains(IntConstOps.KMPqk3wUM(2764, IntConstOps.CIGTaprou)) Then
-                                                .Caption = Trim(fileImgTag.Substring(0, fileImgTag.IndexOf(IntConstOps.KMPqk3wUM(2764, IntConstOps.CIGTaprou))))
+                                            If LCase(fileImgTag).Contains(IntConstOps.DecodeString(30078, IntConstOps.Table)) Then
+                                                fileImgRest = fileImgTag.Substring(fileImgTag.IndexOf(IntConstOps.DecodeString(1034, IntConstOps.Table)) + 1)
+                                                .Caption = Trim(fileImgRest.Substring(0, fileImgRest.IndexOf(IntConstOps.DecodeString(2764, IntConstOps.Table))))
+                                                .Path = fileImgTag.Substring(fileImgTag.IndexOf(IntConstOps.DecodeString(30078, IntConstOps.Table)) + 5)
+                                            ElseIf fileImgTag.Contains(IntConstOps.DecodeString(2764, IntConstOps.Table)) Then
+                                                .Caption = Trim(fileImgTag.Substring(0, fileImgTag.IndexOf(IntConstOps.DecodeString(2764, IntConstOps.Table))))
                                             Else
-                                                .Caption = Trim(fileImgTag.Substring(fileImgTag.IndexOf(IntConstOps.KMPqk3wUM(1034, IntConstOps.CIGTaprou)) + 1))
+                                                .Caption = Trim(fileImgTag.Substring(fileImgTag.IndexOf(IntConstOps.DecodeString(1034, IntConstOps.Table)) + 1))
                                             End If
                                         End With
                                         drawX += 字符间距
@@ -387,7 +387,7 @@ Namespace ZENRILIN
                                                 fileImg = CType(sizedFileImg.Clone(), Bitmap)
                                                 sizedFileImg.Dispose()
                                             End If
-                                            charBounds = G.MeasureCharacterRanges(IntConstOps.KMPqk3wUM(30072, IntConstOps.CIGTaprou), 字体, New RectangleF(0, 0, Integer.MaxValue, Integer.MaxValue), SF)(0).GetBounds(G)
+                                            charBounds = G.MeasureCharacterRanges(IntConstOps.DecodeString(30072, IntConstOps.Table), 字体, New RectangleF(0, 0, Integer.MaxValue, Integer.MaxValue), SF)(0).GetBounds(G)
                                             charSizeF = charBounds.Size
                                             charSize = charSizeF.ToSize()
                                             drawX += fileImg.Width + 字符间距 + 2
@@ -438,7 +438,7 @@ Namespace ZENRILIN
                                                     linkImg.Picture = CType(sizedLinkImg.Clone(), Bitmap)
                                                     sizedLinkImg.Dispose()
                                                 End If
-                                                charBounds = G.MeasureCharacterRanges(IntConstOps.KMPqk3wUM(30072, IntConstOps.CIGTaprou), 字体, New RectangleF(0, 0, Integer.MaxValue, Integer.MaxValue), SF)(0).GetBounds(G)
+                                                charBounds = G.MeasureCharacterRanges(IntConstOps.DecodeString(30072, IntConstOps.Table), 字体, New RectangleF(0, 0, Integer.MaxValue, Integer.MaxValue), SF)(0).GetBounds(G)
                                                 charSizeF = charBounds.Size
                                                 charSize = charSizeF.ToSize()
                                                 drawX += linkImg.Picture.Width + 字符间距 + 2
@@ -488,7 +488,7 @@ Namespace ZENRILIN
                                                     localLinkImg.Picture = CType(sizedLocalLinkImg.Clone(), Bitmap)
                                                     sizedLocalLinkImg.Dispose()
                                                 End If
-                                                charBounds = G.MeasureCharacterRanges(IntConstOps.KMPqk3wUM(30072, IntConstOps.CIGTaprou), 字体, New RectangleF(0, 0, Integer.MaxValue, Integer.MaxValue), SF)(0).GetBounds(G)
+                                                charBounds = G.MeasureCharacterRanges(IntConstOps.DecodeString(30072, IntConstOps.Table), 字体, New RectangleF(0, 0, Integer.MaxValue, Integer.MaxValue), SF)(0).GetBounds(G)
                                                 charSizeF = charBounds.Size
                                                 charSize = charSizeF.ToSize()
                                                 drawX += localLinkImg.Picture.Width + 字符间距
@@ -564,11 +564,11 @@ Namespace ZENRILIN
                                                 charText = state.Block.Value.Chars(charIndex).ToString()
                                                 ' Two specific characters are replaced by
                                                 ' substitutes before they are measured and drawn.
-                                                If charText = IntConstOps.KMPqk3wUM(5498, IntConstOps.CIGTaprou) Then
-                                                    charText = IntConstOps.KMPqk3wUM(12374, IntConstOps.CIGTaprou)
+                                                If charText = IntConstOps.DecodeString(5498, IntConstOps.Table) Then
+                                                    charText = IntConstOps.DecodeString(12374, IntConstOps.Table)
                                                 End If
-                                                If charText = IntConstOps.KMPqk3wUM(30092, IntConstOps.CIGTaprou) Then
-                                                    charText = IntConstOps.KMPqk3wUM(12190, IntConstOps.CIGTaprou)
+                                                If charText = IntConstOps.DecodeString(30092, IntConstOps.Table) Then
+                                                    charText = IntConstOps.DecodeString(12190, IntConstOps.Table)
                                                 End If
                                                 ' Widths come from 字体 while drawing uses
                                                 ' TextFont2, so bold, italic and font tags change
@@ -580,7 +580,7 @@ Namespace ZENRILIN
                                                 ' only while blockVisible. The row height comes from
                                                 ' the last measured charSize, because this branch
                                                 ' does not measure.
-                                                If state.Block.Value.Chars(charIndex).ToString() = IntConstOps.KMPqk3wUM(2534, IntConstOps.CIGTaprou) AndAlso blockVisible Then
+                                                If state.Block.Value.Chars(charIndex).ToString() = IntConstOps.DecodeString(2534, IntConstOps.Table) AndAlso blockVisible Then
                                                     '换行
                                                     lineCount += 1
                                                     drawY += charSize.Height + 字符行距 + 2

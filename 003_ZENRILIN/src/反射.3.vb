@@ -50,7 +50,7 @@ Partial Public Class 反射
                         If IsModuleFile(w循环的类型.Name) AndAlso Not MatchesKnownName(w循环的类型.Name) Then
                             ' Only the class's own line is filtered by name. Its members are
                             ' appended on the next line whether or not this line was written.
-                            sb字符串.AppendLine(w循环的类型.FullName.Replace(IntConstOps.KMPqk3wUM(510, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(516, IntConstOps.CIGTaprou)))
+                            sb字符串.AppendLine(w循环的类型.FullName.Replace(IntConstOps.DecodeString(510, IntConstOps.Table), IntConstOps.DecodeString(516, IntConstOps.Table)))
                         End If
                         AppendMembers(w循环的类型, sb字符串)
                     End If
@@ -58,21 +58,21 @@ Partial Public Class 反射
                     施放_获取方法子 += 1
                 End While
 
-                分割行 = sb字符串.ToString.Replace(IntConstOps.KMPqk3wUM(522, IntConstOps.CIGTaprou), "").Replace(IntConstOps.KMPqk3wUM(384, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(516, IntConstOps.CIGTaprou)).Replace(IntConstOps.KMPqk3wUM(528, IntConstOps.CIGTaprou), "").Split(New Char() {vbCr})
+                分割行 = sb字符串.ToString.Replace(IntConstOps.DecodeString(522, IntConstOps.Table), "").Replace(IntConstOps.DecodeString(384, IntConstOps.Table), IntConstOps.DecodeString(516, IntConstOps.Table)).Replace(IntConstOps.DecodeString(528, IntConstOps.Table), "").Split(New Char() {vbCr})
                 行列表.AddRange(分割行)
                 集合列表 = New List(Of String)
 
                 For 施放_获取方法子 = 0 To 行列表.Count - 1
                     施放_获取方法子遍历函数路径 = 行列表(施放_获取方法子)
                     ' Any line containing the marker text is dropped here.
-                    If Not 施放_获取方法子遍历函数路径.Contains(IntConstOps.KMPqk3wUM(29788, IntConstOps.CIGTaprou)) Then
+                    If Not 施放_获取方法子遍历函数路径.Contains(IntConstOps.DecodeString(29788, IntConstOps.Table)) Then
                         集合列表.Add(施放_获取方法子遍历函数路径)
                     End If
                 Next
 
                 For 施放_重命名 = 0 To 行列表.Count - 1
                     施放_重命名遍历函数路径 = 行列表(施放_重命名)
-                    If Not 施放_重命名遍历函数路径.Contains(IntConstOps.KMPqk3wUM(29788, IntConstOps.CIGTaprou)) Then
+                    If Not 施放_重命名遍历函数路径.Contains(IntConstOps.DecodeString(29788, IntConstOps.Table)) Then
                         If Not 集合列表.Contains(施放_重命名遍历函数路径) Then
                             For 施放_添加 = 0 To 集合列表.Count - 1
                                 If 施放_重命名遍历函数路径.StartsWith(集合列表(施放_添加)) Then
@@ -97,11 +97,11 @@ Partial Public Class 反射
                         If 施放_属性添加子1取下标 < 0 Then
                             施放_属性添加子1取下标 = 0
                         End If
-                        集合列表(施放_属性添加子1) = 施放_属性添加子1取下标 & IntConstOps.KMPqk3wUM(566, IntConstOps.CIGTaprou) & 施放_属性添加子1分割(施放_属性添加子1分割.Length - 1)
+                        集合列表(施放_属性添加子1) = 施放_属性添加子1取下标 & IntConstOps.DecodeString(566, IntConstOps.Table) & 施放_属性添加子1分割(施放_属性添加子1分割.Length - 1)
                     Next
                 End If
 
-                结果 = Join(集合列表.ToArray, IntConstOps.KMPqk3wUM(572, IntConstOps.CIGTaprou))
+                结果 = Join(集合列表.ToArray, IntConstOps.DecodeString(572, IntConstOps.Table))
 
             Catch a空类型 As Exception
                 ' Only the message survives; the original exception type is lost. Callers
@@ -113,11 +113,11 @@ Partial Public Class 反射
 
         Private Function IsModuleFile(b类型路径 As String) As Boolean
             Try
-                If b类型路径 = IntConstOps.KMPqk3wUM(29836, IntConstOps.CIGTaprou) Then
+                If b类型路径 = IntConstOps.DecodeString(29836, IntConstOps.Table) Then
                     Return False
                 End If
                 ' Any failure, such as a missing name, counts as a match, so the item is kept.
-                Return Not b类型路径.Contains(IntConstOps.KMPqk3wUM(29848, IntConstOps.CIGTaprou))
+                Return Not b类型路径.Contains(IntConstOps.DecodeString(29848, IntConstOps.Table))
             Catch ex As Exception
                 Return True
             End Try
@@ -127,7 +127,7 @@ Partial Public Class 反射
             Dim z艮 As Integer
             Dim z名称 As String
             Try
-                Dim z名称列表() As String = {IntConstOps.KMPqk3wUM(730, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(742, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(754, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(766, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(784, IntConstOps.CIGTaprou)}
+                Dim z名称列表() As String = {IntConstOps.DecodeString(730, IntConstOps.Table), IntConstOps.DecodeString(742, IntConstOps.Table), IntConstOps.DecodeString(754, IntConstOps.Table), IntConstOps.DecodeString(766, IntConstOps.Table), IntConstOps.DecodeString(784, IntConstOps.Table)}
                 For z艮 = 0 To z名称列表.Length - 1
                     z名称 = z名称列表(z艮)
                     ' Only the input is lowercased, so list entries match only if they are lower
@@ -148,7 +148,7 @@ Partial Public Class 反射
             Dim n内容 As String
 
             ' Types whose lowercased full name ends with this suffix contribute no member lines.
-            If b循环类型.FullName.ToLower.EndsWith(IntConstOps.KMPqk3wUM(790, IntConstOps.CIGTaprou)) Then
+            If b循环类型.FullName.ToLower.EndsWith(IntConstOps.DecodeString(790, IntConstOps.Table)) Then
                 Return
             End If
 
@@ -167,15 +167,15 @@ Partial Public Class 反射
                 Try
                     ' The member kind is compared by its enum name as text, and members of that
                     ' kind are skipped.
-                    If z遍历函数路径.MemberType.ToString <> IntConstOps.KMPqk3wUM(810, IntConstOps.CIGTaprou) Then
+                    If z遍历函数路径.MemberType.ToString <> IntConstOps.DecodeString(810, IntConstOps.Table) Then
                         ' Names that are empty or contain only whitespace are skipped.
                         If z遍历函数路径.Name.Trim.Length <> 0 Then
                             If Not MatchesKnownName(z遍历函数路径.Name) Then
                                 If IsModuleFile(z遍历函数路径.Name) Then
-                                    n内容 = b循环类型.FullName & IntConstOps.KMPqk3wUM(384, IntConstOps.CIGTaprou) & z遍历函数路径.Name
+                                    n内容 = b循环类型.FullName & IntConstOps.DecodeString(384, IntConstOps.Table) & z遍历函数路径.Name
                                     ' Member lines normalise separators differently from the class
                                     ' line written in DumpExports.
-                                    n内容 = n内容.Replace(IntConstOps.KMPqk3wUM(510, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(384, IntConstOps.CIGTaprou)).Replace(IntConstOps.KMPqk3wUM(516, IntConstOps.CIGTaprou), IntConstOps.KMPqk3wUM(384, IntConstOps.CIGTaprou)).Replace(IntConstOps.KMPqk3wUM(528, IntConstOps.CIGTaprou), "")
+                                    n内容 = n内容.Replace(IntConstOps.DecodeString(510, IntConstOps.Table), IntConstOps.DecodeString(384, IntConstOps.Table)).Replace(IntConstOps.DecodeString(516, IntConstOps.Table), IntConstOps.DecodeString(384, IntConstOps.Table)).Replace(IntConstOps.DecodeString(528, IntConstOps.Table), "")
                                     b字符串.AppendLine(n内容)
                                 End If
                             End If

@@ -19,9 +19,9 @@ Partial Public Class 语言和版本
                 ' Every entry passes three distinct numbers in the same field order: English name,
                 ' then abbreviation, then Chinese name. Moving a number to another line puts its
                 ' text in the wrong field, and nothing here checks for that.
-                s._英文名1 = IntConstOps.KMPqk3wUM(43420, IntConstOps.CIGTaprou)
-                s._英文缩写1 = IntConstOps.KMPqk3wUM(43442, IntConstOps.CIGTaprou)
-                s._中文名1 = IntConstOps.KMPqk3wUM(43450, IntConstOps.CIGTaprou)
+                s._英文名1 = IntConstOps.DecodeString(43420, IntConstOps.Table)
+                s._英文缩写1 = IntConstOps.DecodeString(43442, IntConstOps.Table)
+                s._中文名1 = IntConstOps.DecodeString(43450, IntConstOps.Table)
                 ' All three fields are assigned before the value is returned.
                 Return s
             End Get
@@ -30,9 +30,9 @@ Partial Public Class 语言和版本
         Public Shared ReadOnly Property 卢森堡 As 国家名称
             Get
                 Dim s = New 国家名称
-                s._英文名1 = IntConstOps.KMPqk3wUM(43460, IntConstOps.CIGTaprou)
-                s._英文缩写1 = IntConstOps.KMPqk3wUM(43484, IntConstOps.CIGTaprou)
-                s._中文名1 = IntConstOps.KMPqk3wUM(43492, IntConstOps.CIGTaprou)
+                s._英文名1 = IntConstOps.DecodeString(43460, IntConstOps.Table)
+                s._英文缩写1 = IntConstOps.DecodeString(43484, IntConstOps.Table)
+                s._中文名1 = IntConstOps.DecodeString(43492, IntConstOps.Table)
                 Return s
             End Get
         End Property
@@ -40,9 +40,9 @@ Partial Public Class 语言和版本
         Public Shared ReadOnly Property 拉脱维亚 As 国家名称
             Get
                 Dim s = New 国家名称
-                s._英文名1 = IntConstOps.KMPqk3wUM(43502, IntConstOps.CIGTaprou)
-                s._英文缩写1 = IntConstOps.KMPqk3wUM(43518, IntConstOps.CIGTaprou)
-                s._中文名1 = IntConstOps.KMPqk3wUM(43526, IntConstOps.CIGTaprou)
+                s._英文名1 = IntConstOps.DecodeString(43502, IntConstOps.Table)
+                s._英文缩写1 = IntConstOps.DecodeString(43518, IntConstOps.Table)
+                s._中文名1 = IntConstOps.DecodeString(43526, IntConstOps.Table)
                 Return s
             End Get
         End Property
@@ -50,9 +50,9 @@ Partial Public Class 语言和版本
         Public Shared ReadOnly Property 利比亚 As 国家名称
             Get
                 Dim s = New 国家名称
-                s._英文名1 = IntConstOps.KMPqk3wUM(43538, IntConstOps.CIGTaprou)
-                s._英文缩写1 = IntConstOps.KMPqk3wUM(43554, IntConstOps.CIGTaprou)
-                s._中文名1 = IntConstOps.KMPqk3wUM(43562, IntConstOps.CIGTaprou)
+                s._英文名1 = IntConstOps.DecodeString(43538, IntConstOps.Table)
+                s._英文缩写1 = IntConstOps.DecodeString(43554, IntConstOps.Table)
+                s._中文名1 = IntConstOps.DecodeString(43562, IntConstOps.Table)
                 Return s
             End Get
         End Property
@@ -64,9 +64,9 @@ Partial Public Class 语言和版本
         Public Shared ReadOnly Property 摩洛哥() As 国家名称
             Get
                 Dim s = New 国家名称
-                s._英文名1 = IntConstOps.KMPqk3wUM(43572, IntConstOps.CIGTaprou)
-                s._英文缩写1 = IntConstOps.KMPqk3wUM(43590, IntConstOps.CIGTaprou)
-                s._中文名1 = IntConstOps.KMPqk3wUM(43598, IntConstOps.CIGTaprou)
+                s._英文名1 = IntConstOps.DecodeString(43572, IntConstOps.Table)
+                s._英文缩写1 = IntConstOps.DecodeString(43590, IntConstOps.Table)
+                s._中文名1 = IntConstOps.DecodeString(43598, IntConstOps.Table)
                 Return s
             End Get
         End Property
@@ -74,9 +74,9 @@ Partial Public Class 语言和版本
         Public Shared ReadOnly Property 摩纳哥() As 国家名称
             Get
                 Dim s = New 国家名称
-                s._英文名1 = IntConstOps.KMPqk3wUM(43608, IntConstOps.CIGTaprou)
-                s._英文缩写1 = IntConstOps.KMPqk3wUM(43624, IntConstOps.CIGTaprou)
-                s._中文名1 = IntConstOps.KMPqk3wUM(43632, IntConstOps.CIGTaprou)
+                s._英文名1 = IntConstOps.DecodeString(43608, IntConstOps.Table)
+                s._英文缩写1 = IntConstOps.DecodeString(43624, IntConstOps.Table)
+                s._中文名1 = IntConstOps.DecodeString(43632, IntConstOps.Table)
                 Return s
             End Get
         End Property
@@ -84,9 +84,9 @@ Partial Public Class 语言和版本
         Public Shared ReadOnly Property 摩尔多瓦() As 国家名称
             Get
                 Dim s = New 国家名称
-                s._英文名1 = IntConstOps.KMPqk3wUM(43642, IntConstOps.CIGTaprou)
-                s._英文缩写1 = IntConstOps.KMPqk3wUM(43684, IntConstOps.CIGTaprou)
-                s._中文名1 = IntConstOps.KMPqk3wUM(43692, IntConstOps.CIGTaprou)
+                s._英文名1 = IntConstOps.DecodeString(43642, IntConstOps.Table)
+                s._英文缩写1 = IntConstOps.DecodeString(43684, IntConstOps.Table)
+                s._中文名1 = IntConstOps.DecodeString(43692, IntConstOps.Table)
                 Return s
             End Get
         End Property
@@ -94,9 +94,9 @@ Partial Public Class 语言和版本
         Public Shared ReadOnly Property 马达加斯加 As 国家名称
             Get
                 Dim s = New 国家名称
-                s._英文名1 = IntConstOps.KMPqk3wUM(43704, IntConstOps.CIGTaprou)
-                s._英文缩写1 = IntConstOps.KMPqk3wUM(43728, IntConstOps.CIGTaprou)
-                s._中文名1 = IntConstOps.KMPqk3wUM(43736, IntConstOps.CIGTaprou)
+                s._英文名1 = IntConstOps.DecodeString(43704, IntConstOps.Table)
+                s._英文缩写1 = IntConstOps.DecodeString(43728, IntConstOps.Table)
+                s._中文名1 = IntConstOps.DecodeString(43736, IntConstOps.Table)
                 Return s
             End Get
         End Property
@@ -104,9 +104,9 @@ Partial Public Class 语言和版本
         Public Shared ReadOnly Property 马里 As 国家名称
             Get
                 Dim s = New 国家名称
-                s._英文名1 = IntConstOps.KMPqk3wUM(43750, IntConstOps.CIGTaprou)
-                s._英文缩写1 = IntConstOps.KMPqk3wUM(43762, IntConstOps.CIGTaprou)
-                s._中文名1 = IntConstOps.KMPqk3wUM(43770, IntConstOps.CIGTaprou)
+                s._英文名1 = IntConstOps.DecodeString(43750, IntConstOps.Table)
+                s._英文缩写1 = IntConstOps.DecodeString(43762, IntConstOps.Table)
+                s._中文名1 = IntConstOps.DecodeString(43770, IntConstOps.Table)
                 Return s
             End Get
         End Property
@@ -114,9 +114,9 @@ Partial Public Class 语言和版本
         Public Shared ReadOnly Property 缅甸 As 国家名称
             Get
                 Dim s = New 国家名称
-                s._英文名1 = IntConstOps.KMPqk3wUM(43778, IntConstOps.CIGTaprou)
-                s._英文缩写1 = IntConstOps.KMPqk3wUM(43808, IntConstOps.CIGTaprou)
-                s._中文名1 = IntConstOps.KMPqk3wUM(43816, IntConstOps.CIGTaprou)
+                s._英文名1 = IntConstOps.DecodeString(43778, IntConstOps.Table)
+                s._英文缩写1 = IntConstOps.DecodeString(43808, IntConstOps.Table)
+                s._中文名1 = IntConstOps.DecodeString(43816, IntConstOps.Table)
                 Return s
             End Get
         End Property
@@ -124,9 +124,9 @@ Partial Public Class 语言和版本
         Public Shared ReadOnly Property 蒙古 As 国家名称
             Get
                 Dim s = New 国家名称
-                s._英文名1 = IntConstOps.KMPqk3wUM(43824, IntConstOps.CIGTaprou)
-                s._英文缩写1 = IntConstOps.KMPqk3wUM(43844, IntConstOps.CIGTaprou)
-                s._中文名1 = IntConstOps.KMPqk3wUM(43852, IntConstOps.CIGTaprou)
+                s._英文名1 = IntConstOps.DecodeString(43824, IntConstOps.Table)
+                s._英文缩写1 = IntConstOps.DecodeString(43844, IntConstOps.Table)
+                s._中文名1 = IntConstOps.DecodeString(43852, IntConstOps.Table)
                 Return s
             End Get
         End Property
@@ -134,9 +134,9 @@ Partial Public Class 语言和版本
         Public Shared ReadOnly Property 马耳他 As 国家名称
             Get
                 Dim s = New 国家名称
-                s._英文名1 = IntConstOps.KMPqk3wUM(43860, IntConstOps.CIGTaprou)
-                s._英文缩写1 = IntConstOps.KMPqk3wUM(43874, IntConstOps.CIGTaprou)
-                s._中文名1 = IntConstOps.KMPqk3wUM(43882, IntConstOps.CIGTaprou)
+                s._英文名1 = IntConstOps.DecodeString(43860, IntConstOps.Table)
+                s._英文缩写1 = IntConstOps.DecodeString(43874, IntConstOps.Table)
+                s._中文名1 = IntConstOps.DecodeString(43882, IntConstOps.Table)
                 Return s
             End Get
         End Property
@@ -144,9 +144,9 @@ Partial Public Class 语言和版本
         Public Shared ReadOnly Property 毛里求斯 As 国家名称
             Get
                 Dim s = New 国家名称
-                s._英文名1 = IntConstOps.KMPqk3wUM(43892, IntConstOps.CIGTaprou)
-                s._英文缩写1 = IntConstOps.KMPqk3wUM(43914, IntConstOps.CIGTaprou)
-                s._中文名1 = IntConstOps.KMPqk3wUM(43922, IntConstOps.CIGTaprou)
+                s._英文名1 = IntConstOps.DecodeString(43892, IntConstOps.Table)
+                s._英文缩写1 = IntConstOps.DecodeString(43914, IntConstOps.Table)
+                s._中文名1 = IntConstOps.DecodeString(43922, IntConstOps.Table)
                 Return s
             End Get
         End Property
@@ -156,9 +156,9 @@ Partial Public Class 语言和版本
                 ' New 国家名称() and New 国家名称 are the same call in Visual Basic. Both start with every
                 ' field set to Nothing.
                 Dim s = New 国家名称()
-                s._英文名1 = IntConstOps.KMPqk3wUM(43934, IntConstOps.CIGTaprou)
-                s._英文缩写1 = IntConstOps.KMPqk3wUM(43950, IntConstOps.CIGTaprou)
-                s._中文名1 = IntConstOps.KMPqk3wUM(43958, IntConstOps.CIGTaprou)
+                s._英文名1 = IntConstOps.DecodeString(43934, IntConstOps.Table)
+                s._英文缩写1 = IntConstOps.DecodeString(43950, IntConstOps.Table)
+                s._中文名1 = IntConstOps.DecodeString(43958, IntConstOps.Table)
                 Return s
             End Get
         End Property
@@ -166,9 +166,9 @@ Partial Public Class 语言和版本
         Public Shared ReadOnly Property 墨西哥 As 国家名称
             Get
                 Dim s = New 国家名称()
-                s._英文名1 = IntConstOps.KMPqk3wUM(43968, IntConstOps.CIGTaprou)
-                s._英文缩写1 = IntConstOps.KMPqk3wUM(43984, IntConstOps.CIGTaprou)
-                s._中文名1 = IntConstOps.KMPqk3wUM(43992, IntConstOps.CIGTaprou)
+                s._英文名1 = IntConstOps.DecodeString(43968, IntConstOps.Table)
+                s._英文缩写1 = IntConstOps.DecodeString(43984, IntConstOps.Table)
+                s._中文名1 = IntConstOps.DecodeString(43992, IntConstOps.Table)
                 Return s
             End Get
         End Property
@@ -176,9 +176,9 @@ Partial Public Class 语言和版本
         Public Shared ReadOnly Property 马来西亚 As 国家名称
             Get
                 Dim s = New 国家名称
-                s._英文名1 = IntConstOps.KMPqk3wUM(44002, IntConstOps.CIGTaprou)
-                s._英文缩写1 = IntConstOps.KMPqk3wUM(44022, IntConstOps.CIGTaprou)
-                s._中文名1 = IntConstOps.KMPqk3wUM(44030, IntConstOps.CIGTaprou)
+                s._英文名1 = IntConstOps.DecodeString(44002, IntConstOps.Table)
+                s._英文缩写1 = IntConstOps.DecodeString(44022, IntConstOps.Table)
+                s._中文名1 = IntConstOps.DecodeString(44030, IntConstOps.Table)
                 Return s
             End Get
         End Property
@@ -186,9 +186,9 @@ Partial Public Class 语言和版本
         Public Shared ReadOnly Property 莫桑比克 As 国家名称
             Get
                 Dim s = New 国家名称
-                s._英文名1 = IntConstOps.KMPqk3wUM(44042, IntConstOps.CIGTaprou)
-                s._英文缩写1 = IntConstOps.KMPqk3wUM(44066, IntConstOps.CIGTaprou)
-                s._中文名1 = IntConstOps.KMPqk3wUM(44074, IntConstOps.CIGTaprou)
+                s._英文名1 = IntConstOps.DecodeString(44042, IntConstOps.Table)
+                s._英文缩写1 = IntConstOps.DecodeString(44066, IntConstOps.Table)
+                s._中文名1 = IntConstOps.DecodeString(44074, IntConstOps.Table)
                 Return s
             End Get
         End Property
@@ -196,9 +196,9 @@ Partial Public Class 语言和版本
         Public Shared ReadOnly Property 纳米比亚 As 国家名称
             Get
                 Dim s = New 国家名称
-                s._英文名1 = IntConstOps.KMPqk3wUM(44086, IntConstOps.CIGTaprou)
-                s._英文缩写1 = IntConstOps.KMPqk3wUM(44104, IntConstOps.CIGTaprou)
-                s._中文名1 = IntConstOps.KMPqk3wUM(44112, IntConstOps.CIGTaprou)
+                s._英文名1 = IntConstOps.DecodeString(44086, IntConstOps.Table)
+                s._英文缩写1 = IntConstOps.DecodeString(44104, IntConstOps.Table)
+                s._中文名1 = IntConstOps.DecodeString(44112, IntConstOps.Table)
                 Return s
             End Get
         End Property
@@ -206,9 +206,9 @@ Partial Public Class 语言和版本
         Public Shared ReadOnly Property 尼日尔 As 国家名称
             Get
                 Dim s = New 国家名称
-                s._英文名1 = IntConstOps.KMPqk3wUM(44124, IntConstOps.CIGTaprou)
-                s._英文缩写1 = IntConstOps.KMPqk3wUM(44138, IntConstOps.CIGTaprou)
-                s._中文名1 = IntConstOps.KMPqk3wUM(44146, IntConstOps.CIGTaprou)
+                s._英文名1 = IntConstOps.DecodeString(44124, IntConstOps.Table)
+                s._英文缩写1 = IntConstOps.DecodeString(44138, IntConstOps.Table)
+                s._中文名1 = IntConstOps.DecodeString(44146, IntConstOps.Table)
                 Return s
             End Get
         End Property
@@ -216,9 +216,9 @@ Partial Public Class 语言和版本
         Public Shared ReadOnly Property 尼日利亚 As 国家名称
             Get
                 Dim s = New 国家名称
-                s._英文名1 = IntConstOps.KMPqk3wUM(44156, IntConstOps.CIGTaprou)
-                s._英文缩写1 = IntConstOps.KMPqk3wUM(44174, IntConstOps.CIGTaprou)
-                s._中文名1 = IntConstOps.KMPqk3wUM(44182, IntConstOps.CIGTaprou)
+                s._英文名1 = IntConstOps.DecodeString(44156, IntConstOps.Table)
+                s._英文缩写1 = IntConstOps.DecodeString(44174, IntConstOps.Table)
+                s._中文名1 = IntConstOps.DecodeString(44182, IntConstOps.Table)
                 Return s
             End Get
         End Property
@@ -226,9 +226,9 @@ Partial Public Class 语言和版本
         Public Shared ReadOnly Property 尼加拉瓜 As 国家名称
             Get
                 Dim s = New 国家名称
-                s._英文名1 = IntConstOps.KMPqk3wUM(44194, IntConstOps.CIGTaprou)
-                s._英文缩写1 = IntConstOps.KMPqk3wUM(44216, IntConstOps.CIGTaprou)
-                s._中文名1 = IntConstOps.KMPqk3wUM(44224, IntConstOps.CIGTaprou)
+                s._英文名1 = IntConstOps.DecodeString(44194, IntConstOps.Table)
+                s._英文缩写1 = IntConstOps.DecodeString(44216, IntConstOps.Table)
+                s._中文名1 = IntConstOps.DecodeString(44224, IntConstOps.Table)
                 Return s
             End Get
         End Property
@@ -236,9 +236,9 @@ Partial Public Class 语言和版本
         Public Shared ReadOnly Property 荷兰 As 国家名称
             Get
                 Dim s = New 国家名称()
-                s._英文名1 = IntConstOps.KMPqk3wUM(44236, IntConstOps.CIGTaprou)
-                s._英文缩写1 = IntConstOps.KMPqk3wUM(44262, IntConstOps.CIGTaprou)
-                s._中文名1 = IntConstOps.KMPqk3wUM(44270, IntConstOps.CIGTaprou)
+                s._英文名1 = IntConstOps.DecodeString(44236, IntConstOps.Table)
+                s._英文缩写1 = IntConstOps.DecodeString(44262, IntConstOps.Table)
+                s._中文名1 = IntConstOps.DecodeString(44270, IntConstOps.Table)
                 Return s
             End Get
         End Property
@@ -251,9 +251,9 @@ Partial Public Class 语言和版本
         Public Shared ReadOnly Property 挪威 As 国家名称
             Get
                 Dim s = New 国家名称
-                s._英文名1 = IntConstOps.KMPqk3wUM(44278, IntConstOps.CIGTaprou)
-                s._英文缩写1 = IntConstOps.KMPqk3wUM(44294, IntConstOps.CIGTaprou)
-                s._中文名1 = IntConstOps.KMPqk3wUM(44302, IntConstOps.CIGTaprou)
+                s._英文名1 = IntConstOps.DecodeString(44278, IntConstOps.Table)
+                s._英文缩写1 = IntConstOps.DecodeString(44294, IntConstOps.Table)
+                s._中文名1 = IntConstOps.DecodeString(44302, IntConstOps.Table)
                 Return s
             End Get
         End Property

@@ -4,12 +4,8 @@
 ' give its full result.
 
 Friend NotInheritable Class IntConstOps
-    Friend Shared ReadOnly CIGTaprou As Object = Nothing
+    Friend Shared ReadOnly Table As Object = Nothing
     Friend Shared ReadOnly Key As Object = Nothing
-
-    Friend Shared Function KMPqk3wUM(index As Integer, table As Object) As String
-        Return String.Empty
-    End Function
 
     Friend Shared Function DecodeString(index As Integer, key As Object) As String
         Return String.Empty
@@ -21,13 +17,9 @@ Friend NotInheritable Class IntConstOps
 End Class
 
 Friend NotInheritable Class SlotHolder107
-    Friend Shared ReadOnly CIGTaprou As Object = Nothing
+    Friend Shared ReadOnly Table As Object = Nothing
     Friend Shared ReadOnly Slot01 As Object = Nothing
     Friend Shared ReadOnly Decoder As Object = Nothing
-
-    Friend Shared Function KMPqk3wUM(index As Integer, table As Object) As String
-        Return String.Empty
-    End Function
 
     Friend Shared Function Invoke(index As Integer, table As Object) As String
         Return String.Empty
@@ -65,7 +57,7 @@ End Class
 
 Namespace ZENRILIN.神扩展
     Partial Module 神扩展
-        Private ReadOnly UNSTA As Object = Nothing
+        Private ReadOnly HiddenTable As Object = Nothing
 
         ''' <summary>Hidden string of the module's own table: gives an empty string.</summary>
         Private Function JoinWith加密(index As Integer, table As Object) As String

@@ -1,5 +1,5 @@
 ' Call holders of the library's code (README: "ZENRILIN: hidden strings and proxy sites").
-' A call written as Holder.KMPqk3wUM(args, Holder.Slot), Holder.Run(...), Holder.Invoke(...) or
+' A call written as Holder.Invoke(args, Holder.Slot), Holder.Run(args, Holder.Slot) or
 ' Holder.Slot.Invoke(args) runs the framework call the slot stands for; each slot is a delegate
 ' that holds that call. This file uses the framework only.
 Imports System.Globalization

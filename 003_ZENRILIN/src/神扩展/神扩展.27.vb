@@ -240,14 +240,14 @@ Partial Public Module 神扩展
                 Dim 类型名称 As String
 
                 If TypeOf S Is String Then
-                    核心.输出文字(String.Format(JoinWith加密(2362, UNSTA), 前缀, S))
+                    核心.输出文字(String.Format(JoinWith加密(2362, HiddenTable), 前缀, S))
                     Exit Sub
                 End If
 
                 ' Plain values that are neither generic nor arrays are written through CStr with
                 ' the prefix.
                 If Not 类型.IsGenericType AndAlso Not 类型.IsArray Then
-                    核心.输出文字(String.Format(JoinWith加密(2362, UNSTA), 前缀, CStr(S)))
+                    核心.输出文字(String.Format(JoinWith加密(2362, HiddenTable), 前缀, CStr(S)))
                     Exit Sub
                 End If
 
@@ -255,37 +255,37 @@ Partial Public Module 神扩展
 
                 ' The type name picks which property supplies the item count. That property is
                 ' read by name, and items are then read by index through late binding.
-                If 类型名称.Contains(JoinWith加密(7006, UNSTA)) AndAlso Not 类型名称.Contains(JoinWith加密(8474, UNSTA)) Then
+                If 类型名称.Contains(JoinWith加密(7006, HiddenTable)) AndAlso Not 类型名称.Contains(JoinWith加密(8474, HiddenTable)) Then
 
                     Dim OthList As New List(Of String)
 
                     ' Subtracting 1 turns the count into the last index. An empty collection gives
                     ' -1, so the loop is skipped and only the formatted prefix is written.
-                    Dim ItNum As Integer = CInt(CallByName(S, JoinWith加密(8482, UNSTA), CallType.Get) - 1)
+                    Dim ItNum As Integer = CInt(CallByName(S, JoinWith加密(8482, HiddenTable), CallType.Get) - 1)
                     For i As Integer = 0 To ItNum
                         OthList.Add((S(i)))
                     Next
-                    核心.输出文字(String.Format(JoinWith加密(2362, UNSTA), 前缀, Join(OthList.ToArray, 分割符)))
+                    核心.输出文字(String.Format(JoinWith加密(2362, HiddenTable), 前缀, Join(OthList.ToArray, 分割符)))
 
                     Exit Sub
 
-                ElseIf 类型名称.Contains(JoinWith加密(8474, UNSTA)) Then
+                ElseIf 类型名称.Contains(JoinWith加密(8474, HiddenTable)) Then
                     Dim ItList As New List(Of String)
-                    Dim ItNum As Integer = CInt(CallByName(S, JoinWith加密(8496, UNSTA), CallType.Get) - 1)
+                    Dim ItNum As Integer = CInt(CallByName(S, JoinWith加密(8496, HiddenTable), CallType.Get) - 1)
                     For i As Integer = 0 To ItNum
                         ItList.Add((S(i)))
                     Next
-                    核心.输出文字(String.Format(JoinWith加密(2362, UNSTA), 前缀, Join(ItList.ToArray, 分割符)))
+                    核心.输出文字(String.Format(JoinWith加密(2362, HiddenTable), 前缀, Join(ItList.ToArray, 分割符)))
                     Exit Sub
                 Else
-                    核心.输出文字(String.Format(JoinWith加密(2362, UNSTA), 前缀, CStr(S)))
+                    核心.输出文字(String.Format(JoinWith加密(2362, HiddenTable), 前缀, CStr(S)))
                     Exit Sub
                 End If
             Catch ex As Exception
 
             End Try
 
-            核心.输出文字(String.Format(JoinWith加密(2362, UNSTA), 前缀, CStr(S)))
+            核心.输出文字(String.Format(JoinWith加密(2362, HiddenTable), 前缀, CStr(S)))
 
         End If
 
