@@ -31,13 +31,13 @@ Partial Public Class 图形图像
                     St.FormatFlags = StringFormatFlags.MeasureTrailingSpaces
                     St.SetMeasurableCharacterRanges({New CharacterRange(0, 1)})
                     Dim Os As Size, Rs As Region(), Rc As RectangleF, FSZ As SizeF
-                    For Index As Integer = 0 To Lk.EcdHJAW0J5.Count - 1
+                    For Index As Integer = 0 To Lk.Prefix.Count - 1
                         ' The layout box is unbounded so that measuring never wraps.
-                        Rs = G.MeasureCharacterRanges(CStr(Lk.EcdHJAW0J5(Index)), Me.字体, New RectangleF(0, 0, Integer.MaxValue, Integer.MaxValue), St)
+                        Rs = G.MeasureCharacterRanges(CStr(Lk.Prefix(Index)), Me.字体, New RectangleF(0, 0, Integer.MaxValue, Integer.MaxValue), St)
                         ' An empty entry acts as a line break. It moves down by the previous
                         ' character's height and adds no rectangle, so rectangles stop matching
                         ' entry indexes one to one.
-                        If CStr(Lk.EcdHJAW0J5(Index)) = "" AndAlso Tp <> _OffSet.X Then
+                        If CStr(Lk.Prefix(Index)) = "" AndAlso Tp <> _OffSet.X Then
                             For Each R As Region In Rs
                                 R.Dispose()
                             Next
@@ -52,7 +52,7 @@ Partial Public Class 图形图像
                         FSZ = Rc.Size
                         Os = FSZ.ToSize()
                         '该行的所有字符的区域
-                        Dim Rt As New Rectangle(Tp - 2, Hy - 2, Os.Width + 4 + If(Index < Lk.EcdHJAW0J5.Count - 1, Me.间距宽, 0), Os.Height + 4)
+                        Dim Rt As New Rectangle(Tp - 2, Hy - 2, Os.Width + 4 + If(Index < Lk.Prefix.Count - 1, Me.间距宽, 0), Os.Height + 4)
                         ' Each box is padded by 2 on every side. The last character carries no
                         ' trailing spacing.
                         Lk.Bounds.Add(Rt)
