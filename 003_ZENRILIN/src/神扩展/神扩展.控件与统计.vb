@@ -19,7 +19,7 @@ Partial Public Module 神扩展
     ''' <param name="要显示的透明图像"></param>
     ''' <param name="透明度_0到255"></param>
     Public Sub 透明窗体样式显示图像(要显示透明图像的窗体 As Form, 要显示的透明图像 As Bitmap, 透明度_0到255 As Byte)
-        SingletonHolder0672.Invoke(要显示透明图像的窗体, 要显示的透明图像, 透明度_0到255, SingletonHolder0672.Slot01)
+        FormImageShower.Invoke(要显示透明图像的窗体, 要显示的透明图像, 透明度_0到255, FormImageShower.ShowAsBackground)
     End Sub
 
     ''' <summary>
@@ -29,7 +29,7 @@ Partial Public Module 神扩展
     ''' <param name="要显示的透明图像"></param>
     Public Sub 透明窗体样式显示图像(要显示透明图像的窗体 As Form, 要显示的透明图像 As Bitmap)
         ' This passes 255, the top of the 0 to 255 range taken by the other overload.
-        SingletonHolder0672.Invoke(要显示透明图像的窗体, 要显示的透明图像, 255, SingletonHolder0672.Slot01)
+        FormImageShower.Invoke(要显示透明图像的窗体, 要显示的透明图像, 255, FormImageShower.ShowAsBackground)
     End Sub
 
 
@@ -37,13 +37,13 @@ Partial Public Module 神扩展
 ByVal T As TreeView,
 ByVal 节点路径 As String
 ) As TreeNode
-        Return SlotHolder078.Invoke(T, 节点路径, SlotHolder078.Instance1)
+        Return TreePathNodeHolder.Invoke(T, 节点路径, TreePathNodeHolder.AddPath)
     End Function
 
     Public Function 导出节点(
 ByVal T As TreeView
 ) As String()
-        Return TreeExporter.Invoke(T, TreeExporter.Slot01)
+        Return TreeExporter.Invoke(T, TreeExporter.ExportPaths)
     End Function
 
     Public Sub 导出节点(
@@ -51,53 +51,53 @@ ByVal T As TreeView,
 ByVal 保存路径 As String
 )
         ' This step runs before the export and is given the same path, so keep it first.
-        ExportPathPreparer.Invoke(保存路径, True, ExportPathPreparer.Instance01)
-        SingletonHolder097.Invoke(T, 保存路径, SingletonHolder097.Slot01)
+        ExportPathPreparer.Invoke(保存路径, True, ExportPathPreparer.CreateFolder)
+        TreePathCommands.Invoke(T, 保存路径, TreePathCommands.SaveToFile)
     End Sub
     Public Sub 添加路径节点(
 ByVal T As TreeView,
 ByVal 节点路径数组() As String
 )
-        InstanceHolder58.Invoke(T, 节点路径数组, InstanceHolder58.Slot01)
+        TreePathsAdder.Invoke(T, 节点路径数组, TreePathsAdder.AddPaths)
     End Sub
     Public Sub 添加路径节点(
 ByVal T As TreeView,
 ByVal 节点路径数组 As ObjectModel.ReadOnlyCollection(Of String)
 )
-        ChestnutHolder.Invoke(T, 节点路径数组, ChestnutHolder.Default)
+        TreePathsAdder.Invoke(T, 节点路径数组, TreePathsAdder.AddPaths)
     End Sub
 
     Public Function 通过路径查找节点(
 ByVal Tv As TreeView,
 ByVal 路径 As String
 ) As TreeNode
-        Return SlotHolder078.Invoke(Tv, 路径, SlotHolder078.Instance2)
+        Return TreePathNodeHolder.Invoke(Tv, 路径, TreePathNodeHolder.FindPath)
     End Function
 
     Public Sub 清除指定路径节点的子节点(
 ByVal Tv As TreeView,
 ByVal 路径 As String
 )
-        SingletonHolder097.Invoke(Tv, 路径, SingletonHolder097.Slot02)
+        TreePathCommands.Invoke(Tv, 路径, TreePathCommands.ClearChildren)
     End Sub
 
     Public Sub 添加盾牌小图标(ByVal Btn As Button)
-        InstanceHolder29.Invoke(Btn, InstanceHolder29.Instance01)
+        ButtonShieldSetter.Invoke(Btn, ButtonShieldSetter.ShowShield)
     End Sub
 
     Public Sub 设置图标(ByVal Btn As Button, 图标 As Bitmap)
-        MediaCatalog.Invoke(Btn, 图标, MediaCatalog.Primary)
+        ButtonIconSetter.Invoke(Btn, 图标, ButtonIconSetter.SetIcon)
     End Sub
 
     Public Sub 清除图标(ByVal Btn As Button)
-        InstanceHolder29.Invoke(Btn, InstanceHolder29.Instance02)
+        ButtonShieldSetter.Invoke(Btn, ButtonShieldSetter.ClearImage)
     End Sub
 
     Public Sub 设置进度条状态(
 ByVal 进度条 As ProgressBar,
 ByVal 状态 As Win7特性.进度条状态
 )
-        TextNormalizer.Invoke(进度条, 状态, TextNormalizer.Primary)
+        ProgressBarStateSetter.Invoke(进度条, 状态, ProgressBarStateSetter.SetState)
     End Sub
 
     ''' <summary>
@@ -110,32 +110,32 @@ ByVal 状态 As Win7特性.进度条状态
 ByVal Tb As TextBox,
 ByVal 提示文本 As String
 )
-        SlotHolder111.Invoke(Tb, 提示文本, SlotHolder111.Instance1)
+        TextBoxWatermarkSetApi.Invoke(Tb, 提示文本, TextBoxWatermarkSetApi.SetCueBanner)
     End Sub
 
     Public Sub 清除水印文本(
 ByVal Tb As TextBox
 )
-        TextBoxWatermarkClearApi.Invoke(Tb, TextBoxWatermarkClearApi.Slot01)
+        TextBoxWatermarkClearApi.Invoke(Tb, TextBoxWatermarkClearApi.ClearCueBanner)
     End Sub
 
     Public Sub 设置水印文本(
 ByVal Cb As ComboBox,
 ByVal 提示文本 As String
 )
-        SingletonHolder008.Invoke(Cb, 提示文本, SingletonHolder008.Slot01)
+        ComboBoxWatermarkSetApi.Invoke(Cb, 提示文本, ComboBoxWatermarkSetApi.SetCueBanner)
     End Sub
 
     Public Sub 清除水印文本(
 ByVal Cb As ComboBox
 )
-        SlotHolder089.Invoke(Cb, SlotHolder089.Instance1)
+        ComboBoxWatermarkClearApi.Invoke(Cb, ComboBoxWatermarkClearApi.ClearCueBanner)
     End Sub
 
     Public Function 标题(
 ByVal Fm As Form
 ) As String
-        Return SelfInstanceHolder036.Invoke(Fm, SelfInstanceHolder036.Instance16)
+        Return FormTitleReader.Invoke(Fm, FormTitleReader.FormText)
     End Function
 
     Public Function 最大值(Of T)(V As ICollection(Of T)) As T
@@ -350,11 +350,11 @@ ByVal Fm As Form
     ''' how the input reaches Decimal.
     ''' </summary>
     Public Function 人民币大写金额字符串(数字金额 As Short) As String
-        Return PermissionSet.Invoke(CDec(数字金额), PermissionSet.Secondary)
+        Return RmbAmountConverter.Invoke(CDec(数字金额), RmbAmountConverter.ToUppercaseRmb)
     End Function
 
     Public Function 人民币大写金额字符串(数字金额 As Integer) As String
-        Return PermissionSet.Invoke(CDec(数字金额), PermissionSet.Secondary)
+        Return RmbAmountConverter.Invoke(CDec(数字金额), RmbAmountConverter.ToUppercaseRmb)
     End Function
 
     ''' <summary>
@@ -362,23 +362,23 @@ ByVal Fm As Form
     ''' conversion.
     ''' </summary>
     Public Function 人民币大写金额字符串(数字金额 As Long) As String
-        Return PermissionSet.Invoke(CDec(数字金额), PermissionSet.Secondary)
+        Return RmbAmountConverter.Invoke(CDec(数字金额), RmbAmountConverter.ToUppercaseRmb)
     End Function
 
     Public Function 人民币大写金额字符串(数字金额 As UShort) As String
-        Return PermissionSet.Invoke(CDec(数字金额), PermissionSet.Secondary)
+        Return RmbAmountConverter.Invoke(CDec(数字金额), RmbAmountConverter.ToUppercaseRmb)
     End Function
 
     Public Function 人民币大写金额字符串(数字金额 As UInteger) As String
-        Return PermissionSet.Invoke(CDec(数字金额), PermissionSet.Secondary)
+        Return RmbAmountConverter.Invoke(CDec(数字金额), RmbAmountConverter.ToUppercaseRmb)
     End Function
 
     Public Function 人民币大写金额字符串(数字金额 As ULong) As String
-        Return PermissionSet.Invoke(CDec(数字金额), PermissionSet.Secondary)
+        Return RmbAmountConverter.Invoke(CDec(数字金额), RmbAmountConverter.ToUppercaseRmb)
     End Function
 
     Public Function 人民币大写金额字符串(数字金额 As Decimal) As String
-        Return PermissionSet.Invoke(数字金额, PermissionSet.Secondary)
+        Return RmbAmountConverter.Invoke(数字金额, RmbAmountConverter.ToUppercaseRmb)
     End Function
 
     ''' <summary>
@@ -386,7 +386,7 @@ ByVal Fm As Form
     ''' values outside the Decimal range throw OverflowException before any text is built.
     ''' </summary>
     Public Function 人民币大写金额字符串(数字金额 As Single) As String
-        Return PermissionSet.Invoke(CDec(数字金额), PermissionSet.Secondary)
+        Return RmbAmountConverter.Invoke(CDec(数字金额), RmbAmountConverter.ToUppercaseRmb)
     End Function
 
     ''' <summary>
@@ -394,7 +394,7 @@ ByVal Fm As Form
     ''' values outside the Decimal range throw OverflowException.
     ''' </summary>
     Public Function 人民币大写金额字符串(数字金额 As Double) As String
-        Return PermissionSet.Invoke(CDec(数字金额), PermissionSet.Secondary)
+        Return RmbAmountConverter.Invoke(CDec(数字金额), RmbAmountConverter.ToUppercaseRmb)
     End Function
 
 End Module
