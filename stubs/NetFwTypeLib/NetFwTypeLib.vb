@@ -1,5 +1,5 @@
 ' Stand-in for the Windows Firewall type library NetFwTypeLib (its interop assembly is not to be had here;
-' there is no COM). Only the interfaces and values that 003_ZENRILIN's 系统信息.Windows防火墙 (系统信息.OEM信息.vb,
+' there is no COM). Only the interfaces and values that ZENRILIN's 系统信息.Windows防火墙 (系统信息.OEM信息.vb,
 ' 系统信息.Windows防火墙.vb) uses, shaped from those callers. The firewall manager itself is reached through
 ' Type.GetTypeFromProgID("HNetCfg.FwMgr"), which gives nothing off Windows.
 Namespace NetFwTypeLib

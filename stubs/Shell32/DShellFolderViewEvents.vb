@@ -1,6 +1,6 @@
 ' Stand-in for the Windows Shell32 type library's DShellFolderViewEvents event interface and its
 ' five event delegates (the interop assembly is not to be had here; there is no COM).
-' Compiled into 003_ZENRILIN, whose Shell32/DShellFolderViewEvents_SinkHelper.vb implements it.
+' Compiled into ZENRILIN, whose Shell32/DShellFolderViewEvents_SinkHelper.vb implements it.
 Namespace Shell32
 
     Public Interface DShellFolderViewEvents
