@@ -79,7 +79,7 @@ Namespace ZENRILIN
             ''' Makes a 变量 from a name, so a String can stand where a 变量 is expected.
             ''' </summary>
             Public Shared Widening Operator CType(source As String) As 变量
-                Return New 变量(DirectCast(source, String))
+                Return New 变量(source)
             End Operator
         End Class
 

@@ -29,10 +29,10 @@ Partial Friend Class CT图形图像
                     ' The -1 keeps the right and bottom edges on the last pixel column and row.
                     ' With Width 100 and e 10, this arc's square spans x 89 to 99.
                     e1.AddArc(New Rectangle(b.Width - e - 1, 0, e, e), -90, 90)
-                    e1.AddLine(New Point(CInt(b.Width) - 1, e \ 2), New Point(CInt(b.Width) - 1, CInt(b.Height) - e \ 2))
+                    e1.AddLine(New Point(b.Width - 1, e \ 2), New Point(b.Width - 1, b.Height - e \ 2))
                     e1.AddArc(New Rectangle(b.Width - e - 1, b.Height - e - 1, e, e), 0, 90)
-                    e1.AddLine(New Point(b.Width - e - e \ 2 - 1, CInt(b.Height) - 1), New Point(0, CInt(b.Height) - 1))
-                    e1.AddLine(New Point(0, CInt(b.Height) - 1), New Point(0, e \ 2))
+                    e1.AddLine(New Point(b.Width - e - e \ 2 - 1, b.Height - 1), New Point(0, b.Height - 1))
+                    e1.AddLine(New Point(0, b.Height - 1), New Point(0, e \ 2))
 
                     ' Vertical gradient from g at the top to i at the bottom.
                     Dim bsh As LinearGradientBrush = New LinearGradientBrush(New Point(0, 0), New Point(0, b.Height), g, i)

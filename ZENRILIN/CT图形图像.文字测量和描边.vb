@@ -78,7 +78,7 @@ Namespace ZENRILIN
                 ' replaces the current clip, which Restore brings back.
                 DirectCast(b, Graphics).Clip = New Region(New Rectangle(i.X - 4, i.Y - 4, i.Width + 8, i.Height + 8))
                 ' Copies in colour l are drawn first, so the main text in k lands on top.
-                For Each r As Point In CType(NeighborOffsets, Point())
+                For Each r As Point In NeighborOffsets
                     DirectCast(b, Graphics).DrawString(CType(e, String), CType(g, Font), New SolidBrush(l), New Rectangle(i.X + r.X, i.Y + r.Y, i.Width, i.Height), CType(m, StringFormat))
                 Next
                 DirectCast(b, Graphics).DrawString(CType(e, String), CType(g, Font), New SolidBrush(k), i, CType(m, StringFormat))
@@ -93,7 +93,7 @@ Namespace ZENRILIN
                 DirectCast(b, Graphics).Clip = New Region(New Rectangle(i.X - 4, i.Y - 4, i.Width + 8, i.Height + 8))
                 ' Uses a default StringFormat, unlike DrawShadowedText, which takes the caller's.
                 Using f As New StringFormat
-                    For Each o As Point In CType(NeighborOffsets, Point())
+                    For Each o As Point In NeighborOffsets
                         DirectCast(b, Graphics).DrawString(CType(e, String), CType(g, Font), New SolidBrush(l), New Rectangle(i.X + o.X, i.Y + o.Y, i.Width, i.Height), f)
                     Next
                     DirectCast(b, Graphics).DrawString(CType(e, String), CType(g, Font), New SolidBrush(k), i, f)

@@ -229,8 +229,7 @@ Partial Public Class CalteVia
             ''' <param name="参数值">参数的值</param>
             Sub New(ByVal 参数名称 As String, ByVal 参数值 As Object)
                 _parameterName = 参数名称
-                ' CObj does no conversion here, so the value keeps the type the caller passed.
-                _parameterValue = CObj(参数值)
+                _parameterValue = 参数值
             End Sub
 
             ''' <summary>

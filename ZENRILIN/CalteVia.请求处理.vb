@@ -98,13 +98,13 @@ Partial Public Class CalteVia
 
             If Not 方法.IsPublic AndAlso 方法.Method.GetParameters.Length <> 1 Then
                 If 方法.Method.GetParameters.Length <> 0 AndAlso 查询.参数列表.Length = 0 Then
-                    If CType(方法.Method, MethodInfo).GetParameters.Length <> 0 AndAlso 客户端.POST数据.不存在 Then
+                    If 方法.Method.GetParameters.Length <> 0 AndAlso 客户端.POST数据.不存在 Then
                         客户端._context.Response.StatusCode = 400
                         Return 错误信息内容(错误代码.CODE_0009, Nothing)
                     End If
                 End If
 
-                Dim 方法参数 As ParameterInfo() = CType(方法.Method, MethodInfo).GetParameters
+                Dim 方法参数 As ParameterInfo() = 方法.Method.GetParameters
                 Dim 校验 As Short = 2
                 If 方法参数.Length > 查询.参数列表.Length Then
                     If 方法.Method.GetParameters.Length <> 查询.参数列表.Length Then

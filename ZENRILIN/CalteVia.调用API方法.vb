@@ -20,7 +20,7 @@ Partial Public Class CalteVia
                 If ApiMehod.Method.GetParameters.Length <> 1 Then
                     If ApiMehod.Method.GetParameters.Length <> 0 Then
                         If 请求.参数列表.Length = 0 Then
-                            If CType(ApiMehod.Method, MethodInfo).GetParameters.Length <> 0 Then
+                            If ApiMehod.Method.GetParameters.Length <> 0 Then
                                 Return New 返回内容(错误代码.CODE_0009, Nothing)
                             End If
                         End If

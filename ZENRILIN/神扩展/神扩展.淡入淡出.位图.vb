@@ -201,7 +201,7 @@ Partial Public Module 神扩展
                                        透明度 = 透明度 + 步进速度
                                        渲染位图 = 渲染位图.改变透明度(透明度) '渲染位图的pf格式就存储在绘图源这里
                                        回调.Invoke(渲染位图)
-                                       渲染位图 = CloneBitmap(渲染位图, DirectCast(渲染位图, Bitmap).PixelFormat) '重新复制没有透明度信息的图像覆盖
+                                       渲染位图 = CloneBitmap(渲染位图, 渲染位图.PixelFormat) '重新复制没有透明度信息的图像覆盖
                                        ' The stop condition is asked only after a frame has been
                                        ' handed over, so the first frame is delivered before it is
                                        ' ever consulted. On True the task returns at once and
@@ -246,7 +246,7 @@ Partial Public Module 神扩展
                                        透明度 = 透明度 + 步进速度
                                        渲染位图 = 渲染位图.改变透明度(透明度)
                                        回调.Invoke(渲染位图)
-                                       渲染位图 = CloneBitmap(渲染位图, DirectCast(渲染位图, Bitmap).PixelFormat)
+                                       渲染位图 = CloneBitmap(渲染位图, 渲染位图.PixelFormat)
                                        If 中断条件.Invoke Then Exit Sub
                                        Thread.Sleep(动画间隔时间)
                                    End While
@@ -285,7 +285,7 @@ Partial Public Module 神扩展
                                        透明度 = 透明度 + 步进速度
                                        渲染位图 = 渲染位图.改变透明度(透明度) '渲染位图的pf格式就存储在绘图源这里
                                        回调.Invoke(渲染位图)
-                                       渲染位图 = CloneBitmap(渲染位图, DirectCast(渲染位图, Bitmap).PixelFormat) '重新复制没有透明度信息的图像覆盖
+                                       渲染位图 = CloneBitmap(渲染位图, 渲染位图.PixelFormat) '重新复制没有透明度信息的图像覆盖
                                        Thread.Sleep(动画间隔时间)
                                    End While
                                    Thread.Sleep(1)
@@ -322,7 +322,7 @@ Partial Public Module 神扩展
                                        透明度 = 透明度 + 步进速度
                                        渲染位图 = 渲染位图.改变透明度(透明度) '渲染位图的pf格式就存储在绘图源这里
                                        回调.Invoke(渲染位图)
-                                       渲染位图 = CloneBitmap(渲染位图, DirectCast(渲染位图, Bitmap).PixelFormat) '重新复制没有透明度信息的图像覆盖
+                                       渲染位图 = CloneBitmap(渲染位图, 渲染位图.PixelFormat) '重新复制没有透明度信息的图像覆盖
                                    End While
                                End Sub
             Task.Run(渐变)
@@ -356,7 +356,7 @@ Partial Public Module 神扩展
                                        透明度 = 透明度 + 步进速度
                                        渲染位图 = 渲染位图.改变透明度(255 - 透明度)
                                        回调.Invoke(渲染位图)
-                                       渲染位图 = CloneBitmap(渲染位图, DirectCast(渲染位图, Bitmap).PixelFormat)
+                                       渲染位图 = CloneBitmap(渲染位图, 渲染位图.PixelFormat)
                                        If 中断条件.Invoke Then Exit Sub
                                        Thread.Sleep(动画间隔时间)
                                    End While
@@ -395,7 +395,7 @@ Partial Public Module 神扩展
                                        透明度 = 透明度 + 步进速度
                                        渲染位图 = 渲染位图.改变透明度(255 - 透明度)
                                        回调.Invoke(渲染位图)
-                                       渲染位图 = CloneBitmap(渲染位图, DirectCast(渲染位图, Bitmap).PixelFormat)
+                                       渲染位图 = CloneBitmap(渲染位图, 渲染位图.PixelFormat)
                                        If 中断条件.Invoke Then Exit Sub
                                        Thread.Sleep(动画间隔时间)
                                    End While
@@ -431,7 +431,7 @@ Partial Public Module 神扩展
                                        透明度 = 透明度 + 步进速度
                                        渲染位图 = 渲染位图.改变透明度(255 - 透明度) '渲染位图的pf格式就存储在绘图源这里
                                        回调.Invoke(渲染位图)
-                                       渲染位图 = CloneBitmap(渲染位图, DirectCast(渲染位图, Bitmap).PixelFormat) '重新复制没有透明度信息的图像覆盖
+                                       渲染位图 = CloneBitmap(渲染位图, 渲染位图.PixelFormat) '重新复制没有透明度信息的图像覆盖
                                        Thread.Sleep(动画间隔时间)
                                    End While
                                    Thread.Sleep(1)
@@ -468,7 +468,7 @@ Partial Public Module 神扩展
                                        透明度 = 透明度 + 步进速度
                                        渲染位图 = 渲染位图.改变透明度(255 - 透明度) '渲染位图的pf格式就存储在绘图源这里
                                        回调.Invoke(渲染位图)
-                                       渲染位图 = CloneBitmap(渲染位图, DirectCast(渲染位图, Bitmap).PixelFormat) '重新复制没有透明度信息的图像覆盖
+                                       渲染位图 = CloneBitmap(渲染位图, 渲染位图.PixelFormat) '重新复制没有透明度信息的图像覆盖
                                    End While
                                End Sub
             Task.Run(渐变)
@@ -499,7 +499,7 @@ Partial Public Module 神扩展
                                        透明度 = 透明度 + 步进速度
                                        渲染位图 = 渲染位图.改变透明度(透明度) '渲染位图的pf格式就存储在绘图源这里
                                        回调.Invoke(渲染位图)
-                                       渲染位图 = CloneBitmap(渲染位图, DirectCast(渲染位图, Bitmap).PixelFormat) '重新复制没有透明度信息的图像覆盖
+                                       渲染位图 = CloneBitmap(渲染位图, 渲染位图.PixelFormat) '重新复制没有透明度信息的图像覆盖
                                    End While
                                End Sub
             Task.Run(渐变)
@@ -530,7 +530,7 @@ Partial Public Module 神扩展
                                        透明度 = 透明度 + 步进速度
                                        渲染位图 = 渲染位图.改变透明度(255 - 透明度) '渲染位图的pf格式就存储在绘图源这里
                                        回调.Invoke(渲染位图)
-                                       渲染位图 = CloneBitmap(渲染位图, DirectCast(渲染位图, Bitmap).PixelFormat) '重新复制没有透明度信息的图像覆盖
+                                       渲染位图 = CloneBitmap(渲染位图, 渲染位图.PixelFormat) '重新复制没有透明度信息的图像覆盖
                                    End While
                                End Sub
             Task.Run(渐变)
@@ -563,7 +563,7 @@ Partial Public Module 神扩展
                                        透明度 = 透明度 + 步进速度
                                        渲染位图 = 渲染位图.改变透明度(透明度)
                                        回调.Invoke(渲染位图)
-                                       渲染位图 = CloneBitmap(渲染位图, DirectCast(渲染位图, Bitmap).PixelFormat)
+                                       渲染位图 = CloneBitmap(渲染位图, 渲染位图.PixelFormat)
                                        Thread.Sleep(动画间隔时间)
                                    End While
                                    Thread.Sleep(1)
@@ -600,7 +600,7 @@ Partial Public Module 神扩展
                                        透明度 = 透明度 + 步进速度
                                        渲染位图 = 渲染位图.改变透明度(255 - 透明度)
                                        回调.Invoke(渲染位图)
-                                       渲染位图 = CloneBitmap(渲染位图, DirectCast(渲染位图, Bitmap).PixelFormat)
+                                       渲染位图 = CloneBitmap(渲染位图, 渲染位图.PixelFormat)
                                        Thread.Sleep(动画间隔时间)
                                    End While
                                    Thread.Sleep(1)
