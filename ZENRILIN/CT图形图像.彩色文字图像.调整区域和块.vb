@@ -26,7 +26,7 @@ Partial Friend Class CT图形图像
                     For m As Integer = 0 To Lk.Prefix.Count - 1 Step 1
                         ' The near-unbounded layout rectangle keeps GDI+ from wrapping or clipping
                         ' the measured text.
-                        Dim Rcs() As Region = G.MeasureCharacterRanges(CStr(Lk.Prefix(m)), Me.字体, New RectangleF(0, 0, Integer.MaxValue, Integer.MaxValue), sf)
+                        Dim Rcs() As Region = G.MeasureCharacterRanges(Lk.Prefix(m), Me.字体, New RectangleF(0, 0, Integer.MaxValue, Integer.MaxValue), sf)
                         If CStr(Lk.Prefix(m)) = "" AndAlso i <> Me._OffSet.X Then
                             j = j + SS.Height + Me.字符行距 + 2
                             i = Me._OffSet.X + 2

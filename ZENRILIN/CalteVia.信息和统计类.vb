@@ -276,7 +276,7 @@ Partial Public Class CalteVia
             Get
                 ' Each class count is widened to Decimal before summing. CInt throws
                 ' OverflowException if the total exceeds the Integer range.
-                Return CInt(ZENRILIN.神扩展.神扩展.求和(_API类, Function(S As API类信息) CDec(S.API数量)))
+                Return CInt(ZENRILIN.神扩展.神扩展.求和(_API类, Function(S As API类信息) S.API数量))
             End Get
         End Property
 

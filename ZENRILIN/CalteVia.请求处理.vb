@@ -135,7 +135,7 @@ Partial Public Class CalteVia
             Dim 参数表 As ParameterInfo() = 方法.Method.GetParameters
             If 参数表.Length <> 0 Then
                 If 参数表(0).ParameterType.Name = 客户端类型名 Then
-                    参数列表.Add(New CalteVia.查询.参数(参数表(0).Name, CObj(客户端)))
+                    参数列表.Add(New CalteVia.查询.参数(参数表(0).Name, 客户端))
                 End If
             End If
 
@@ -165,7 +165,7 @@ Partial Public Class CalteVia
                         If 参数信息.ParameterType.Name <> "" Then
                             调用参数.Add(Convert.ChangeType(参数列表(序号).值, 参数信息.ParameterType))
                         Else
-                            调用参数.Add(CObj(客户端.POST数据))
+                            调用参数.Add(客户端.POST数据)
                         End If
                     ElseIf 参数信息.IsOptional Then
                         调用参数.Add(参数信息.DefaultValue)
@@ -186,7 +186,7 @@ Partial Public Class CalteVia
             If 参数表.Length = 1 Then
                 If 方法.IsPublic Then
                     调用参数.Clear()
-                    调用参数.Add(CObj(客户端.POST数据))
+                    调用参数.Add(客户端.POST数据)
                 End If
             End If
 

@@ -19,7 +19,7 @@ Partial Public Class 解析转换
                 ' sign when the amount is negative.
                 n = Fix(要转换的数字)
                 intGrpLen = Len(n.ToString)
-                i = CDbl(Math.Abs(要转换的数字))
+                i = Math.Abs(要转换的数字)
                 ' The absolute value is rounded to two decimals, so 3.456 becomes 3.46.
                 i = Val(Format(Math.Abs(i), "0.00"))
                 ' CStr of a Double drops trailing zeros, so 12.50 gives "12.5" and k is 4.

@@ -125,7 +125,7 @@ Namespace ZENRILIN
 
         ''' <summary>The underline style taken from the control's font: can't be told, gives the enum's first value.</summary>
         Private NotInheritable Class UnderlineStyleReader
-            Friend Shared ReadOnly FromFont As Func(Of Font, CT图形图像.彩色文字图像._下划线) = Function(f) CType(0, CT图形图像.彩色文字图像._下划线)
+            Friend Shared ReadOnly FromFont As Func(Of Font, CT图形图像.彩色文字图像._下划线) = Function(f) CT图形图像.彩色文字图像._下划线.始终显示
             Friend Shared Function Invoke(f As Font, slot As Func(Of Font, CT图形图像.彩色文字图像._下划线)) As CT图形图像.彩色文字图像._下划线
                 Return slot(f)
             End Function

@@ -70,7 +70,7 @@ Namespace ZENRILIN.神扩展
                 Lv.Controls.Add(dic.Target)
                 If 存在(Of DORVAZO.IniDictionary(Of Object))(k.OptionSource) Then
 
-                    遍历(Of DORVAZO.键值(Of Object))(CType(k.OptionSource, ICollection(Of DORVAZO.键值(Of Object))), AddressOf dic.ApplyProperty)
+                    遍历(Of DORVAZO.键值(Of Object))(k.OptionSource, AddressOf dic.ApplyProperty)
 
                 End If
 

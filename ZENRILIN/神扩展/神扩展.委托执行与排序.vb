@@ -184,12 +184,12 @@ Partial Public Module 神扩展
     Public Function 排序(Of T As ICollection)(排序对象 As ICollection, 排序依据 As Func(Of T, Object), Optional 排序方式 As 排序顺序 = 排序顺序.升序) As List(Of T)
         Dim 排序队列 As New List(Of 排序因子)
         If 排序对象.Count = 0 Then Return New List(Of T)
-        If 排序对象.Count = 1 Then Return New List(Of T) From {DirectCast(排序对象, IEnumerable).Cast(Of Object)()(0)}
+        If 排序对象.Count = 1 Then Return New List(Of T) From {排序对象.Cast(Of Object)()(0)}
         '长度大于2的时候才需要排序，长度为0或者1的时候直接返回初始值
         For i = 0 To 排序对象.Count - 1
             ' The collection is enumerated again for each index, and that order must match the one
             ' used at the end when reading back.
-            Dim 当前数据 = 排序依据(CType(DirectCast(排序对象, IEnumerable).Cast(Of Object)()(i), T)) '获取待排序数据
+            Dim 当前数据 = 排序依据(CType(排序对象.Cast(Of Object)()(i), T)) '获取待排序数据
             ' Only value-type and String keys pass this check.
             If Not 当前数据.GetType.IsValueType AndAlso Not TypeOf 当前数据 Is String Then Throw New Exception("数据类型不正确")
             Dim 当前数据数值 As Decimal = Nothing
@@ -224,7 +224,7 @@ Partial Public Module 神扩展
         For i = 0 To 排序队列.Count - 1
             ' Uses the same enumeration and position as above, so the collection must not change
             ' during the call.
-            R.Add(DirectCast(排序对象, IEnumerable).Cast(Of Object)()(排序队列(i).序号))
+            R.Add(排序对象.Cast(Of Object)()(排序队列(i).序号))
         Next
         Return R
     End Function

@@ -350,11 +350,11 @@ ByVal Fm As Form
     ''' how the input reaches Decimal.
     ''' </summary>
     Public Function 人民币大写金额字符串(数字金额 As Short) As String
-        Return RmbAmountConverter.Invoke(CDec(数字金额), RmbAmountConverter.ToUppercaseRmb)
+        Return RmbAmountConverter.Invoke(数字金额, RmbAmountConverter.ToUppercaseRmb)
     End Function
 
     Public Function 人民币大写金额字符串(数字金额 As Integer) As String
-        Return RmbAmountConverter.Invoke(CDec(数字金额), RmbAmountConverter.ToUppercaseRmb)
+        Return RmbAmountConverter.Invoke(数字金额, RmbAmountConverter.ToUppercaseRmb)
     End Function
 
     ''' <summary>
@@ -362,19 +362,19 @@ ByVal Fm As Form
     ''' conversion.
     ''' </summary>
     Public Function 人民币大写金额字符串(数字金额 As Long) As String
-        Return RmbAmountConverter.Invoke(CDec(数字金额), RmbAmountConverter.ToUppercaseRmb)
+        Return RmbAmountConverter.Invoke(数字金额, RmbAmountConverter.ToUppercaseRmb)
     End Function
 
     Public Function 人民币大写金额字符串(数字金额 As UShort) As String
-        Return RmbAmountConverter.Invoke(CDec(数字金额), RmbAmountConverter.ToUppercaseRmb)
+        Return RmbAmountConverter.Invoke(数字金额, RmbAmountConverter.ToUppercaseRmb)
     End Function
 
     Public Function 人民币大写金额字符串(数字金额 As UInteger) As String
-        Return RmbAmountConverter.Invoke(CDec(数字金额), RmbAmountConverter.ToUppercaseRmb)
+        Return RmbAmountConverter.Invoke(数字金额, RmbAmountConverter.ToUppercaseRmb)
     End Function
 
     Public Function 人民币大写金额字符串(数字金额 As ULong) As String
-        Return RmbAmountConverter.Invoke(CDec(数字金额), RmbAmountConverter.ToUppercaseRmb)
+        Return RmbAmountConverter.Invoke(数字金额, RmbAmountConverter.ToUppercaseRmb)
     End Function
 
     Public Function 人民币大写金额字符串(数字金额 As Decimal) As String

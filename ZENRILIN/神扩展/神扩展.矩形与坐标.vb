@@ -52,7 +52,7 @@ Partial Public Module 神扩展
         ''' 生成一个 System.Drawing.RectangleF
         ''' </summary>
         Public Function 生成RectangleF() As RectangleF
-            Return CType(New Rectangle(X, Y, Width, Height), RectangleF)
+            Return New Rectangle(X, Y, Width, Height)
         End Function
         ''' <summary>
         ''' 将 神扩展.矩形 转换为 System.Drawing.Rectangle
