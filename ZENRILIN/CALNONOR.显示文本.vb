@@ -59,8 +59,7 @@ Partial Friend Class CALNONOR
                         Try
                             Dim s As 日期格式() = CType(CallByName(绑定值.Member, IntConstOps.DecodeString(12284, IntConstOps.Table), CallType.Get, GetType(日期格式), False), 日期格式())
                             If s IsNot Nothing AndAlso s.Length <> 0 Then
-                                Dim t As Date = CDate(绑定值._currentValue)
-                                r = t.ToString(DirectCast(s(0).FormatText, String))
+                                r = CDate(绑定值._currentValue).ToString(DirectCast(s(0).FormatText, String))
                             End If
                         Catch ex As Exception
                         End Try

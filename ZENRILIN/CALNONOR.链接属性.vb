@@ -41,8 +41,7 @@ Partial Friend Class CALNONOR
     Public Function GetRawText() As String
         ' Any failure returns "", so callers cannot tell an error from empty text.
         Try
-            Dim 选中文字 As String = DSL.提取显示文本(CStr(_accessibleText))
-            Return 选中文字
+            Return DSL.提取显示文本(CStr(_accessibleText))
         Catch ex As Exception
             Return ""
         End Try

@@ -42,8 +42,7 @@ Partial Class CT图形图像
             Try
                 If LinkImgList Is Nothing = False Then
                     For Each M As 图像链接 In LinkImgList
-                        Dim SSF As Rectangle = M.Area
-                        If SSF.Contains(P) Then Return M
+                        If M.Area.Contains(P) Then Return M
                     Next
                     Return Nothing
                 End If

@@ -33,8 +33,7 @@ Partial Friend Class CT图形图像
                             Continue For
                         End If
                         Dim Rc As RectangleF = Rcs(0).GetBounds(G) '字符串像素范围实际值
-                        Dim S As SizeF = Rc.Size
-                        SS = S.ToSize
+                        SS = Rc.Size.ToSize
                         ' Pads 2 px on each side, e.g. a 10x14 glyph at (20,5) gives (18,3,14,18).
                         Dim x_ = i - 2 '获取像素范围
                         Dim y_ = j - 2

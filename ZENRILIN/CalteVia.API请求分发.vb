@@ -56,8 +56,7 @@ Partial Public Class CalteVia
                         If 默认方法.不存在 Then
                             返回 = ""
                         End If
-                        Dim 结果 As Object = ProcessRequest(默认方法, AApi方法, 客户端)
-                        返回 = If(结果, "")
+                        返回 = If(ProcessRequest(默认方法, AApi方法, 客户端), "")
                         RaiseEvent 收到API请求(AApi方法.API方法名称, 客户端, AApi方法)
                         Return
                     Catch ex As Exception
@@ -86,8 +85,7 @@ Partial Public Class CalteVia
                                 End If
                             End If
                             '执行方法
-                            Dim 结果 As Object = ProcessRequest(ApiMehod22, AApi方法, 客户端)
-                            返回 = If(结果, "")
+                            返回 = If(ProcessRequest(ApiMehod22, AApi方法, 客户端), "")
                             ' The event is raised only after a method has run and 返回 is set.
                             RaiseEvent 收到API请求(AApi方法.API方法名称, 客户端, AApi方法)
                             Return

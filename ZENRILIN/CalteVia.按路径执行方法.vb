@@ -46,8 +46,7 @@ Partial Public Class CalteVia
             Next
             执行方法 = Nothing
         Catch ex As Exception
-            Dim exa As Exception = ex
-            WriteLog(exa.Message, "", "执行方法异常", Nothing)
+            WriteLog(ex.Message, "", "执行方法异常", Nothing)
         End Try
         执行方法 = Nothing
     End Function
@@ -80,8 +79,7 @@ Partial Public Class CalteVia
             Next
             执行方法 = Nothing
         Catch ex As Exception
-            Dim exa As Exception = ex
-            WriteLog(exa.Message, "", "执行方法异常", Nothing)
+            WriteLog(ex.Message, "", "执行方法异常", Nothing)
         End Try
         执行方法 = Nothing
     End Function

@@ -223,8 +223,7 @@ Friend Class DS容器
 				Dim textWidth As Integer = 0
 				' The caption is measured first so that it can be aligned. The 4 extra pixels are
 				' padding around the measured width.
-				Dim sz1 As Size = CT图形图像.MeasureColoredText(_text, Font, Integer.MaxValue, 2, 0)
-				textWidth = sz1.Width
+				textWidth = CT图形图像.MeasureColoredText(_text, Font, Integer.MaxValue, 2, 0).Width
 				textWidth = textWidth + 4
 				' This is the fallback when the alignment does not match any case. CInt rounds
 				' halves to even, so (200 - 55) / 2 = 72.5 becomes 72.

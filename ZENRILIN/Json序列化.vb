@@ -71,8 +71,7 @@ Partial Public Class 反射
                         Dim _DT1 As String = _DtR(_列数计数).ToString
                         '日期/时间
                         If 列.DataType.ToString = "System.DateTime" Then
-                            Dim _D1 As DateTime = CDate(_DtR(_列数计数))
-                            _DT1 = _D1.ToString("yyyy-MM-dd HH:mm:ss")
+                            _DT1 = CDate(_DtR(_列数计数)).ToString("yyyy-MM-dd HH:mm:ss")
                         End If
                         If Base64单元格编码 Then
                             _AL2.Add(_DT1.转Base64(Encoding.UTF8).替换("+", "-", True).替换("/", "_", True))
@@ -103,8 +102,7 @@ Partial Public Class 反射
         ''' <returns></returns>
         Public Shared Function 反序列化(Of T)(ByVal Json字符串 As String) As T
             Try
-                Dim E As JavaScriptSerializer = New JavaScriptSerializer()
-                Return E.Deserialize(Of T)(Json字符串)
+                Return New JavaScriptSerializer().Deserialize(Of T)(Json字符串)
             Catch ex As Exception
                 ' Returns the default of T, so a failed parse looks the same as input that parsed
                 ' to null.

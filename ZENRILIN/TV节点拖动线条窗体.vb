@@ -15,10 +15,9 @@ Friend Class TV节点拖动线条窗体
 
     Public Sub DrawDropLine(node As TreeNode)
         Dim p As New Point
-        Dim r As Rectangle = node.Bounds
         ' A point in tree-view client coordinates, two pixels above the node's bottom; it is
         ' converted to screen coordinates below.
-        p = New Point(0, r.Bottom - 2)
+        p = New Point(0, node.Bounds.Bottom - 2)
 
         ' On the first call this is Nothing.
         _linebmp?.Dispose()

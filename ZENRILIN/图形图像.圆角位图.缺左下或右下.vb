@@ -76,8 +76,7 @@ Namespace ZENRILIN
                 If bitMap IsNot Nothing Then bitMap.Dispose()
                 ' Any failure returns a 1×1 image instead of throwing, so a caller only sees
                 ' failure by checking the size.
-                Dim bit As New Bitmap(1, 1)
-                Return bit
+                Return New Bitmap(1, 1)
             End Try
 
         End Function
@@ -149,8 +148,7 @@ Namespace ZENRILIN
                 Return bitMap
             Catch ex As Exception
                 If bitMap IsNot Nothing Then bitMap.Dispose()
-                Dim bit As New Bitmap(1, 1)
-                Return bit
+                Return New Bitmap(1, 1)
             End Try
 
         End Function

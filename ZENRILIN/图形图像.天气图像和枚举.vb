@@ -45,8 +45,7 @@ Partial Public Class 天气图
             ' Callers must handle Nothing when no icon matches.
             Return Nothing
         End If
-        Dim 索 = 匹配列表(0)
-        Return 索.Value
+        Return 匹配列表(0).Value
     End Function
 End Class
 ''' <summary>

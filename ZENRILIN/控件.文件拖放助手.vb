@@ -163,8 +163,7 @@ Friend Class DirectDesigner
             Return ""
         Else
             ' Conversions to types other than String are left to the base converter.
-            Dim result As Object = MyBase.ConvertTo(context, culture, value, destinationType)
-            Return result
+            Return MyBase.ConvertTo(context, culture, value, destinationType)
         End If
     End Function
 

@@ -85,8 +85,7 @@ Partial Friend Class 窗体投影
     Private Sub owerFormResize(sender As Object, e As EventArgs)
         If Me.Owner Is Nothing Then Return
         If Me.Owner.IsDisposed Then Return
-        Dim screenArea As Rectangle = Screen.GetWorkingArea(Me.Owner.Location)
-        Dim screenSize As Size = screenArea.Size
+        Dim screenSize As Size = Screen.GetWorkingArea(Me.Owner.Location).Size
         ' An owner that covers the whole working area leaves no room for the shadow to show, so
         ' the shadow is hidden instead.
         If Me.Owner.Width >= screenSize.Width AndAlso Me.Owner.Height >= screenSize.Height Then

@@ -142,8 +142,7 @@ Namespace ZENRILIN.神扩展
             Dim kz As Control = b
             If kz Is Nothing Then Return
 
-            Dim k As Keys = e.KeyCode
-            If k = Keys.Enter Then
+            If e.KeyCode = Keys.Enter Then
                 kz.Dispose()
 
             End If

@@ -223,8 +223,7 @@ Partial Module 神扩展
 
         ' There is no step reversal here, so a start above the end returns an empty list.
         For i As Integer = 循环起始点 To 循环结束点
-            Dim 数 = 每次循环调用.Invoke(i)
-            S.Add(数)
+            S.Add(每次循环调用.Invoke(i))
         Next i
 
         Return S

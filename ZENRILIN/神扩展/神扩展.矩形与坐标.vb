@@ -172,23 +172,20 @@ Partial Public Module 神扩展
         ''' 判断是否包含这个坐标
         ''' </summary>
         Public Function 包含指定坐标(ByVal 坐标 As Point) As Boolean
-            Dim rect As New Rectangle(Me.X, Me.Y, Me.Width, Me.Height)
-            Return rect.Contains(坐标)
+            Return New Rectangle(Me.X, Me.Y, Me.Width, Me.Height).Contains(坐标)
         End Function
         ''' <summary>
         ''' 判断是否包含这个坐标
         ''' </summary>
         Public Function 包含指定坐标(ByVal 坐标 As 坐标) As Boolean
-            Dim rect As New Rectangle(Me.X, Me.Y, Me.Width, Me.Height)
-            Return rect.Contains(坐标)
+            Return New Rectangle(Me.X, Me.Y, Me.Width, Me.Height).Contains(坐标)
         End Function
         ''' <summary>
         ''' 判断是否包含这个坐标
         ''' </summary>
         Public Function 包含指定坐标(ByVal 坐标 As PointF) As Boolean
             ' As with the integer overloads, points on the right or bottom edge are not contained.
-            Dim rect As New RectangleF(Me.X, Me.Y, Me.Width, Me.Height)
-            Return rect.Contains(坐标)
+            Return New RectangleF(Me.X, Me.Y, Me.Width, Me.Height).Contains(坐标)
         End Function
     End Structure
     ''' <summary>

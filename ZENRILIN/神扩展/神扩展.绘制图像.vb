@@ -175,8 +175,7 @@ Namespace ZENRILIN.神扩展
             ' The stream stays open because GDI+ needs the stream behind a Bitmap for as long as
             ' that Bitmap lives.
             Dim ms As New MemoryStream(Bytes)
-            Dim img As Bitmap = New Bitmap(ms)
-            Return img
+            Return New Bitmap(ms)
         End Function
         ''' <summary>
         ''' 通过文件路径创建图片,不支持矢量文件
