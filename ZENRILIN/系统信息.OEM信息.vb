@@ -181,10 +181,10 @@ Partial Public Class 系统信息
             Dim Result As NetFwTypeLib.INetFwOpenPort = DirectCast(Activator.CreateInstance(Type.GetTypeFromProgID("HNetCfg.FWOpenPort")), NetFwTypeLib.INetFwOpenPort)
             Result.Name = 规则名称
             Result.Port = 端口
-            ' Value 0 maps to TCP and 1 to UDP; any other value opens the port for every protocol.
-            If 协议 = 0 Then
+            ' TCP and UDP map to their own protocol; any other value opens the port for every protocol.
+            If 协议 = Windows防火墙.协议类型.TCP Then
                 Result.Protocol = NetFwTypeLib.NET_FW_IP_PROTOCOL_.NET_FW_IP_PROTOCOL_TCP
-            ElseIf 协议 = 1 Then
+            ElseIf 协议 = Windows防火墙.协议类型.UDP Then
                 Result.Protocol = NetFwTypeLib.NET_FW_IP_PROTOCOL_.NET_FW_IP_PROTOCOL_UDP
             Else
                 '无协议，即应用到所有协议

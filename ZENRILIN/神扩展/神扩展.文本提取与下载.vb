@@ -283,7 +283,7 @@ Partial Public Module 神扩展
         End Try
     End Function
     <System.Runtime.CompilerServices.Extension>
-    Public Function 从网址下载字符串(Url As String, Optional 读取超时 As Integer = 10000, Optional 不使用UserAgent As Boolean = False) As String
+    Public Function 从网址下载字符串(Url As String, Optional 读取超时 As Integer = 十秒, Optional 不使用UserAgent As Boolean = False) As String
         Try
             Dim str As String
             Dim http As New 网络.Http客户端(读取超时)
@@ -299,7 +299,7 @@ Partial Public Module 神扩展
     End Function
 
     <System.Runtime.CompilerServices.Extension>
-    Public Function 从网址下载字符串(Url As String, 编码 As System.Text.Encoding, Optional 读取超时 As Integer = 10000, Optional 不使用UserAgent As Boolean = False) As String
+    Public Function 从网址下载字符串(Url As String, 编码 As System.Text.Encoding, Optional 读取超时 As Integer = 十秒, Optional 不使用UserAgent As Boolean = False) As String
         Try
             Dim str As String
             Dim http As New 网络.Http客户端(读取超时)

@@ -33,8 +33,8 @@ Namespace ZENRILIN.神扩展
             ' Boxes that are not registered are left unfiltered.
             If 不存在(第一个被限制的框体) Then Return
             输入模式 = 第一个被限制的框体.值2
-            ' Mode zero means the box is registered but has no restriction.
-            If 输入模式 = 0 Then Return
+            ' 不限制 means the box is registered but has no restriction.
+            If 输入模式 = TextBox输入方式.不限制 Then Return
 
             捕捉键 = e.KeyCode
             内容字符串 = 捕捉键.ToString()

@@ -18,7 +18,7 @@ Partial Public Module 神扩展
             T2 = Now '得到起始时间
             Do
                 T1 = Now '当前时间
-                If CLng(Math.Abs(T1.Ticks / 10000 - T2.Ticks / 10000)) >= 毫秒数 Then Exit Do '通过起始时间减去当前时间，从而得到间隔时间
+                If CLng(Math.Abs(T1.Ticks / TimeSpan.TicksPerMillisecond - T2.Ticks / TimeSpan.TicksPerMillisecond)) >= 毫秒数 Then Exit Do '通过起始时间减去当前时间，从而得到间隔时间
                 Application.DoEvents()
             Loop
         Else

@@ -73,7 +73,7 @@ Namespace ZENRILIN.神扩展
             Dim unix时间戳的起始时间 As Date = TimeZone.CurrentTimeZone.ToLocalTime(New DateTime(1970, 1, 1))
             ' One second is 10,000,000 ticks, so 60 becomes 600,000,000 ticks, which is one
             ' minute.
-            Dim l As Long = Unix时间戳 * 10000000
+            Dim l As Long = Unix时间戳 * TimeSpan.TicksPerSecond
             Dim t As TimeSpan = New TimeSpan(l)
             Return unix时间戳的起始时间 + t
         End Function
@@ -84,7 +84,7 @@ Namespace ZENRILIN.神扩展
         <Extension>
         Public Function Unix时间戳转换为日期(Unix时间戳 As Integer) As Date
             Dim unix时间戳的起始时间 As Date = TimeZone.CurrentTimeZone.ToLocalTime(New DateTime(1970, 1, 1))
-            Dim l As Long = CLng(Unix时间戳) * 10000000
+            Dim l As Long = CLng(Unix时间戳) * TimeSpan.TicksPerSecond
             Dim t As TimeSpan = New TimeSpan(l)
             Return unix时间戳的起始时间 + t
         End Function
@@ -96,7 +96,7 @@ Namespace ZENRILIN.神扩展
         <Extension>
         Public Function Unix时间戳转换为日期(Unix时间戳 As Long) As Date
             Dim unix时间戳的起始时间 As Date = TimeZone.CurrentTimeZone.ToLocalTime(New DateTime(1970, 1, 1))
-            Dim l As Long = Unix时间戳 * 10000000
+            Dim l As Long = Unix时间戳 * TimeSpan.TicksPerSecond
             Dim t As TimeSpan = New TimeSpan(l)
             Return unix时间戳的起始时间 + t
         End Function
@@ -108,7 +108,7 @@ Namespace ZENRILIN.神扩展
         <Extension>
         Public Function Unix时间戳转换为日期(Unix时间戳 As UInteger) As Date
             Dim unix时间戳的起始时间 As Date = TimeZone.CurrentTimeZone.ToLocalTime(New DateTime(1970, 1, 1))
-            Dim l As Long = CLng(Unix时间戳) * 10000000
+            Dim l As Long = CLng(Unix时间戳) * TimeSpan.TicksPerSecond
             Dim t As TimeSpan = New TimeSpan(l)
             Return unix时间戳的起始时间 + t
         End Function
@@ -121,7 +121,7 @@ Namespace ZENRILIN.神扩展
         Public Function Unix时间戳转换为日期(Unix时间戳 As ULong) As Date
             Dim unix时间戳的起始时间 As Date = TimeZone.CurrentTimeZone.ToLocalTime(New DateTime(1970, 1, 1))
             ' CLng throws OverflowException for values above Long.MaxValue.
-            Dim l As Long = CLng(Unix时间戳) * 10000000
+            Dim l As Long = CLng(Unix时间戳) * TimeSpan.TicksPerSecond
             Dim t As TimeSpan = New TimeSpan(l)
             Return unix时间戳的起始时间 + t
         End Function

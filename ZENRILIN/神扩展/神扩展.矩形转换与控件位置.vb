@@ -72,10 +72,10 @@ Partial Public Module 神扩展
         If 总毫秒 < 一秒 Then
             时间差 = T.TotalMilliseconds
             Return 时间差.ToString("<unreadable>") & " 毫秒"
-        ElseIf 总毫秒 < 60000 Then
+        ElseIf 总毫秒 < 一分钟 Then
             时间差 = T.TotalSeconds
             Return 时间差.ToString("<unreadable>") & " 秒"
-        ElseIf 总毫秒 < 3600000 Then
+        ElseIf 总毫秒 < 一小时 Then
             时间差 = T.TotalMinutes
             Return 时间差.ToString("<unreadable>") & " 分钟"
         Else
@@ -97,12 +97,12 @@ Partial Public Module 神扩展
         If 毫秒 < 一秒 Then
             Dim 当前毫秒& = T.ElapsedMilliseconds
             Return 当前毫秒.ToString("<unreadable>") & " 毫秒"
-        ElseIf 毫秒 < 60000 Then
+        ElseIf 毫秒 < 一分钟 Then
             ' "/" on Long returns Double, so fractions survive. For example, 1500 ms becomes 1.5
             ' seconds.
             Dim 秒 = (T.ElapsedMilliseconds / 一秒).ToString("<unreadable>")
             Return 秒 & " 秒"
-        ElseIf 毫秒 < 3600000 Then
+        ElseIf 毫秒 < 一小时 Then
             Dim 分钟 = (T.ElapsedMilliseconds / 一秒 / 60).ToString("<unreadable>")
             Return 分钟 & " 分钟"
         Else

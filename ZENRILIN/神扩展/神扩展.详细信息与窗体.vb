@@ -59,7 +59,7 @@ Partial Public Module 神扩展
         End Try
     End Function
     <System.Runtime.CompilerServices.Extension()> _
-    Public Function 详细信息(Of T As Class)(Obj As T, Optional 信息类型 As ZENRILIN.神扩展.信息类型 = CType(6, ZENRILIN.神扩展.信息类型), Optional 开放类型 As ZENRILIN.神扩展.信息开放类型 = ZENRILIN.神扩展.信息开放类型.所有, Optional 枚举输出 As ZENRILIN.神扩展.枚举输出方式 = ZENRILIN.神扩展.枚举输出方式.名称, Optional 输出值类型 As Boolean = False, Optional 值自动加双引号 As Boolean = False) As String
+    Public Function 详细信息(Of T As Class)(Obj As T, Optional 信息类型 As ZENRILIN.神扩展.信息类型 = ZENRILIN.神扩展.信息类型.字段 Or ZENRILIN.神扩展.信息类型.属性, Optional 开放类型 As ZENRILIN.神扩展.信息开放类型 = ZENRILIN.神扩展.信息开放类型.所有, Optional 枚举输出 As ZENRILIN.神扩展.枚举输出方式 = ZENRILIN.神扩展.枚举输出方式.名称, Optional 输出值类型 As Boolean = False, Optional 值自动加双引号 As Boolean = False) As String
         Try
             Dim L As New List(Of String)
             ' For Nothing, one formatted line is still returned, not an empty string.
