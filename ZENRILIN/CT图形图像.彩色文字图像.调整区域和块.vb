@@ -26,15 +26,14 @@ Partial Friend Class CT图形图像
                     For m As Integer = 0 To Lk.Prefix.Count - 1 Step 1
                         ' The near-unbounded layout rectangle keeps GDI+ from wrapping or clipping
                         ' the measured text.
-                        Dim Rcs() As Region = G.MeasureCharacterRanges(CStr(Lk.Prefix(m)), Me.字体, New RectangleF(0, 0, Integer.MaxValue, Integer.MaxValue), sf)
+                        Dim Rcs() As Region = G.MeasureCharacterRanges(Lk.Prefix(m), Me.字体, New RectangleF(0, 0, Integer.MaxValue, Integer.MaxValue), sf)
                         If CStr(Lk.Prefix(m)) = "" AndAlso i <> Me._OffSet.X Then
                             j = j + SS.Height + Me.字符行距 + 2
                             i = Me._OffSet.X + 2
                             Continue For
                         End If
                         Dim Rc As RectangleF = Rcs(0).GetBounds(G) '字符串像素范围实际值
-                        Dim S As SizeF = Rc.Size
-                        SS = S.ToSize
+                        SS = Rc.Size.ToSize
                         ' Pads 2 px on each side, e.g. a 10x14 glyph at (20,5) gives (18,3,14,18).
                         Dim x_ = i - 2 '获取像素范围
                         Dim y_ = j - 2

@@ -70,7 +70,7 @@ Namespace ZENRILIN.神扩展
                 Lv.Controls.Add(dic.Target)
                 If 存在(Of DORVAZO.IniDictionary(Of Object))(k.OptionSource) Then
 
-                    遍历(Of DORVAZO.键值(Of Object))(CType(k.OptionSource, ICollection(Of DORVAZO.键值(Of Object))), AddressOf dic.ApplyProperty)
+                    遍历(Of DORVAZO.键值(Of Object))(k.OptionSource, AddressOf dic.ApplyProperty)
 
                 End If
 
@@ -142,8 +142,7 @@ Namespace ZENRILIN.神扩展
             Dim kz As Control = b
             If kz Is Nothing Then Return
 
-            Dim k As Keys = e.KeyCode
-            If k = Keys.Enter Then
+            If e.KeyCode = Keys.Enter Then
                 kz.Dispose()
 
             End If
