@@ -65,9 +65,8 @@ Partial Friend Class CALNONOR
             Public _bindingValue As Value
 
             Friend Function MatchesBinding(ByVal x As Object) As Boolean
-                ' x(0) is resolved late-bound on each list element and compared with the held
-                ' binding.
-                Return Object.Equals(x(0), _bindingValue)
+                ' Each list element is compared with the held binding.
+                Return Object.Equals(x, _bindingValue)
             End Function
         End Class
 

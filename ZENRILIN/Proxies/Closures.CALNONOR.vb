@@ -31,28 +31,28 @@ Namespace ZENRILIN
             Friend NotInheritable Class InsertHolder
                 Public Target As Object
                 Friend Function Matches(x As Object) As Boolean
-                    Return Object.Equals(x(0), Target)
+                    Return Object.Equals(x, Target)
                 End Function
             End Class
 
             Friend NotInheritable Class AddObjectHolder
                 Public Item As Object
                 Friend Function Matches(x As Object) As Boolean
-                    Return Object.Equals(x(0), Item)
+                    Return Object.Equals(x, Item)
                 End Function
             End Class
 
             Friend NotInheritable Class OperandMatcher
                 Public Operand As Object
                 Friend Function Matches(x As Object) As Boolean
-                    Return Object.Equals(x(0), Operand)
+                    Return Object.Equals(x, Operand)
                 End Function
             End Class
 
             Friend NotInheritable Class ContainsHolder
                 Public Item As Value
                 Friend Function Matches(x As Object) As Boolean
-                    Return Object.Equals(x(0), Item)
+                    Return Object.Equals(x, Item)
                 End Function
             End Class
         End Class
