@@ -16,11 +16,10 @@ Partial Class CT图形图像
         Dim pOfs As Integer
         Dim pRng As Integer
         '定使加载器
-        bmData = b.LockBits(New Rectangle(0, 0, b.Width, b.Height), ImageLockMode.ReadWrite, b.PixelFormat)
+        bmData = b.LockBits(New Rectangle(0, 0, b.Width, b.Height), ImageLockMode.ReadWrite, PixelFormat.Format32bppArgb)
         Dim DG(bmData.Stride * bmData.Height - 1) As Byte
         Marshal.Copy(bmData.Scan0, DG, 0, DG.Length)    '将内存数据拷贝字节组
-        ' Bytes per pixel come from the row width, e.g. stride 300 over 100 pixels gives 3, stride
-        ' 400 gives 4.
+        ' The 32-bit lock gives 4 bytes per pixel and rows with no padding, whatever b's format.
         pRng = bmData.Stride \ b.Width '每个像素的字节数
         '盲区处理
         Try
@@ -81,7 +80,7 @@ Partial Class CT图形图像
             End If
             像素 = Color.FromArgb(CInt(e.R * 强度), CInt(e.G * 强度), CInt(e.B * 强度))
             '定使加载器
-            bmData = b.LockBits(New Rectangle(0, 0, b.Width, b.Height), ImageLockMode.ReadWrite, b.PixelFormat)
+            bmData = b.LockBits(New Rectangle(0, 0, b.Width, b.Height), ImageLockMode.ReadWrite, PixelFormat.Format32bppArgb)
             Dim DG(bmData.Stride * bmData.Height - 1) As Byte
             Marshal.Copy(bmData.Scan0, DG, 0, DG.Length)   '从内存中分配
             pRng = bmData.Stride \ b.Width '每个像素的字节数
