@@ -87,7 +87,7 @@ namespace DORVOLIO.Restaurant
                     {
                         // On export failure the preview callback receives only the error text, and
                         // printing continues without a QR code.
-                        打印预览(null, null, "TicketBAI 电子发票错误:" + Environment.NewLine + resp.Error);
+                        打印预览?.Invoke(null, null, "TicketBAI 电子发票错误:" + Environment.NewLine + resp.Error);
                     }
                 }
             }
@@ -386,7 +386,7 @@ namespace DORVOLIO.Restaurant
 
             // If the preview callback accepts the text, nothing is sent to the ESC/POS printer; a
             // takeaway copy is sent through the same path when copies are enabled.
-            if (打印预览(wholestr, prnTitle, null))
+            if (打印预览 != null && 打印预览(wholestr, prnTitle, null))
             {
                 if (GetConfigBool(ConfigKey.PrintOrderCopy) && orderType == "外卖") 打印预览(wholestr + "<Copia>", prnTitle, null);
                 return wholestr;
