@@ -291,9 +291,9 @@ namespace DORVOLIO.Restaurant
         //不存在就添加字段
         public string TableAddColumn(string tablename, string columnsName, string datatype, string defaultValue = "")
         {
-            return @$"IF NOT EXISTS (SELECT name FROM sysobjects WHERE id = ( SELECT syscolumns.cdefault FROM sysobjects 
+            return @$"IF NOT EXISTS (SELECT syscolumns.name FROM sysobjects 
                     INNER JOIN syscolumns ON sysobjects.Id = syscolumns.Id
-                        WHERE sysobjects.name = N'{tablename.TrimStart('[').TrimEnd(']')}' AND syscolumns.name = N'{columnsName}' ) )
+                        WHERE sysobjects.name = N'{tablename.TrimStart('[').TrimEnd(']')}' AND syscolumns.name = N'{columnsName}' )
                      ALTER TABLE {tablename}  ADD {columnsName} {datatype} {(string.IsNullOrEmpty(defaultValue) ? "" : "DEFAULT " + defaultValue)};";
         }
         #endregion 系统配置
