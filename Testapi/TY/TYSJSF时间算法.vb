@@ -228,7 +228,7 @@ Public Module TYSJSF时间算法
 
         '判断是否带有“星期”，如果有则背选中去掉
         If InStrRev(Now, "星期") > 5 Then
-            返回文本型日期与时间 = Mid(Now, 1, 10) & Mid(Now, 15, 9)
+            返回文本型日期与时间 = Mid(Now, 1, InStrRev(Now, "星期") - 1) & Mid(Now, InStrRev(Now, "星期") + 4)
         Else
             返回文本型日期与时间 = Now
         End If
@@ -242,7 +242,7 @@ Public Module TYSJSF时间算法
     ''' <returns></returns>
     Public Function 时间转换去除星期(时间) As String
         If InStrRev(时间, "星期") > 5 Then
-            时间转换去除星期 = Mid(时间, 1, 10) & Mid(时间, 15, 9)
+            时间转换去除星期 = Mid(时间, 1, InStrRev(时间, "星期") - 1) & Mid(时间, InStrRev(时间, "星期") + 4)
         Else
             时间转换去除星期 = 时间
         End If
