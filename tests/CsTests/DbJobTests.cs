@@ -161,6 +161,7 @@ namespace CsTests
         public void Schema_builders_add_a_column_and_its_default()
         {
             Startup.fsql.Ado.ExecuteNonQuery(S.TableAddColumn("TaskList", "Owner", "nvarchar(50)", "'nadie'"));
+            for (int i = 0; i < 2; i++) Startup.fsql.Ado.ExecuteNonQuery(S.TableAddColumn("TaskList", "Note", "nvarchar(50)"));   // a second run finds the column
             Startup.fsql.Ado.ExecuteNonQuery(S.TableColumnSetDefaultValue("[TaskList]", "Code", "new"));
             Startup.fsql.Ado.ExecuteNonQuery("INSERT INTO TaskList (Owner) VALUES ('yo')");
             Assert.Equal("yo/new", S.SQL_quiry1("SELECT Owner + '/' + Code FROM TaskList"));

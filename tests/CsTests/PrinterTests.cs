@@ -44,7 +44,7 @@ namespace CsTests
             int id = S.NewOrUpdate(null, "5", "Mesa 5", null).OrderID;
             Line(id, Product(1, "1", "Paella", 12.5m), 2);
             G.CFG_Printer = "127.0.0.1:19100:48";   // address:port:characters a line
-            var bill = await PrintedJob(() => S.打印小票ORDER服务回调(id, EnumsRes.PrintType.AllPrinters, new Rservice.PrintOptions { OrderID = id }, false, (_, _, _) => false));
+            var bill = await PrintedJob(() => S.打印小票ORDER服务回调(id, EnumsRes.PrintType.AllPrinters, new Rservice.PrintOptions { OrderID = id }));   // no preview callback: the bill goes to the printer
             Assert.StartsWith("\u001b@", bill);
             Assert.Contains("2   Paella", bill);
             Assert.Contains("12.50 25.00", bill);

@@ -21,6 +21,7 @@ Public Class TYTextTests
         Assert.Equal("甲辰(龙)年正月初一", 显示农历(2024, 2, 10))
         Assert.Equal("癸卯(兔)年三月初一", 显示农历(2023, 4, 20)) ' the month after the leap second month of 2023
         Assert.Equal("2009年7月23日 11:29:35", 时间转换去除星期("2009年7月23日 星期四 11:29:35"))
+        Assert.Equal("2009年12月23日 11:29:35", 时间转换去除星期("2009年12月23日 星期三 11:29:35"))
         Assert.Equal(#6/12/2021 8:17:33 AM#, CDate(添加时间("2021/06/04 08:17:33", "d", 8)))
         Assert.Equal(16L, 计算2个时间间隔("2021-06-04 08:17:33", "2021-06-20 09:01:11", "d"))
     End Sub

@@ -5,8 +5,14 @@ Public Class ZenCalnonorTests
     Public Class 计数器
         Public Count As Integer = 5
     End Class
+    Public Class 名牌
+        Public Name As String = "甲"
+    End Class
 
-    ''' <summary>J13: the label shows the bound field in place of its variable, and the new value after a refresh.</summary>
+    ''' <summary>
+    ''' J13: the label shows the bound field in place of its variable, and the new value after a refresh;
+    ''' a second bound object adds its own field.
+    ''' </summary>
     <Fact>
     Public Sub Label_shows_the_value_of_the_bound_field()
         Dim 对象 As New 计数器
@@ -18,6 +24,11 @@ Public Class ZenCalnonorTests
             对象.Count = 7
             标签.RedrawLinks()
             Assert.Equal("计数 7", 标签.GetRawText())
+            标签.Text = "计数 Count 名 Name"   ' a new text clears the variables
+            标签.变量集.Add("Count")
+            标签.变量集.Add("Name")
+            标签.Bindings.Add(New 名牌)
+            Assert.Equal("计数 7 名 甲", 标签.GetRawText())
         End Using
     End Sub
 

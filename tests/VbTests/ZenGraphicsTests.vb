@@ -30,14 +30,18 @@ Public Class ZenGraphicsTests
         End Using
     End Sub
 
-    ''' <summary>J12: 灰度 of a 24-bit picture (as a JPEG loads) reads its colours: (30,59,89) gives 59.</summary>
+    ''' <summary>
+    ''' J12: 灰度 and 染色 of a 24-bit picture (as a JPEG loads) read its colours, also past the first row
+    ''' when rows carry padding (width 5): (30,59,89) gives 59.
+    ''' </summary>
     <Fact>
     Public Sub GreyOf24BitPictureReadsItsColours()
-        Using src As New Bitmap(4, 4, Imaging.PixelFormat.Format24bppRgb)
+        Using src As New Bitmap(5, 4, Imaging.PixelFormat.Format24bppRgb)
             Using g = Graphics.FromImage(src)
                 g.Clear(Color.FromArgb(30, 59, 89))
             End Using
-            Assert.Equal(Color.FromArgb(59, 59, 59).ToArgb(), CType(CType(src, Image).灰度(), Bitmap).GetPixel(1, 1).ToArgb())
+            Assert.Equal(Color.FromArgb(59, 59, 59).ToArgb(), CType(CType(src, Image).灰度(), Bitmap).GetPixel(0, 1).ToArgb())
+            Assert.Equal(Color.Blue.ToArgb(), CType(CType(src, Image).染色(Color.Blue, 图形图像.染色模式.覆盖, 1.0F), Bitmap).GetPixel(0, 1).ToArgb())
         End Using
     End Sub
 
