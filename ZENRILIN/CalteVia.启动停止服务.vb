@@ -1,4 +1,5 @@
 Imports System.Net
+Imports System.Net.NetworkInformation
 Imports ZENRILIN.CalteVia
 Imports System.IO
 
@@ -60,6 +61,8 @@ Partial Public Class CalteVia
             hostIP = 指定网卡名称或IP地址
             If Not String.IsNullOrEmpty(hostIP) Then
                 hostIP = Trim(hostIP)
+                ' An adapter name gives that adapter's first IPv4 address, or Nothing when none has it.
+                If Not IPAddress.TryParse(hostIP, Nothing) Then hostIP = (From 网卡 In NetworkInterface.GetAllNetworkInterfaces() Where 网卡.Name = hostIP From 地址 In 网卡.GetIPProperties().UnicastAddresses Where 地址.Address.AddressFamily = Sockets.AddressFamily.InterNetwork Select 地址文本 = 地址.Address.ToString()).FirstOrDefault()
             End If
             If hostIP Is Nothing Then
                 Throw New Exception("未找到指定的网卡")
@@ -71,10 +74,11 @@ Partial Public Class CalteVia
                 Try
                     If Not Me.配置.已初始化环境 Then
                         Me.初始化环境()
+                        Me.初始化API()
                     End If
                     _httpListener = Nothing
                     _httpListener = New System.Net.HttpListener()
-                    _httpListener.Prefixes.Add(String.Format("http{0}://+:{1}/", If(Me.配置.使用HTTPS前缀, "s", ""), Port))
+                    _httpListener.Prefixes.Add(String.Format("http{0}://{2}:{1}/", If(Me.配置.使用HTTPS前缀, "s", ""), Port, hostIP))
                     _httpListener.IgnoreWriteExceptions = True
                     _httpListener.Start()
                     If UDP服务端口 > 0 Then UDP.开始监听(UDP服务端口)
@@ -95,7 +99,7 @@ Partial Public Class CalteVia
         Try
             _maps.Clear()
             GC.Collect()
-            hostIP = CStr(指定网卡索引)
+            hostIP = (From 网卡 In NetworkInterface.GetAllNetworkInterfaces().Skip(指定网卡索引).Take(1) From 地址 In 网卡.GetIPProperties().UnicastAddresses Where 地址.Address.AddressFamily = Sockets.AddressFamily.InterNetwork Select 地址文本 = 地址.Address.ToString()).FirstOrDefault()
             If hostIP Is Nothing Then
                 Throw New Exception("未找到指定的网卡")
             End If
@@ -107,10 +111,11 @@ Partial Public Class CalteVia
                 Try
                     If Not Me.配置.已初始化环境 Then
                         Me.初始化环境()
+                        Me.初始化API()
                     End If
                     _httpListener = Nothing
                     _httpListener = New System.Net.HttpListener()
-                    _httpListener.Prefixes.Add(String.Format("http{0}://+:{1}/", If(Me.配置.使用HTTPS前缀, "s", ""), Port))
+                    _httpListener.Prefixes.Add(String.Format("http{0}://{2}:{1}/", If(Me.配置.使用HTTPS前缀, "s", ""), Port, hostIP))
                     _httpListener.IgnoreWriteExceptions = True
                     _httpListener.Start()
                     If UDP服务端口 > 0 Then UDP.开始监听(UDP服务端口)
