@@ -31,7 +31,7 @@ Partial Public Class 解析转换
                 End If
                 If 要转换的数字 < 0 Then
                     要转换的字符串 = 要转换的字符串 & "负"
-                    If Int(i) <> 9 Then
+                    If Int(i) <> 0 Then
                         intGrpLen = intGrpLen - 1
                     Else
                         intGrpLen = intGrpLen - 2
