@@ -63,18 +63,13 @@ WHERE OrderID in (select max(OrderID) as OrderID from Orders WHERE   (CustomerID
         public decimal OrderTotal(int orderID, bool update = true)
         {
             decimal total = 0;
-            try
-            {
-                var disc = OrderDiscount(orderID);
-                // A null line Discount counts as 0% and a null Quantity as 0. The order-level
-                // discount is then subtracted once as an amount. Example: price 5, quantity 3,
-                // line discount 10 gives 0.9 × 5 × 3 = 13.5; an order discount of 2 leaves 11.5.
-                total = Startup.fsql.Select<ResOrderDetails>().Where(a => a.OrderID == orderID)
-                .Sum(g => (100 - (g.Discount == null ? 0 : (decimal)g.Discount)) / 100 * (g.UnitPrice) * (g.Quantity ?? 0)) - disc;
-            }
-            catch { }
-            // If the query throws, total stays 0, and that 0 is still written to SubTotal when update
-            // is true.
+            var disc = OrderDiscount(orderID);
+            // A null line Discount counts as 0% and a null Quantity as 0. The order-level
+            // discount is then subtracted once as an amount. Example: price 5, quantity 3,
+            // line discount 10 gives 0.9 × 5 × 3 = 13.5; an order discount of 2 leaves 11.5.
+            // A query that throws leaves SubTotal as it was.
+            total = Startup.fsql.Select<ResOrderDetails>().Where(a => a.OrderID == orderID)
+            .Sum(g => (100 - (g.Discount == null ? 0 : (decimal)g.Discount)) / 100 * (g.UnitPrice) * (g.Quantity ?? 0)) - disc;
             if (update) Startup.fsql.Update<ResOrders>().Set(a => a.SubTotal, total).Where(a => a.OrderID == orderID).ExecuteAffrows();
             return total;
         }
