@@ -188,7 +188,7 @@ Namespace ZENRILIN
                 Sub SetOverlayIcon(ByVal hwnd As IntPtr, ByVal hIcon As IntPtr, <MarshalAs(UnmanagedType.LPWStr)> ByVal pszDescription As String)
 
                 Sub SetThumbnailTooltip(ByVal hwnd As IntPtr, <MarshalAs(UnmanagedType.LPWStr)> ByVal pszTip As String)
-                Sub SetThumbnailClip(ByVal hwnd As IntPtr, ByRef prcClip As System.Drawing.Rectangle)
+                Sub SetThumbnailClip(ByVal hwnd As IntPtr, ByRef prcClip As 神扩展.RECT)
 
                 'ITaskbarList4...は略
             End Interface
