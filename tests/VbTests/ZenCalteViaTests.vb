@@ -43,6 +43,28 @@ Public Class ZenCalteViaTests
         Assert.False(s.监听状态)
     End Sub
 
+    ''' <summary>
+    ''' J1: started on a named adapter ("lo"), the server listens on its address alone, 127.0.0.1
+    ''' and not 127.0.0.2, and serves its caller's API from that first start.
+    ''' </summary>
+    <Fact>
+    Public Sub ServerStartedOnAnAdapterListensThereAlone()
+        Dim free As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        free.Start()
+        Dim port = CType(free.LocalEndpoint, Net.IPEndPoint).Port
+        free.Stop()
+        Dim s As New CalteVia() With {.绑定端口 = port}
+        s.启动服务("lo")
+        Try
+            Assert.Equal(3, s.执行方法("Add", "a=1&b=2"))
+            Using c As New Net.Sockets.TcpClient("127.0.0.1", port)
+            End Using
+            Assert.Throws(Of Net.Sockets.SocketException)(Sub() Call New Net.Sockets.TcpClient("127.0.0.2", port).Close())
+        Finally
+            s.停止服务()
+        End Try
+    End Sub
+
     Public Class Station
         <CalteVia.自动WebAPI>
         Public Property Name As String = "zen"

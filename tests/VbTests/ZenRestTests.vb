@@ -7,6 +7,7 @@ Public Class ZenRestTests
     Public Sub AmountInWordsPutsJiaoAndFenOnTheirDigits()
         Assert.Equal("壹仟贰佰叁拾肆圆伍角陆分", 解析转换.金额转换.数字金额转人民币大写(1234.56D))
         Assert.Equal("壹佰零伍圆柒分", 解析转换.金额转换.数字金额转人民币大写(105.07D))
+        Assert.Equal("负玖圆伍角", 解析转换.金额转换.数字金额转人民币大写(-9.5D))
     End Sub
 
     ''' <summary>J3: amount words read back as the number (壹…玖 by their value; 圆 and 整 carry none).</summary>
