@@ -356,13 +356,16 @@ Namespace ZENRILIN
         ''' there is none. No outside service is asked, so behind NAT this is the inner address.
         ''' </summary>
         Friend Shared Function GetIP() As IP信息
-            For Each 网卡 In NetworkInterface.GetAllNetworkInterfaces()
-                If 网卡.OperationalStatus <> OperationalStatus.Up OrElse 网卡.NetworkInterfaceType = NetworkInterfaceType.Loopback Then Continue For
-                For Each 地址 In 网卡.GetIPProperties().UnicastAddresses
-                    If 地址.Address.AddressFamily = AddressFamily.InterNetwork Then Return New IP信息 With {.外网IP地址 = 地址.Address.ToString()}
-                Next
-            Next
-            Return Nothing
+            Dim 地址 = 首个IPv4地址(NetworkInterface.GetAllNetworkInterfaces().Where(Function(网卡) 网卡.OperationalStatus = OperationalStatus.Up AndAlso 网卡.NetworkInterfaceType <> NetworkInterfaceType.Loopback))
+            Return If(地址 Is Nothing, Nothing, New IP信息 With {.外网IP地址 = 地址})
+        End Function
+
+        ''' <summary>
+        ''' The first IPv4 address of the given interfaces, as text; Nothing when none has one (GetIP,
+        ''' and 启动服务 on an adapter's name or index).
+        ''' </summary>
+        Friend Shared Function 首个IPv4地址(网卡 As IEnumerable(Of NetworkInterface)) As String
+            Return (From 卡 In 网卡 From 地址 In 卡.GetIPProperties().UnicastAddresses Where 地址.Address.AddressFamily = AddressFamily.InterNetwork Select 地址文本 = 地址.Address.ToString()).FirstOrDefault()
         End Function
     End Class
 

@@ -62,7 +62,7 @@ Partial Public Class CalteVia
             If Not String.IsNullOrEmpty(hostIP) Then
                 hostIP = Trim(hostIP)
                 ' An adapter name gives that adapter's first IPv4 address, or Nothing when none has it.
-                If Not IPAddress.TryParse(hostIP, Nothing) Then hostIP = (From 网卡 In NetworkInterface.GetAllNetworkInterfaces() Where 网卡.Name = hostIP From 地址 In 网卡.GetIPProperties().UnicastAddresses Where 地址.Address.AddressFamily = Sockets.AddressFamily.InterNetwork Select 地址文本 = 地址.Address.ToString()).FirstOrDefault()
+                If Not IPAddress.TryParse(hostIP, Nothing) Then hostIP = NetworkTool.首个IPv4地址(NetworkInterface.GetAllNetworkInterfaces().Where(Function(网卡) 网卡.Name = hostIP))
             End If
             If hostIP Is Nothing Then
                 Throw New Exception("未找到指定的网卡")
@@ -99,7 +99,7 @@ Partial Public Class CalteVia
         Try
             _maps.Clear()
             GC.Collect()
-            hostIP = (From 网卡 In NetworkInterface.GetAllNetworkInterfaces().Skip(指定网卡索引).Take(1) From 地址 In 网卡.GetIPProperties().UnicastAddresses Where 地址.Address.AddressFamily = Sockets.AddressFamily.InterNetwork Select 地址文本 = 地址.Address.ToString()).FirstOrDefault()
+            hostIP = NetworkTool.首个IPv4地址(NetworkInterface.GetAllNetworkInterfaces().Skip(指定网卡索引).Take(1))
             If hostIP Is Nothing Then
                 Throw New Exception("未找到指定的网卡")
             End If
